@@ -1,0 +1,52 @@
+using Syrera.EDGE;
+using Syrera.EDGE.Editors;
+using Syrera.EDGE.Helpers;
+using Syrera.EDGE.Extra.Properties;
+using Syrera.EDGE.Extra.Helpers;
+using Syrera.EDGE.Forms;
+
+namespace EDGE.CustomForms.Controls
+{
+  public partial class DepthGridControl
+  {
+    /// <summary>
+    /// Required designer variable.
+    /// </summary>
+    private System.ComponentModel.IContainer components = null;
+
+    /// <summary> 
+    /// Clean up any resources being used.
+    /// </summary>
+    /// <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
+    protected override void Dispose(bool disposing)
+    {
+      if (disposing && (components != null))
+      {
+        components.Dispose();
+      }
+      base.Dispose(disposing);
+    }
+
+    #region Component Designer generated code
+
+    /// <summary> 
+    /// Required method for Designer support - do not modify 
+    /// the contents of this method with the code editor.
+    /// </summary>
+    private void InitializeComponent()
+    {
+        this.SuspendLayout();
+        // 
+        // DepthGridControl
+        // 
+        this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
+        this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+        this.Name = "DepthGridControl";
+        this.Size = new System.Drawing.Size(621, 502);
+        this.ResumeLayout(false);
+
+    }
+
+    #endregion
+  }
+}

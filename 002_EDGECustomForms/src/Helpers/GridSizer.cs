@@ -1,5 +1,5 @@
-using Syrera.EDGE.Extra.Forms;
-using Syrera.EDGE.Extra.Helpers;
+using SyreRa.EDGE.Extra.Forms;
+using SyreRa.EDGE.Extra.Helpers;
 using Infragistics.Win.UltraWinGrid;
 using System.Windows.Forms;
 
@@ -8,6 +8,6 @@ namespace EDGE.CustomForms.Helpers
   /// <summary>
   /// Adds nothing, and exposes the base helper under this namespace.
   /// </summary>
-  public class GridSizer : Syrera.EDGE.Extra.Helpers.GridSizer
+  public class GridSizer : SyreRa.EDGE.Extra.Helpers.GridSizer
   { }
 }

@@ -1,0 +1,28 @@
+// The start: creates the host window and opens it on the format folder (the first argument, else
+// 003_Forms/format found upward from the working folder).
+using System;
+using System.IO;
+using System.Windows.Forms;
+using SyreRa.EDGE.Forms;
+
+static class Program
+{
+    [STAThread]
+    static void Main(string[] args)
+    {
+        string folder = args.Length > 0 ? args[0] : FindFormat(Directory.GetCurrentDirectory());
+        var main = new SyreRa.EDGE.Forms.Main();
+        main.OpenFormat(folder);
+        Application.Run(main);
+    }
+
+    static string FindFormat(string dir)
+    {
+        for (var d = new DirectoryInfo(dir); d != null; d = d.Parent)
+        {
+            string f = Path.Combine(d.FullName, "003_Forms", "format");
+            if (Directory.Exists(f)) return f;
+        }
+        return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "format");
+    }
+}

@@ -541,23 +541,6 @@ Partial Public Class EDGE_Handler
     ''' <remarks></remarks>
     Public retrievedConstantValues As New Dictionary(Of String, ConstanValues)
 
-    ''' <summary>
-    ''' Every value is kept as the text received, with no parsing, so any number or date stored here
-    ''' must be parsed where it is used. There is one instance per logger code in
-    ''' retrievedConstantValues.
-    ''' </summary>
-    Public Class ConstanValues
-        Public Property SerialNumber As String
-        Public Property InstallDate As String
-        Public Property InstalledBy As String
-        Public Property Length As String
-        Public Property DiameterInside As String
-        Public Property ScreenLength As String
-        Public Property ScreenTop As String
-        Public Property Material As String
-        Public Property Filterpack As String
-    End Class
-
 #End Region
 
 #Region "LNAPL Loca"

@@ -616,7 +616,7 @@ Partial Public Class EDGE_Handler
 
 #End Region
 
-    Private Class ConstanValues
+    Public Class ConstanValues
         Public constandG As Double
         Public constandK As Double
         Public constandR As Double
@@ -643,7 +643,7 @@ Partial Public Class EDGE_Handler
         End Function
     End Structure
 
-    Private Structure Coefficients
+    Public Structure Coefficients
         Public A As Double
         Public B As Double
         Public Intercept_C As Double

@@ -25,15 +25,6 @@ Partial Public Class EDGE_Handler
 
 #Region "Nested Classes"
 
-    ''' <summary>
-    ''' This is a structure, so assignment copies it, and edits to a copy leave the original
-    ''' unchanged.
-    ''' </summary>
-    Public Structure ValueData
-        Public value As Single
-        Public time As DateTime
-        Public timeSpan As Integer
-    End Structure
 
 #End Region
 

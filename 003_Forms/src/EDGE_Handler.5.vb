@@ -11,23 +11,14 @@ Partial Public Class EDGE_Handler
 
   ' default segment types
 
-  Private segment_FILTER_PACK As String
 
-  Private segment_GROUTED_ANNULUS As String
 
-  Private segment_PROTECTIVE_COVER As String
 
-  Private segment_SCREEN As String
 
-  Private segment_SUMP As String
 
-  Private segment_SEAL As String
 
-  Private segment_SOLID_WELL_RISER As String
 
-  Private segment_TOP_OF_CAP As String
 
-  Private segment_BASE_BACKFILL As String
 
 #Region "CMS_Specific"
 

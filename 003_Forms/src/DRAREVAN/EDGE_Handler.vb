@@ -8,31 +8,20 @@ Imports Microsoft.SqlServer.Types
 Imports DRAREVAN.CoC
 Imports DRAREVAN.EventWaterLevel
 
-Namespace DRAREVAN
 Partial Public Class EDGE_Handler
     Inherits EddCustomHandler
 
 #Region "Variables"
 
-    Private Efd As EddFormatDefinition
 
 #Region "Tables"
 
-    Private Flow As EddTable
 
 #End Region
 
 #Region "Privates"
     
-    ''' <summary>
-    ''' Store DataChange reset status
-    ''' </summary>
-    Private _waterLevelDataCheckReset As Boolean
     
-    ''' <summary>
-    ''' Power regression coefficients
-    ''' </summary>
-    Private flowCoeff As Dictionary(Of String, Coefficients)
 
 #End Region
 
@@ -565,4 +554,3 @@ Partial Public Class EDGE_Handler
 #End Region
 
 End Class
-End Namespace

@@ -7,34 +7,8 @@ Imports SyreRa.EDGE.Probes
 Imports SyreRa.EDP
 Imports SyreRa.EDP.Helpers
 
-Namespace SyreRa.EDGE.Extra
     Partial Public Class EDGE_Handler
         Inherits EddCustomHandler
-        Dim Efd As EddFormatDefinition
-        Dim FieldResults_v1 As EddTable
-        Dim contractMagSPM_Bottles As EddTable
-        Dim WaterLevel_Purge As EddTable
-        Dim sampleCOCspm As EddTable
-        Dim Facility_ReadOnly As EddTable
-        Dim Lithology_field_geo As EddTable
-        Dim IsEdge As Boolean
-        ''' <summary>
-        ''' Checks that rewrite other rows run only while IsLoading is False.
-        ''' </summary>
-        Dim IsLoading As Boolean
-        Dim segment_FILTER_PACK As String
-        Dim segment_GROUTED_ANNULUS As String
-        Dim segment_SCREEN As String
-        Dim segment_SEAL As String
-        Dim segment_SOLID_WELL_RISER As String
-        Dim segment_TOP_OF_CAP As String
-        Dim geoSchemaId As String
-        Dim performSpmDateCheck As Boolean
-        Dim primaryorsecondary As String
-        Dim edgeParentRowId As String
-        Dim sampleTypeCodeWarning As String
-        Dim sampleMatrixCodeWarning As String
-        Dim sysLocCodeWarning As String
 
         ''' <summary>
         ''' Returns the name, or failing that the code, of the last facility row, prefixed by " - ";
@@ -257,8 +231,6 @@ Namespace SyreRa.EDGE.Extra
         End Sub
 
 
-        Dim currentUpdatingLithologyRow As DataRow
-        Dim updatingLithology As Boolean
         ''' <summary>
         ''' Runs before the new value is stored. e.Row still holds the old value and e.ProposedValue
         ''' holds the new one, so the old sample code can still find the rows linked to it.
@@ -521,4 +493,3 @@ Namespace SyreRa.EDGE.Extra
         End Sub
     End Class
 
-End Namespace

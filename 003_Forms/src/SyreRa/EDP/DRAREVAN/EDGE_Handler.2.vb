@@ -4,21 +4,10 @@ Imports SyreRa.EDP
 Imports SyreRa.Registration
 Imports log4net
 
-Namespace SyreRa.EDP.DRAREVAN
 Partial Public Class EDGE_Handler
     Inherits EddCustomHandler
 
 #Region "declarations"
-    ''' <summary>
-    ''' Tables searched by GetEndDepth; it must be set before GetEndDepth runs.
-    ''' </summary>
-    Private Efd As SyreRa.EDP.EddFormatDefinition
-    Private Location_v1 As EddTable
-    ''' <summary>
-    ''' The lookup on its file_type column is searched by extension in PopulatedFileFields.
-    ''' </summary>
-    Private Files_v1 As EddTable
-    Private Shared _Log As ILog
 
 #End Region
 
@@ -410,7 +399,6 @@ End Sub
 #End Region
 
 #Region "dt_drill_param"
-    Private isPopulatedDrillParamBool As Boolean
 
     ''' <summary>
     ''' Ignores eddRow and reports whether any conditional_dt_drill_parameter check has seen its
@@ -420,7 +408,6 @@ End Sub
         Return isPopulatedDrillParamBool
     End Function
 
-    Private map_param As String
 
     Function conditional_dt_drill_parameter_1(ByVal eddRow As DataRow) As Boolean
         ' Applies only when map_param is exactly "dt_drill_parameter", compared case-sensitively.
@@ -580,7 +567,6 @@ End Sub
 #End Region
 
 #Region "dt_downhole_point_data"
-    Private isPopulateddownholeBool As Boolean
 
     ''' <summary>
     ''' Ignores eddRow and returns the shared flag, which is only meaningful after the downhole
@@ -635,16 +621,8 @@ End Sub
 #End Region
 
 #Region "dt_sample_param"
-    Private isPopulatedSampleParamBool As Boolean
 
-    ''' <summary>
-    ''' Ignores eddRow and is True once any IsGeoSample check has found its column.
-    ''' </summary>
-    Function isPopulatedSampleParam(ByVal eddRow As DataRow) As Boolean
-        Return isPopulatedSampleParamBool
-    End Function
 
 #End Region
 
 End Class
-End Namespace

@@ -3,7 +3,6 @@ Imports Infragistics.Win.UltraWinGrid
 Imports EDGE_Probes
 Imports EDGE_Extra
 
-Namespace SyreRa.EDP.DRAREVAN
 Partial Public Class EDGE_Handler
 
     ''' <summary>
@@ -159,4 +158,3 @@ Partial Public Class EDGE_Handler
     End Sub
 
 End Class
-End Namespace

@@ -318,9 +318,9 @@ ReturnDBNull:
 
     Function GetTestID(eddRow As DataRow, targetRow As DataRow) As Integer
         Static m_TestID As Integer
-        Static m_TestAlternateKey As TestAlternateKey
+        Static m_TestAlternateKey As WqxTestAlternateKey
         Dim dv As DataView
-        Dim currentKey = New TestAlternateKey
+        Dim currentKey = New WqxTestAlternateKey
         currentKey.sample_id = MyBase.GetSampleId(eddRow, targetRow)
         If eddRow.Table.TableName = "FieldResults_v1" Then
             currentKey.analytic_method = GetAnalyticMethod(eddRow)

@@ -868,7 +868,7 @@ Partial Public Class EDGE_Handler
             ' CheckFilterIDs wins. The handler is attached only after the whole scan, so the order
             ' of the includes does not matter.
             If isSPMSouthCoast Then
-                AddHandler FieldSample_v1.ColumnChanged, AddressOf CheckSouthCoast
+                AddHandler FieldSample_v1.ColumnChanged, AddressOf CheckBelleVo
             End If
 
             ' Settings are read from the database only when there is a connection and the package

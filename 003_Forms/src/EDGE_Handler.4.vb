@@ -340,7 +340,7 @@ Partial Public Class EDGE_Handler
                         End If
                         Exit For
                     ElseIf lstParamCodes.Contains(row("Param_Code")) Then
-                        Elrezo_Calibration_Check(row)
+                        Smart_Calibration_Check(row)
                         Exit For
                     End If
                 Next

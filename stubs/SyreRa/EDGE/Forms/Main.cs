@@ -56,5 +56,41 @@ namespace SyreRa.EDGE.Forms
                 Tabs.TabPages.Add(page);
             }
         }
+    
+        // Members the format's handler calls.
+        private readonly EdpOptions _edpOptions = new EdpOptions();
+        private readonly LocationChooser _locationChooser = new LocationChooser();
+        private TaskChooser _taskChooser;
+        private IntelligentBar _intelligentBar;
+        private Format _format;
+
+        public bool EddModified { get; set; }
+        public EdpOptions GetEdpOptions() { return _edpOptions; }
+        public LocationChooser GetLocationChooser() { return _locationChooser; }
+        public TaskChooser GetTaskChooser() { return _taskChooser ?? (_taskChooser = new TaskChooser(this)); }
+        public Probes.ProbeManager GetProbeManager() { return new Probes.ProbeManager(); }
+
+        public Format GetFormat()
+        {
+            if (_format == null || _format.Edd != Edd) _format = new Format { Folder = FormatFolder, Edd = Edd };
+            return _format;
+        }
+
+        public IntelligentBar GetIntelligentBar()
+        {
+            if (_intelligentBar == null) { _intelligentBar = new IntelligentBar(); Controls.Add(_intelligentBar); }
+            return _intelligentBar;
+        }
+
+        /// <summary>The tab forms shown in the tab pages.</summary>
+        public System.Collections.Generic.List<ITabForm> GetTabs()
+        {
+            return Tabs.TabPages.Cast<TabPage>().SelectMany(p => p.Controls.OfType<ITabForm>()).ToList();
+        }
+
+        public ITabForm GetSelectedITabForm()
+        {
+            return Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Controls.OfType<ITabForm>().FirstOrDefault();
+        }
     }
 }

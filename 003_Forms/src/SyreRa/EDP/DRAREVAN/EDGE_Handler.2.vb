@@ -58,7 +58,7 @@ End Sub
     ''' not remain.
     ''' </summary>
     Public Sub PopulatedFileFields(ByVal fileRow As System.Data.DataRow, ByVal filename As String)
-        If IO.File.Exists(filename) Then
+        If System.IO.File.Exists(filename) Then
             Dim type As EddColumn = Files_v1.Columns("file_type")
             ' Without a lookup, the raw extension is stored with its leading dot, e.g. ".pdf".
             ' With a lookup, the first matching row's file_type is used, and the raw extension is
@@ -74,7 +74,7 @@ End Sub
                 End If
             End If
             ' Uses the creation time in local time, not the last-write time.
-            fileRow("file_date") = IO.File.GetCreationTime(filename)
+            fileRow("file_date") = System.IO.File.GetCreationTime(filename)
 
             SetRowID(fileRow)
             ' The stream is opened before the Try. If the file cannot be opened, the exception

@@ -1,0 +1,11 @@
+// Stand-in for the host's EDGE options (one instance per program).
+namespace SyreRa.EDGE
+{
+    public class OptionsEdge
+    {
+        private static readonly OptionsEdge _instance = new OptionsEdge();
+        public static OptionsEdge GetInstance() { return _instance; }
+
+        public bool Trigger_Task_Code_Generator { get; set; }
+    }
+}

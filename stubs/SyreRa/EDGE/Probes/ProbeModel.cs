@@ -1,0 +1,9 @@
+// Stand-in for the host's probe model.
+namespace SyreRa.EDGE.Probes
+{
+    public class ProbeModel
+    {
+        public string modelName;
+        public string modelPath;
+    }
+}

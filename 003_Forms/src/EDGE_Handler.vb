@@ -31,7 +31,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' curememt dbsamples
     ''' </summary>
-    Private _dbSamples As DataTable
+    Private _dbSamples As New DataTable
 
     ''' <summary>
     ''' Stores the locations that currently exist within the db, as a named Dictionary

@@ -9,7 +9,6 @@ namespace SyreRa.EDP
     {
         public class EddEnumeration
         {
-            public string Name { get; set; }
             public string Separator { get; set; }
         }
 

@@ -38,8 +38,6 @@ namespace SyreRa.EDP
             private readonly DataTableCollection _tables;
             public EddTableCollection(DataTableCollection tables) { _tables = tables; }
             public EddTable this[string name] { get { return _tables[name] as EddTable; } }
-            public EddTable this[int index] { get { return _tables[index] as EddTable; } }
-            public int Count { get { return _tables.Count; } }
             public bool Contains(string name) { return _tables.Contains(name); }
             public IEnumerator GetEnumerator() { return _tables.GetEnumerator(); }
         }

@@ -37,7 +37,5 @@ namespace SyreRa.EDP
         {
             OnColumnChanged(new DataColumnChangeEventArgs(row, column, row[column]));
         }
-
-        protected override DataTable CreateInstance() { return new EddTable(); }
     }
 }

@@ -4,6 +4,5 @@ namespace SyreRa.EDGE.Probes
     public class ProbeModel
     {
         public string modelName;
-        public string modelPath;
     }
 }

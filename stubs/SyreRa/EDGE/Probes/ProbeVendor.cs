@@ -13,7 +13,7 @@ namespace SyreRa.EDGE.Probes
         public IEnumerable<ProbeModel> GetModels(string path)
         {
             return Directory.GetFiles(path).OrderBy(f => f)
-                .Select(f => new ProbeModel { modelName = Path.GetFileNameWithoutExtension(f), modelPath = f }).ToList();
+                .Select(f => new ProbeModel { modelName = Path.GetFileNameWithoutExtension(f) }).ToList();
         }
     }
 }

@@ -1,5 +1,5 @@
 using EDGE.CustomForms.Utilities;
-using Syrera.EDGE;
+using SyreRa.EDGE;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -35,7 +35,7 @@ namespace EDGE.CustomForms.Controls
 
         #region Public Properties
 
-        public Syrera.EDGE.Format EdgeFormat { get; set; }
+        public SyreRa.EDGE.Format EdgeFormat { get; set; }
 
         public string Activity { get; set; }
 
@@ -242,7 +242,7 @@ namespace EDGE.CustomForms.Controls
             }
         }
 
-        private void SetupActivity(Syrera.EDGE.Format edgeFormat)
+        private void SetupActivity(SyreRa.EDGE.Format edgeFormat)
         {
             if (base.Panel != null)
             {
@@ -455,7 +455,7 @@ namespace EDGE.CustomForms.Controls
         /// regardless of case, and every matching restriction adds its trimmed enumeration values
         /// in schema order.
         /// </summary>
-        private List<string> GetEnumValueList(Syrera.EDGE.Format edgeFormat, string enumName)
+        private List<string> GetEnumValueList(SyreRa.EDGE.Format edgeFormat, string enumName)
         {
             var enumeratorsList = new List<string>();
             //Get Reference data value list for an enum

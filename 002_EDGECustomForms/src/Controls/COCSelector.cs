@@ -1,5 +1,5 @@
 using EDGE.CustomForms.Helpers;
-using Syrera.EDGE;
+using SyreRa.EDGE;
 using System;
 using System.Collections.Generic;
 using System.Data;

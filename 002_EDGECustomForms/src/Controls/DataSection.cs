@@ -1,8 +1,8 @@
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
-using Syrera.EDGE;
-using Syrera.EDGE.Forms;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Forms;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 
@@ -78,7 +78,7 @@ namespace EDGE.CustomForms.Controls
 
         public List<string> DisplayColumns { get; set; }
         public Format EdgeFormat { get; set; }
-        public Syrera.EDGE.IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowEventHandler { get; set; }
+        public SyreRa.EDGE.IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowEventHandler { get; set; }
 
         private List<ProxyControl> _originalControls = new List<ProxyControl>();
 
@@ -189,7 +189,7 @@ namespace EDGE.CustomForms.Controls
                                 var format = EdgeFormat;
 
                                 // A null result means no task was chosen, so no record is created.
-                                if (Syrera.EDGE.Helpers.TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true, ref tasks) == null)
+                                if (SyreRa.EDGE.Helpers.TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true, ref tasks) == null)
                                 {
                                     return null;
                                 }
@@ -397,7 +397,7 @@ namespace EDGE.CustomForms.Controls
             }
         }
 
-        private void SetupFormat(Format edgeFormat, Syrera.EDGE.IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowEventHandler)
+        private void SetupFormat(Format edgeFormat, SyreRa.EDGE.IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowEventHandler)
         {
             foreach (var c in ProxyControl.GetProxyControls(this))
             {

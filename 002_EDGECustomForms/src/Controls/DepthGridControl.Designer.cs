@@ -1,9 +1,9 @@
-using Syrera.EDGE;
-using Syrera.EDGE.Editors;
-using Syrera.EDGE.Helpers;
-using Syrera.EDGE.Extra.Properties;
-using Syrera.EDGE.Extra.Helpers;
-using Syrera.EDGE.Forms;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Editors;
+using SyreRa.EDGE.Helpers;
+using SyreRa.EDGE.Extra.Properties;
+using SyreRa.EDGE.Extra.Helpers;
+using SyreRa.EDGE.Forms;
 
 namespace EDGE.CustomForms.Controls
 {

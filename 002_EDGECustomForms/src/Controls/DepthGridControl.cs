@@ -1,14 +1,14 @@
 using System;
 using System.Windows.Forms;
 using EDGE.CustomForms.Forms;
-using Syrera.EDGE;
+using SyreRa.EDGE;
 using System.Data;
-using Syrera.EDGE.Extra.Cache;
+using SyreRa.EDGE.Extra.Cache;
 using System.Linq;
 using System.Text;
-using Syrera.EDGE.Helpers;
+using SyreRa.EDGE.Helpers;
 using System.Collections.Generic;
-using Syrera.EDGE.Forms;
+using SyreRa.EDGE.Forms;
 
 namespace EDGE.CustomForms.Controls
 {

@@ -4,7 +4,7 @@ namespace EDGE.CustomForms.Controls
     using System.Data;
     using System.Drawing;
     using System.Windows.Forms;
-    using Syrera.EDGE;
+    using SyreRa.EDGE;
 
     /// <summary>
     /// Panel of parameter entry controls bound to rows of a data section.

@@ -4,7 +4,7 @@ using System.Data;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using Syrera.EDGE;
+using SyreRa.EDGE;
 using SyreRa.EDP;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
@@ -52,13 +52,13 @@ namespace EDGE.CustomForms.Controls
         private ControlType _proxyControlType = ControlType.TextBoxDropDown;
         private Dictionary<string, ControlRowBinder> _extraControlRowBinders = new Dictionary<string, ControlRowBinder>();
         private ControlRowBinder _controlRowBinder;
-        private Syrera.EDGE.Format _edgeFormat;
+        private SyreRa.EDGE.Format _edgeFormat;
         private Layout _layout;
         private bool _radioCheckTextAbove = false;
         private bool _multiLineTextBox = false;
         private string _proxyLabelOverride;
         private bool _toggleButtonLeftToRightFlow = true;
-        private static Syrera.EDGE.Format DesignTimeFormat;
+        private static SyreRa.EDGE.Format DesignTimeFormat;
 
         /// <summary>
         /// The Size Method that will be used to Layout the Proxy Control
@@ -193,7 +193,7 @@ namespace EDGE.CustomForms.Controls
         /// <summary>
         /// The EDGE format to be used.
         /// </summary>
-        public Syrera.EDGE.Format EdgeFormat
+        public SyreRa.EDGE.Format EdgeFormat
         {
             get
             {
@@ -941,7 +941,7 @@ namespace EDGE.CustomForms.Controls
         /// At Design Time we cannot see the controls because we do not have a Edd to Bind Them too. This method generates a default
         /// EDGE Format that allows the controls to be seen during Design Time.
         /// </summary>
-        private Syrera.EDGE.Format GetDesignTimeFormat()
+        private SyreRa.EDGE.Format GetDesignTimeFormat()
         {
             // The format is cached in a static field shared by every instance. A failed load
             // leaves it null, so the next call tries again.
@@ -949,7 +949,7 @@ namespace EDGE.CustomForms.Controls
             {
                 try
                 {
-                    DesignTimeFormat = new Syrera.EDGE.Format(
+                    DesignTimeFormat = new SyreRa.EDGE.Format(
                         @"D:\Syrera\Hg\EDGE\EDGE\Formats\EDGE_SPM\EDGE.xsd",
                         "EDGE",
                         Parent,

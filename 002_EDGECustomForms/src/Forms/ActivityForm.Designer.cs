@@ -73,7 +73,7 @@ namespace EDGE.CustomForms.Forms
             this._messageRichTextBox = new System.Windows.Forms.RichTextBox();
             this.ultraExpandableGroupBox2 = new Infragistics.Win.Misc.UltraExpandableGroupBox();
             this.ultraExpandableGroupBoxPanel2 = new Infragistics.Win.Misc.UltraExpandableGroupBoxPanel();
-            this.ucSignature1 = new Syrera.EDGE.ucSignature();
+            this.ucSignature1 = new SyreRa.EDGE.ucSignature();
             this._SurfaceWaterMonitoring_Toolbars_Dock_Area_Top = new Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea();
             this.ultraToolbarsManager1 = new Infragistics.Win.UltraWinToolbars.UltraToolbarsManager(this.components);
             this._SurfaceWaterMonitoring_Toolbars_Dock_Area_Bottom = new Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea();
@@ -81,7 +81,7 @@ namespace EDGE.CustomForms.Forms
             this._SurfaceWaterMonitoring_Toolbars_Dock_Area_Right = new Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea();
             this.ActivityForm_Fill_Panel = new System.Windows.Forms.Panel();
             this._ultraPrintPreviewDialog = new Infragistics.Win.Printing.UltraPrintPreviewDialog(this.components);
-            this._edgePrintDocument = new Syrera.EDGE.Extra.Controls.EDGEPrintDocument();
+            this._edgePrintDocument = new SyreRa.EDGE.Extra.Controls.EDGEPrintDocument();
             this.flowLayoutPanel1.SuspendLayout();
             this.panel2.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.ultraExpandableGroupBox1)).BeginInit();
@@ -486,10 +486,10 @@ namespace EDGE.CustomForms.Forms
             // _edgePrintDocument
             // 
             this._edgePrintDocument.Control = this.flowLayoutPanel1;
-            this._edgePrintDocument.HorazontalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
+            this._edgePrintDocument.HorazontalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
             this._edgePrintDocument.IgnorePanels = false;
             this._edgePrintDocument.PageBreakOnControl = false;
-            this._edgePrintDocument.VerticalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
+            this._edgePrintDocument.VerticalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
             // 
             // ActivityForm
             // 
@@ -542,9 +542,9 @@ namespace EDGE.CustomForms.Forms
         internal System.Windows.Forms.Label _titleLabel;
         private Infragistics.Win.Misc.UltraExpandableGroupBox ultraExpandableGroupBox2;
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel2;
-        private Syrera.EDGE.ucSignature ucSignature1;
+        private SyreRa.EDGE.ucSignature ucSignature1;
         private Infragistics.Win.Printing.UltraPrintPreviewDialog _ultraPrintPreviewDialog;
-        private Syrera.EDGE.Extra.Controls.EDGEPrintDocument _edgePrintDocument;
+        private SyreRa.EDGE.Extra.Controls.EDGEPrintDocument _edgePrintDocument;
         private System.Windows.Forms.FlowLayoutPanel flowLayoutPanel2;
         private Infragistics.Win.Misc.UltraExpandableGroupBox _messageUltraExpandableGroupBox;
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel3;

@@ -1,5 +1,5 @@
-using Syrera.EDGE;
-using Syrera.EDGE.Forms;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Forms;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -15,7 +15,7 @@ using Infragistics.Win.Printing;
 
 namespace EDGE.CustomForms.Forms
 {
-    public partial class ActivityForm : Form, Syrera.EDGE.Forms.ITabForm, Syrera.EDGE.Forms.ITab, Syrera.EDGE.ISnapshot, Syrera.EDGE.Forms.ITabFormDataStatus
+    public partial class ActivityForm : Form, SyreRa.EDGE.Forms.ITabForm, SyreRa.EDGE.Forms.ITab, SyreRa.EDGE.ISnapshot, SyreRa.EDGE.Forms.ITabFormDataStatus
     {
         private bool _firstLoad = true;
         private bool _userHeaderPaging = true;
@@ -44,7 +44,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary >
         /// Event Handler for Framework after an EDD Close.
         /// </summary>
-        public void Handler_AfterEddClosed(object sender, Syrera.EDGE.EventArgsEdd e)
+        public void Handler_AfterEddClosed(object sender, SyreRa.EDGE.EventArgsEdd e)
         {
             //No Implementation necessary for this handler.  Framework will call this method after an EDD is closed.
         }
@@ -52,7 +52,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary>
         /// Event Handler for Framework after an EDD opens.
         /// </summary>
-        public void Handler_AfterEddOpen(object sender, Syrera.EDGE.EventArgsEdd e)
+        public void Handler_AfterEddOpen(object sender, SyreRa.EDGE.EventArgsEdd e)
         {
             // The form is re-enabled once an EDD is open, which lets location and tab events
             // reload it.
@@ -62,7 +62,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary>
         /// Event Handler for Framework after an Edge Format opens.
         /// </summary>
-        public void Handler_AfterFormatOpened(object sender,  Syrera.EDGE.EventArgsFormat e)
+        public void Handler_AfterFormatOpened(object sender,  SyreRa.EDGE.EventArgsFormat e)
         {
             _edgeFormat = e.Format;
 
@@ -78,7 +78,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary>
         /// Event Handler for Framework after a location filter is changed.
         /// </summary>
-        public void Handler_AfterLocationFilterChanged(object sender, Syrera.EDGE.EventArgsLocationFilter e)
+        public void Handler_AfterLocationFilterChanged(object sender, SyreRa.EDGE.EventArgsLocationFilter e)
         {
             //No Implementation necessary for this handler.  Framework will call this method after a location filter is changed.
         }
@@ -86,7 +86,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary>
         /// Event Handler for Framework after a location is selected.
         /// </summary>
-        public void Handler_AfterLocationSelected(object sender, Syrera.EDGE.IApplicationComponentLocationChooser locationChooser)
+        public void Handler_AfterLocationSelected(object sender, SyreRa.EDGE.IApplicationComponentLocationChooser locationChooser)
         {
             // A location change is applied only while this tab is active and enabled. Otherwise
             // AfterTabSelected loads the current selection when the tab is next shown.
@@ -99,7 +99,7 @@ namespace EDGE.CustomForms.Forms
         /// <summary>
         /// Event Handler for Framework after a tab is selected.
         /// </summary>
-        public void Handler_AfterTabSelected(object sender, Syrera.EDGE.Forms.ITabForm selectedTab)
+        public void Handler_AfterTabSelected(object sender, SyreRa.EDGE.Forms.ITabForm selectedTab)
         {
             if (_firstLoad && this.Visible)
             {
@@ -343,7 +343,7 @@ namespace EDGE.CustomForms.Forms
 
         #region Tab Data Rows
 
-        public List<DataRow> GetTabDataRows(List<Syrera.EDGE.Task> tasks, DataRow locationRow)
+        public List<DataRow> GetTabDataRows(List<SyreRa.EDGE.Task> tasks, DataRow locationRow)
         {
             return new List<DataRow>();
         }
@@ -762,13 +762,13 @@ namespace EDGE.CustomForms.Forms
 
             // If tasks are required by the developer, then we need a task row selected from the bottom task bar to enter data.
             string targetTask = null;
-            bool requiresTask = Syrera.EDGE.OptionsEdge.GetInstance().EddTaskCodeRequired;
+            bool requiresTask = SyreRa.EDGE.OptionsEdge.GetInstance().EddTaskCodeRequired;
             if (requiresTask)
             {
                 if (Main.GetInstance().GetTaskChooser().GetTask() == null)
                 {
                     List<Task> tasks = Main.GetInstance().GetTaskChooser().GetTasks();
-                    if (Syrera.EDGE.Helpers.TaskHelper.SelectOrCreate(ref _edgeFormat, true, "Please select or create a task first.", true, ref tasks) == null)
+                    if (SyreRa.EDGE.Helpers.TaskHelper.SelectOrCreate(ref _edgeFormat, true, "Please select or create a task first.", true, ref tasks) == null)
                     {
                         return;
                     }

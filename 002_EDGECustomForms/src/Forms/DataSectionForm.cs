@@ -4,7 +4,7 @@ namespace EDGE.CustomForms.Forms
     using System.Collections.Generic;
     using System.Linq;
     using System.Windows.Forms;
-    using Syrera.EDGE;
+    using SyreRa.EDGE;
 
     /// <summary>
     /// Dialog for choosing a data section, its display name and its columns.

@@ -74,8 +74,8 @@ namespace EDGE.CustomForms.Forms
             this._depthGridControl = new EDGE.CustomForms.Controls.DepthGridControl();
             this.ultraExpandableGroupBox1 = new Infragistics.Win.Misc.UltraExpandableGroupBox();
             this.ultraExpandableGroupBoxPanel2 = new Infragistics.Win.Misc.UltraExpandableGroupBoxPanel();
-            this.ucSignature1 = new Syrera.EDGE.ucSignature();
-            this._edgePrintDocument = new Syrera.EDGE.Extra.Controls.EDGEPrintDocument();
+            this.ucSignature1 = new SyreRa.EDGE.ucSignature();
+            this._edgePrintDocument = new SyreRa.EDGE.Extra.Controls.EDGEPrintDocument();
             this._ultraPrintPreviewDialog = new Infragistics.Win.Printing.UltraPrintPreviewDialog(this.components);
             ((System.ComponentModel.ISupportInitialize)(this.ultraToolbarsManager1)).BeginInit();
             this.GeoForm_Fill_Panel.SuspendLayout();
@@ -363,10 +363,10 @@ namespace EDGE.CustomForms.Forms
             // _edgePrintDocument
             // 
             this._edgePrintDocument.Control = this.flowLayoutPanel1;
-            this._edgePrintDocument.HorazontalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
+            this._edgePrintDocument.HorazontalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
             this._edgePrintDocument.IgnorePanels = false;
             this._edgePrintDocument.PageBreakOnControl = false;
-            this._edgePrintDocument.VerticalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
+            this._edgePrintDocument.VerticalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
             // 
             // _ultraPrintPreviewDialog
             // 
@@ -415,10 +415,10 @@ namespace EDGE.CustomForms.Forms
         private EDGE.CustomForms.Controls.DepthGridControl _depthGridControl;
         private Infragistics.Win.Misc.UltraExpandableGroupBox _depthUltraExpandableGroupBox;
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel1;
-        private Syrera.EDGE.Extra.Controls.EDGEPrintDocument _edgePrintDocument;
+        private SyreRa.EDGE.Extra.Controls.EDGEPrintDocument _edgePrintDocument;
         private Infragistics.Win.Printing.UltraPrintPreviewDialog _ultraPrintPreviewDialog;
         private System.Windows.Forms.FlowLayoutPanel flowLayoutPanel2;
-        private Syrera.EDGE.ucSignature ucSignature1;
+        private SyreRa.EDGE.ucSignature ucSignature1;
         private Infragistics.Win.Misc.UltraExpandableGroupBox ultraExpandableGroupBox1;
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel2;
     }

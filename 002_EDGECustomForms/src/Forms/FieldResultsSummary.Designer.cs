@@ -26,7 +26,7 @@ namespace EDGE.CustomForms.Forms
             Infragistics.Win.UltraWinToolbars.UltraToolbar ultraToolbar1 = new Infragistics.Win.UltraWinToolbars.UltraToolbar("UltraToolbar1");
             Infragistics.Win.UltraWinToolbars.ButtonTool buttonTool1 = new Infragistics.Win.UltraWinToolbars.ButtonTool("print");
             Infragistics.Win.UltraWinToolbars.ButtonTool buttonTool2 = new Infragistics.Win.UltraWinToolbars.ButtonTool("print");
-            this.ucFieldChemistry1 = new Syrera.EDGE.ucFieldChemistry();
+            this.ucFieldChemistry1 = new SyreRa.EDGE.ucFieldChemistry();
             this.tableLayoutPanel1 = new System.Windows.Forms.TableLayoutPanel();
             this.ultraToolbarsManager1 = new Infragistics.Win.UltraWinToolbars.UltraToolbarsManager(this.components);
             this.FieldDataSummary_Fill_Panel = new System.Windows.Forms.Panel();
@@ -35,7 +35,7 @@ namespace EDGE.CustomForms.Forms
             this._FieldDataSummary_Toolbars_Dock_Area_Top = new Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea();
             this._FieldDataSummary_Toolbars_Dock_Area_Bottom = new Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea();
             this.ultraPrintPreviewDialog1 = new Infragistics.Win.Printing.UltraPrintPreviewDialog(this.components);
-            this.edgePrintDocument1 = new Syrera.EDGE.Extra.Controls.EDGEPrintDocument();
+            this.edgePrintDocument1 = new SyreRa.EDGE.Extra.Controls.EDGEPrintDocument();
             this.tableLayoutPanel1.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.ultraToolbarsManager1)).BeginInit();
             this.FieldDataSummary_Fill_Panel.SuspendLayout();
@@ -150,9 +150,9 @@ namespace EDGE.CustomForms.Forms
             // edgePrintDocument1
             // 
             this.edgePrintDocument1.Control = this.tableLayoutPanel1;
-            this.edgePrintDocument1.HorazontalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
+            this.edgePrintDocument1.HorazontalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.Center;
             this.edgePrintDocument1.IgnorePanels = false;
-            this.edgePrintDocument1.VerticalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
+            this.edgePrintDocument1.VerticalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.Top;
             // 
             // FieldResultsSummary
             // 
@@ -172,7 +172,7 @@ namespace EDGE.CustomForms.Forms
             this.ResumeLayout(false);
         }
 
-        private Syrera.EDGE.ucFieldChemistry ucFieldChemistry1;
+        private SyreRa.EDGE.ucFieldChemistry ucFieldChemistry1;
         private System.Windows.Forms.TableLayoutPanel tableLayoutPanel1;
         private Infragistics.Win.UltraWinToolbars.UltraToolbarsManager ultraToolbarsManager1;
         private System.Windows.Forms.Panel FieldDataSummary_Fill_Panel;
@@ -181,6 +181,6 @@ namespace EDGE.CustomForms.Forms
         private Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea _FieldDataSummary_Toolbars_Dock_Area_Bottom;
         private Infragistics.Win.UltraWinToolbars.UltraToolbarsDockArea _FieldDataSummary_Toolbars_Dock_Area_Top;
         private Infragistics.Win.Printing.UltraPrintPreviewDialog ultraPrintPreviewDialog1;
-        private Syrera.EDGE.Extra.Controls.EDGEPrintDocument edgePrintDocument1;
+        private SyreRa.EDGE.Extra.Controls.EDGEPrintDocument edgePrintDocument1;
     }
 }

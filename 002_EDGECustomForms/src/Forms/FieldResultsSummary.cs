@@ -1,11 +1,11 @@
-using Syrera.EDGE.Data;
-using Syrera.EDGE.Forms;
-using Syrera.EDGE.Helpers;
+using SyreRa.EDGE.Data;
+using SyreRa.EDGE.Forms;
+using SyreRa.EDGE.Helpers;
 using Infragistics.Win.UltraWinGrid;
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using Syrera.EDGE;
+using SyreRa.EDGE;
 
 namespace EDGE.CustomForms.Forms
 {
@@ -172,12 +172,12 @@ namespace EDGE.CustomForms.Forms
             if (_headerControl != null)
             {
                 System.Data.DataRow eddRow = null;
-                Syrera.EDGE.Data.DataTableProxyMulti proxy = this.ucFieldChemistry1.GetProxy();
-                Syrera.EDGE.Format format = proxy.GetFormat();
+                SyreRa.EDGE.Data.DataTableProxyMulti proxy = this.ucFieldChemistry1.GetProxy();
+                SyreRa.EDGE.Format format = proxy.GetFormat();
                 if (proxy != null)
                 {
                     UltraGrid cg = this.ucFieldChemistry1.GetChemistryGrid();
-                    List<System.Data.DataRow> rows = Syrera.EDGE.Helpers.UltraGridHelper.GetSelectedRowsData(ref cg);
+                    List<System.Data.DataRow> rows = SyreRa.EDGE.Helpers.UltraGridHelper.GetSelectedRowsData(ref cg);
                     if ((rows != null) && (rows.Count > 0))
                     {
                         System.Data.DataRow row = rows[0];
@@ -203,9 +203,9 @@ namespace EDGE.CustomForms.Forms
                 //get first selected row in grid or last row of the data
                 System.Data.DataRow eddRow = null;
                 UltraGrid cg = this.ucFieldChemistry1.GetChemistryGrid();
-                Syrera.EDGE.Data.DataTableProxyMulti proxy = this.ucFieldChemistry1.GetProxy();
-                List<System.Data.DataRow> rows = Syrera.EDGE.Helpers.UltraGridHelper.GetSelectedRowsData(ref cg);
-                Syrera.EDGE.Format format = proxy.GetFormat();
+                SyreRa.EDGE.Data.DataTableProxyMulti proxy = this.ucFieldChemistry1.GetProxy();
+                List<System.Data.DataRow> rows = SyreRa.EDGE.Helpers.UltraGridHelper.GetSelectedRowsData(ref cg);
+                SyreRa.EDGE.Format format = proxy.GetFormat();
                 // The header shows the master row of the first selected grid row, otherwise that
                 // of the last proxy row, or null when the proxy has no rows.
                 if ((rows != null) && (rows.Count > 0))

@@ -140,15 +140,15 @@ namespace EDGE.CustomForms.Forms
             this.ultraExpandableGroupBoxPanel2 = new Infragistics.Win.Misc.UltraExpandableGroupBoxPanel();
             this.flowLayoutPanel2 = new System.Windows.Forms.FlowLayoutPanel();
             this.cocSelector1 = new EDGE.CustomForms.Controls.COCSelector();
-            this.cocContainerControl1 = new Syrera.EDGE.Extra.COC.COCContainerControl();
+            this.cocContainerControl1 = new SyreRa.EDGE.Extra.COC.COCContainerControl();
             this._labUltraTextEditor = new Infragistics.Win.UltraWinEditors.UltraTextEditor();
             this.label1 = new System.Windows.Forms.Label();
             this.ultraGrid1 = new Infragistics.Win.UltraWinGrid.UltraGrid();
-            this.edgePrintDocument1 = new Syrera.EDGE.Extra.Controls.EDGEPrintDocument();
+            this.edgePrintDocument1 = new SyreRa.EDGE.Extra.Controls.EDGEPrintDocument();
             this.ultraPrintPreviewDialog1 = new Infragistics.Win.Printing.UltraPrintPreviewDialog(this.components);
             this.ultraExpandableGroupBox1 = new Infragistics.Win.Misc.UltraExpandableGroupBox();
             this.ultraExpandableGroupBoxPanel1 = new Infragistics.Win.Misc.UltraExpandableGroupBoxPanel();
-            this.ucSignature1 = new Syrera.EDGE.ucSignature();
+            this.ucSignature1 = new SyreRa.EDGE.ucSignature();
             ((System.ComponentModel.ISupportInitialize)(this.ultraToolbarsManager1)).BeginInit();
             this.GroundwaterForm_Fill_Panel.SuspendLayout();
             this.flowLayoutPanel1.SuspendLayout();
@@ -820,10 +820,10 @@ namespace EDGE.CustomForms.Forms
             // edgePrintDocument1
             // 
             this.edgePrintDocument1.Control = this.flowLayoutPanel1;
-            this.edgePrintDocument1.HorazontalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.FitToPage;
+            this.edgePrintDocument1.HorazontalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.HorazontalPresentation.FitToPage;
             this.edgePrintDocument1.IgnorePanels = false;
             this.edgePrintDocument1.PageBreakOnControl = false;
-            this.edgePrintDocument1.VerticalPresentationValue = Syrera.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.MultiplePages;
+            this.edgePrintDocument1.VerticalPresentationValue = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.VerticalPresentation.MultiplePages;
             // 
             // ultraPrintPreviewDialog1
             // 
@@ -927,7 +927,7 @@ namespace EDGE.CustomForms.Forms
         private EDGE.CustomForms.Controls.COCSelector cocSelector1;
         private System.Windows.Forms.Panel panel1;
         internal System.Windows.Forms.Label _titleLabel;
-        private Syrera.EDGE.Extra.Controls.EDGEPrintDocument edgePrintDocument1;
+        private SyreRa.EDGE.Extra.Controls.EDGEPrintDocument edgePrintDocument1;
         private Infragistics.Win.Printing.UltraPrintPreviewDialog ultraPrintPreviewDialog1;
         private Infragistics.Win.UltraWinGrid.UltraGrid ultraGrid1;
         private Infragistics.Win.Misc.UltraExpandableGroupBox ultraExpandableGroupBox2;
@@ -944,7 +944,7 @@ namespace EDGE.CustomForms.Forms
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel4;
         private Infragistics.Win.UltraWinEditors.UltraTextEditor _labUltraTextEditor;
         private System.Windows.Forms.Label label1;
-        private Syrera.EDGE.Extra.COC.COCContainerControl cocContainerControl1;
+        private SyreRa.EDGE.Extra.COC.COCContainerControl cocContainerControl1;
         private System.Windows.Forms.FlowLayoutPanel flowLayoutPanel2;
         private System.Windows.Forms.FlowLayoutPanel flowLayoutPanel3;
         private Infragistics.Win.Misc.UltraExpandableGroupBox sampleUltraExpandableGroupBox;
@@ -955,6 +955,6 @@ namespace EDGE.CustomForms.Forms
         private Infragistics.Win.Misc.UltraButton ultraButton1;
         private Infragistics.Win.Misc.UltraExpandableGroupBox ultraExpandableGroupBox1;
         private Infragistics.Win.Misc.UltraExpandableGroupBoxPanel ultraExpandableGroupBoxPanel1;
-        private Syrera.EDGE.ucSignature ucSignature1;
+        private SyreRa.EDGE.ucSignature ucSignature1;
     }
 }

@@ -14,16 +14,16 @@ using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinToolbars;
 using EDGE.CustomForms.Properties;
-using Syrera.EDGE;
-using Syrera.EDGE.Data;
-using Syrera.EDGE.Extra.COC;
-using Syrera.EDGE.Extra.Constants;
-using Syrera.EDGE.Extra.Controls;
-using Syrera.EDGE.Extra.Helpers;
-using Syrera.EDGE.Forms;
-using Syrera.EDGE.Helpers;
-using Syrera.EDGE.Objects;
-using ExtensionMethods = Syrera.EDGE.Extra.Helpers.ExtensionMethods;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Data;
+using SyreRa.EDGE.Extra.COC;
+using SyreRa.EDGE.Extra.Constants;
+using SyreRa.EDGE.Extra.Controls;
+using SyreRa.EDGE.Extra.Helpers;
+using SyreRa.EDGE.Forms;
+using SyreRa.EDGE.Helpers;
+using SyreRa.EDGE.Objects;
+using ExtensionMethods = SyreRa.EDGE.Extra.Helpers.ExtensionMethods;
 
 namespace EDGE.CustomForms.Forms
 {

@@ -26,8 +26,52 @@ namespace SyreRa.EDP
             var set = new XmlSchemaSet { XmlResolver = new XmlUrlResolver() };
             set.Add(Schema);
             set.Compile();
-            ReadXmlSchema(FileName);
+            ReadEddTables();
             DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(FileName);
+        }
+    
+        /// <summary>Tables and columns of the schema as EddTables of EddColumns; a column typed by
+        /// a simple type with enumeration facets (e.g. from the -enum include) lists them.</summary>
+        private void ReadEddTables()
+        {
+            var plain = new DataSet();
+            plain.ReadXmlSchema(FileName);
+            var types = new System.Collections.Generic.Dictionary<string, XmlSchemaSimpleType>();
+            foreach (XmlSchemaElement root in Schema.Elements.Values)
+                foreach (XmlSchemaElement table in Children(root))
+                    foreach (XmlSchemaElement column in Children(table))
+                        if (column.ElementSchemaType is XmlSchemaSimpleType)
+                            types[table.Name + "." + column.Name] = (XmlSchemaSimpleType)column.ElementSchemaType;
+            foreach (DataTable source in plain.Tables)
+            {
+                var table = new EddTable(source.TableName);
+                foreach (DataColumn c in source.Columns)
+                {
+                    var column = new EddColumn(c.ColumnName, c.DataType) { Caption = c.Caption, DefaultValue = c.DefaultValue, AllowDBNull = c.AllowDBNull, DefinedLength = c.MaxLength };
+                    if (c.DataType == typeof(System.DateTime)) column.DateTimeType = EddColumn.DateTimeTypes.datetime;
+                    XmlSchemaSimpleType type;
+                    if (types.TryGetValue(source.TableName + "." + c.ColumnName, out type))
+                    {
+                        var restriction = type.Content as XmlSchemaSimpleTypeRestriction;
+                        var values = new System.Collections.Generic.List<string>();
+                        if (restriction != null)
+                            foreach (var facet in restriction.Facets)
+                                if (facet is XmlSchemaEnumerationFacet) values.Add(((XmlSchemaEnumerationFacet)facet).Value);
+                        if (values.Count > 0) column.Enumeration = values;
+                    }
+                    table.Columns.Add(column);
+                }
+                Tables.Add(table);
+            }
+        }
+
+        private static System.Collections.Generic.IEnumerable<XmlSchemaElement> Children(XmlSchemaElement element)
+        {
+            var complex = element.ElementSchemaType as XmlSchemaComplexType;
+            var group = complex == null ? null : complex.ContentTypeParticle as XmlSchemaGroupBase;
+            if (group != null)
+                foreach (var item in group.Items)
+                    if (item is XmlSchemaElement) yield return (XmlSchemaElement)item;
         }
     }
 }

@@ -56,5 +56,36 @@ namespace SyreRa.EDGE.Forms
                 Tabs.TabPages.Add(page);
             }
         }
+
+        // Host services the tab forms call.
+        public readonly ucLocationChooser LocationChooser = new ucLocationChooser { Dock = DockStyle.Left, Width = 160 };
+        public readonly ucTaskChooserMini TaskChooser = new ucTaskChooserMini();
+        public string EddFile { get; set; }
+
+        public IApplicationComponentLocationChooser GetLocationChooser() { return LocationChooser; }
+        public IApplicationComponentTaskChooser GetTaskChooser() { return TaskChooser; }
+
+        public void MaximizeRestore() { WindowState = WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized; }
+
+        /// <summary>Writes the EDD (the format's data set) to its file, asking for one the first time.</summary>
+        public void SaveExistingEdd()
+        {
+            if (EddFile == null)
+                using (var dialog = new SaveFileDialog { Filter = "EDD (*.xml)|*.xml" })
+                    if (dialog.ShowDialog(this) == DialogResult.OK) EddFile = dialog.FileName; else return;
+            Edd.WriteXml(EddFile, XmlWriteMode.IgnoreSchema);
+        }
+
+        /// <summary>A value of one tab for the open format, kept in the user options.</summary>
+        public void SetValueForFormatTab(ref ITabForm form, string name, string value)
+        {
+            new UserOptions(form.Name, SyreRa.Common.CurrentUser.GetCurrentUser()).SetValue(Edd.Name + "|" + name, value);
+        }
+
+        public string GetValueForFormatTab(ref ITabForm form, string name, string defaultValue)
+        {
+            string value = new UserOptions(form.Name, SyreRa.Common.CurrentUser.GetCurrentUser()).GetValue(Edd.Name + "|" + name);
+            return value.Length > 0 ? value : defaultValue;
+        }
     }
 }

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enum Alpha.
+namespace Infragistics.Win
+{
+    public enum Alpha { Default, Opaque, Transparent }
+}

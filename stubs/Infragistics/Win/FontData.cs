@@ -1,0 +1,9 @@
+// Stand-in for the Infragistics font settings of an appearance.
+namespace Infragistics.Win
+{
+    public class FontData
+    {
+        public DefaultableBoolean Bold { get; set; }
+        public string BoldAsString { get { return Bold.ToString(); } set { Bold = (DefaultableBoolean)System.Enum.Parse(typeof(DefaultableBoolean), value); } }
+    }
+}

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enum HeaderStyle.
+namespace Infragistics.Win
+{
+    public enum HeaderStyle { Default, WindowsXPCommand }
+}

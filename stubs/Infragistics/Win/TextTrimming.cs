@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enum TextTrimming.
+namespace Infragistics.Win
+{
+    public enum TextTrimming { Default, None, EllipsisCharacter }
+}

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enum UIElementBorderStyle.
+namespace Infragistics.Win
+{
+    public enum UIElementBorderStyle { Default, None, Solid, Dotted }
+}

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enum UIElementButtonStyle.
+namespace Infragistics.Win
+{
+    public enum UIElementButtonStyle { Default, Flat }
+}

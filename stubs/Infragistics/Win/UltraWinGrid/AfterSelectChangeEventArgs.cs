@@ -1,0 +1,8 @@
+// Stand-in for the Infragistics grid's after-select-change event arguments.
+using System;
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class AfterSelectChangeEventArgs : EventArgs
+    {
+    }
+}

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics grid enum CellClickAction.
+namespace Infragistics.Win.UltraWinGrid
+{
+    public enum CellClickAction { Default, EditAndSelectText }
+}

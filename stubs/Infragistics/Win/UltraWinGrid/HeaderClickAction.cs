@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics grid enum HeaderClickAction.
+namespace Infragistics.Win.UltraWinGrid
+{
+    public enum HeaderClickAction { Default, SortMulti }
+}

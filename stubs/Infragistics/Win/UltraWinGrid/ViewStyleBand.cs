@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics grid enum ViewStyleBand.
+namespace Infragistics.Win.UltraWinGrid
+{
+    public enum ViewStyleBand { Default, OutlookGroupBy }
+}

@@ -1,0 +1,14 @@
+// Stand-in for the Infragistics items of a value list.
+using System.Collections.Generic;
+namespace Infragistics.Win
+{
+    public class ValueListItemsCollection : List<ValueListItem>
+    {
+        public ValueListItem Add(object dataValue)
+        {
+            var item = new ValueListItem(dataValue, dataValue == null ? "" : dataValue.ToString());
+            Add(item);
+            return item;
+        }
+    }
+}

@@ -1,0 +1,97 @@
+// Stand-in for the host's control-row binder: shows a column of the bound rows in a control and writes edits back; typing with no row bound raises NoRowPresentForDataEntry.
+using System;
+using System.Data;
+using System.Windows.Forms;
+using SyreRa.EDP;
+using SyreRa.EDGE.Objects;
+namespace SyreRa.EDGE
+{
+    public class ControlRowBinder : IControlRowBinder, IUserInputField
+    {
+        private readonly string _table, _column;
+        private DataRow[] _rows = new DataRow[0];
+        private bool _showing;
+
+        public ControlRowBinder(ref Control control, ref EddFormatDefinition edd, string table, string column)
+            : this(control, table, column) { }
+
+        protected ControlRowBinder(Control control, string table, string column)
+        {
+            Control = control;
+            _table = table;
+            _column = column;
+            Hook(control);
+        }
+
+        public event IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowPresentForDataEntry;
+        public Control Control { get; private set; }
+        public bool AllowNoRowDataEntry { get; set; }
+        public bool Enabled { get { return Control.Enabled; } set { Control.Enabled = value; } }
+
+        public DataRow GetRow() { return _rows.Length > 0 ? _rows[0] : null; }
+        public void ClearRow() { _rows = new DataRow[0]; Show(null); }
+        public void Reset() { ClearRow(); }
+
+        public void DisplayRows(ref DataRow[] rows)
+        {
+            _rows = rows ?? new DataRow[0];
+            var row = GetRow();
+            Show(row == null || !row.Table.Columns.Contains(_column) || row.IsNull(_column) ? null : row[_column]);
+        }
+
+        /// <summary>Writes the control's value into the row and binds the control to it.</summary>
+        public void PopulateRow(ref DataRow row)
+        {
+            _rows = new[] { row };
+            Write(ReadValue());
+        }
+
+        protected virtual void Hook(Control control)
+        {
+            var date = control as DateTimePicker;
+            if (date != null) date.ValueChanged += Edited; else control.TextChanged += Edited;
+        }
+
+        protected virtual void ShowValue(object value)
+        {
+            var date = Control as DateTimePicker;
+            if (date != null) { if (value is DateTime) date.Value = (DateTime)value; else { DateTime d; if (value != null && DateTime.TryParse(value.ToString(), out d)) date.Value = d; } }
+            else Control.Text = value == null ? "" : value.ToString();
+        }
+
+        protected virtual string ReadValue()
+        {
+            var date = Control as DateTimePicker;
+            return date != null ? date.Value.ToString() : Control.Text;
+        }
+
+        private void Show(object value)
+        {
+            _showing = true;
+            try { ShowValue(value); } finally { _showing = false; }
+        }
+
+        protected void Edited(object sender, EventArgs e)
+        {
+            if (_showing) return;
+            string value = ReadValue();
+            if (_rows.Length == 0)
+            {
+                IControlRowBinder self = this;
+                if (NoRowPresentForDataEntry != null) NoRowPresentForDataEntry(ref self, value);
+                return;
+            }
+            Write(value);
+        }
+
+        private void Write(string value)
+        {
+            foreach (var row in _rows)
+            {
+                if (row.RowState == DataRowState.Deleted || !row.Table.Columns.Contains(_column)) continue;
+                try { row[_column] = string.IsNullOrEmpty(value) ? (object)DBNull.Value : value; }
+                catch (ArgumentException) { } catch (FormatException) { } catch (InvalidCastException) { }
+            }
+        }
+    }
+}

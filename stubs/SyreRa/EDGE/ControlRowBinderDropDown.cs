@@ -1,0 +1,17 @@
+// Stand-in for the host's drop-down binder: the column's enumeration or lookup values as the combo's list.
+using Infragistics.Win.UltraWinEditors;
+using SyreRa.EDP;
+namespace SyreRa.EDGE
+{
+    public class ControlRowBinderDropDown : ControlRowBinder
+    {
+        public ControlRowBinderDropDown(ref UltraComboEditor combo, ref EddFormatDefinition edd, string table, string column)
+            : base(combo, table, column)
+        {
+            var col = edd.Tables.Contains(table) ? edd.Tables[table].Columns[column] as EddColumn : null;
+            var values = col == null ? null : col.Lookup ?? col.Enumeration;
+            if (combo.Items.Count == 0 && values != null)
+                foreach (var value in values) combo.Items.Add(value);
+        }
+    }
+}

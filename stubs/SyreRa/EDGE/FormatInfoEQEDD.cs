@@ -1,0 +1,8 @@
+// Stand-in for the host's format info of EQuIS-EDD formats (the base of a format's FormatInfo).
+namespace SyreRa.EDGE
+{
+    public class FormatInfoEQEDD
+    {
+        public virtual string GetLocationColKey() { return "sys_loc_code"; }
+    }
+}

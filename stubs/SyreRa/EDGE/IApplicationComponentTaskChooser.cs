@@ -1,0 +1,10 @@
+// Stand-in for the host's task chooser of the main window.
+using System.Collections.Generic;
+namespace SyreRa.EDGE
+{
+    public interface IApplicationComponentTaskChooser
+    {
+        Task GetTask();
+        List<Task> GetTasks();
+    }
+}

@@ -1,0 +1,44 @@
+// Stand-in for the host's field chemistry control: a grid of the field results of the chosen samples, over a master/detail proxy.
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinGrid;
+using SyreRa.EDGE.Data;
+namespace SyreRa.EDGE
+{
+    public class ucFieldChemistry : UserControl
+    {
+        private UltraGrid _grid = new UltraGrid { Dock = DockStyle.Fill, AllowUserToAddRows = false };
+        private readonly DataTableProxyMulti _proxy = new DataTableProxyMulti();
+
+        public ucFieldChemistry()
+        {
+            Controls.Add(_grid);
+            _proxy.AddMappingMaster("sys_sample_code", "sys_sample_code");
+            Form form = null;
+            _proxy.AssignUltraGrid(ref _grid, ref form);
+        }
+
+        public string TableNameSample { get { return _proxy.TableNameMaster; } set { _proxy.TableNameMaster = value; } }
+        public string TableNameResult { get { return _proxy.TableNameDetail; } set { _proxy.TableNameDetail = value; } }
+        public string TableNameCalibration { get { return _proxy.TableNameCalibration; } set { _proxy.TableNameCalibration = value; } }
+        public string TableNameEquipment { get { return _proxy.TableNameEquipment; } set { _proxy.TableNameEquipment = value; } }
+        public string FieldName_FieldParameter { get { return _proxy.EddField_FieldParameter; } set { _proxy.EddField_FieldParameter = value; } }
+        public bool UnitLock { get { return _proxy.UnitLock; } set { _proxy.UnitLock = value; } }
+        public bool DefaultDeleteAnswerIsYes { get { return _proxy.DefaultDeleteAnswerIsYes; } set { _proxy.DefaultDeleteAnswerIsYes = value; } }
+
+        public DataTableProxyMulti GetProxy() { return _proxy; }
+        public UltraGrid GetChemistryGrid() { return _grid; }
+        public void FormReadOnly(bool readOnly) { _grid.ReadOnly = readOnly; }
+
+        public void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { _proxy.Handler_AfterFormatOpened(sender, e); }
+        public void Handler_BeforeEddOpened(object sender, EventArgsEdd e) { _proxy.Handler_BeforeEddOpened(sender, e); }
+        public void Handler_AfterEddOpened(object sender, EventArgsEdd e) { _proxy.Handler_AfterEddOpened(sender, e); }
+
+        public void FilterSamples(ref List<string> samples)
+        {
+            var ids = samples.Cast<object>().ToList();
+            _proxy.FilterMasterTable_Master("sys_sample_code", ref ids, true);
+        }
+    }
+}

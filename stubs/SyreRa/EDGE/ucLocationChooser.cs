@@ -1,0 +1,39 @@
+// Stand-in for the host's location chooser: a list of the EDD's location rows.
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+namespace SyreRa.EDGE
+{
+    public class ucLocationChooser : ListBox, IApplicationComponentLocationChooser
+    {
+        private string _column;
+
+        public ucLocationChooser() { SelectionMode = SelectionMode.MultiExtended; }
+
+        public void Fill(DataTable locations, string keyColumn)
+        {
+            _column = keyColumn;
+            Items.Clear();
+            if (locations != null)
+                foreach (DataRow row in locations.Rows) if (row.RowState != DataRowState.Deleted) Items.Add(new Item(row, keyColumn));
+        }
+
+        public List<DataRow> GetSelectedLocations() { return SelectedItems.Cast<Item>().Select(i => i.Row).ToList(); }
+
+        /// <summary>Redraws the location's entry (its key may have changed).</summary>
+        public void UpdateDataStatus(DataRow locationRow)
+        {
+            for (int i = 0; i < Items.Count; i++)
+                if (((Item)Items[i]).Row == locationRow) Items[i] = new Item(locationRow, _column);
+        }
+
+        private class Item
+        {
+            public Item(DataRow row, string column) { Row = row; Text = row[column].ToString(); }
+            public readonly DataRow Row;
+            private readonly string Text;
+            public override string ToString() { return Text; }
+        }
+    }
+}

@@ -1,4 +1,3 @@
-using EDGE.CustomForms.Utilities;
 using SyreRa.EDGE;
 using System;
 using System.Collections.Generic;

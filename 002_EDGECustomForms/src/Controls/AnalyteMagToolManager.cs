@@ -10,7 +10,6 @@ using SyreRa.EDP;
 using SyreRa.EDGE.Data;
 using SyreRa.EDGE.Forms;
 using Infragistics.Win;
-using Infragistics.Win.UltraWinPrintPreviewDialog;
 using Infragistics.Win.UltraWinEditors;
 
 namespace EDGE.CustomForms.Controls {

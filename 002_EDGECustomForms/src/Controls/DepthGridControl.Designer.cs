@@ -1,7 +1,5 @@
 using SyreRa.EDGE;
-using SyreRa.EDGE.Editors;
 using SyreRa.EDGE.Helpers;
-using SyreRa.EDGE.Extra.Properties;
 using SyreRa.EDGE.Extra.Helpers;
 using SyreRa.EDGE.Forms;
 

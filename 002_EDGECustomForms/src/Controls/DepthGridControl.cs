@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using EDGE.CustomForms.Forms;
 using SyreRa.EDGE;
 using System.Data;
-using SyreRa.EDGE.Extra.Cache;
 using System.Linq;
 using System.Text;
 using SyreRa.EDGE.Helpers;

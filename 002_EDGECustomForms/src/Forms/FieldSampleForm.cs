@@ -23,7 +23,6 @@ using SyreRa.EDGE.Extra.Helpers;
 using SyreRa.EDGE.Forms;
 using SyreRa.EDGE.Helpers;
 using SyreRa.EDGE.Objects;
-using ExtensionMethods = SyreRa.EDGE.Extra.Helpers.ExtensionMethods;
 
 namespace EDGE.CustomForms.Forms
 {
@@ -901,7 +900,7 @@ namespace EDGE.CustomForms.Forms
             // first call to size. 50 px is added below the auto-sized height.
             if (_resultUltraGrid.Rows.Count != _currentGridRows)
             {
-                GridSizer.AutoSizeGrid(_resultUltraGrid);
+                Helpers.GridSizer.AutoSizeGrid(_resultUltraGrid);
                 _resultUltraGrid.Height += 50;
 
                 _currentGridRows = _resultUltraGrid.Rows.Count;

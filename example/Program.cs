@@ -12,7 +12,8 @@ static class Program
     {
         string folder = args.Length > 0 ? args[0] : FindFormat(Directory.GetCurrentDirectory());
         var main = new SyreRa.EDGE.Forms.Main();
-        main.OpenFormat(folder);
+        main.RegisterTabForms(typeof(EDGE.CustomForms.Forms.ActivityForm).Assembly);
+        main.Shown += (s, e) => main.OpenFormat(folder);
         Application.Run(main);
     }
 

@@ -3,6 +3,7 @@ namespace SyreRa.EDGE
 {
     public class FormatInfoEQEDD
     {
+        public virtual string GetLocationTableKey() { return "Location_v1"; }
         public virtual string GetLocationColKey() { return "sys_loc_code"; }
     }
 }

@@ -6,6 +6,8 @@ using System.Linq;
 using System.Data;
 using System.Windows.Forms;
 using SyreRa.EDP;
+using System.Collections.Generic;
+using System.Reflection;
 
 namespace SyreRa.EDGE.Forms
 {
@@ -41,9 +43,12 @@ namespace SyreRa.EDGE.Forms
             FormatFolder = Path.GetFullPath(folder);
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
-            Edd = new EddFormatDefinition(xsd);
+            Format = new Format(xsd, Path.GetFileNameWithoutExtension(xsd), this, Path.ChangeExtension(xsd, ".rvf"));
+            Edd = Format.Edd;
+            SyreRa.EDGE.Extra.Constants.FORMAT_INFO.Format = Format;
             Text = "EDGE - " + Edd.Name;
             ShowTables();
+            ShowTabForms();
         }
 
         private void ShowTables()
@@ -73,6 +78,8 @@ namespace SyreRa.EDGE.Forms
             if (EddFile == null)
                 using (var dialog = new SaveFileDialog { Filter = "EDD (*.xml)|*.xml" })
                     if (dialog.ShowDialog(this) == DialogResult.OK) EddFile = dialog.FileName; else return;
+            var args = new EventArgsEdd(Edd, Format.Rvf);
+            foreach (var tab in TabForms) tab.Handler_BeforeEddSave(this, args);
             Edd.WriteXml(EddFile, XmlWriteMode.IgnoreSchema);
         }
 
@@ -86,6 +93,87 @@ namespace SyreRa.EDGE.Forms
         {
             string value = new UserOptions(form.Name, SyreRa.Common.CurrentUser.GetCurrentUser()).GetValue(Edd.Name + "|" + name);
             return value.Length > 0 ? value : defaultValue;
+        }
+
+        // Tab forms: registered by assembly, made by Name, shown as tabs before the table grids.
+        private readonly List<Type> _tabFormTypes = new List<Type>();
+        public readonly List<ITabForm> TabForms = new List<ITabForm>();
+        public Format Format { get; private set; }
+
+        /// <summary>Registers the assembly's tab forms (forms implementing ITabForm).</summary>
+        public void RegisterTabForms(Assembly assembly)
+        {
+            _tabFormTypes.AddRange(assembly.GetTypes().Where(t => typeof(ITabForm).IsAssignableFrom(t) && typeof(Form).IsAssignableFrom(t) && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null));
+        }
+
+        /// <summary>Makes the registered tab form of that Name (null if none).</summary>
+        public ITabForm CreateTabForm(string name)
+        {
+            var type = _tabFormTypes.FirstOrDefault(t => t.Name == name);
+            var tab = type == null ? null : (ITabForm)Activator.CreateInstance(type);
+            return tab != null && tab.Name == name ? tab : null;
+        }
+
+        /// <summary>Shows a tab per registered form and tells each, while it is shown, that the format
+        /// opened, then that the EDD (the format's data set) opens, then which tab is selected.</summary>
+        private void ShowTabForms()
+        {
+            if (!Controls.Contains(LocationChooser))
+            {
+                var bar = new ToolStrip();
+                bar.Items.Add(new ToolStripLabel("Task:"));
+                bar.Items.Add(new ToolStripControlHost(TaskChooser));
+                Controls.Add(LocationChooser);
+                Controls.Add(bar);
+                Controls.SetChildIndex(Tabs, 0);
+                Controls.SetChildIndex(LocationChooser, 1);
+                Controls.SetChildIndex(bar, 2);
+                Controls.SetChildIndex(MainMenuStrip, 3);
+                Tabs.SelectedIndexChanged += (s, e) => TabSelected();
+                LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterLocationSelected(this, LocationChooser); };
+                TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter()); };
+            }
+            var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
+            LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
+            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); };
+            TaskChooser.Fill(Edd);
+            TabForms.Clear();
+            foreach (var type in _tabFormTypes)
+            {
+                var tab = CreateTabForm(type.Name);
+                if (tab == null) continue;
+                var form = tab.Form;
+                form.TopLevel = false;
+                form.FormBorderStyle = FormBorderStyle.None;
+                form.Dock = DockStyle.Fill;
+                var page = new TabPage(Format.Config.GetTabCaption(tab.Name)) { Name = tab.Name };
+                page.Controls.Add(form);
+                Tabs.TabPages.Insert(TabForms.Count, page);
+                form.Show();
+                TabForms.Add(tab);
+            }
+            var edd = new EventArgsEdd(Edd, Format.Rvf);
+            _opening = true;
+            Tabs.SelectedIndex = -1;
+            foreach (var tab in TabForms)
+            {
+                Tabs.SelectedTab = Tabs.TabPages[tab.Name];
+                tab.Handler_AfterFormatOpened(this, new EventArgsFormat(Format));
+            }
+            foreach (var tab in TabForms) tab.Handler_BeforeEddOpen(this, edd);
+            foreach (var tab in TabForms) tab.Handler_AfterEddOpen(this, edd);
+            if (Tabs.TabCount > 0) Tabs.SelectedIndex = 0;
+            _opening = false;
+            TabSelected();
+        }
+
+        private bool _opening;
+
+        private void TabSelected()
+        {
+            if (_opening) return;
+            var selected = TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
+            foreach (var tab in TabForms) tab.Handler_AfterTabSelected(this, selected);
         }
     }
 }

@@ -25,15 +25,15 @@ namespace SyreRa.EDGE
         public void UpdateDataStatus(DataRow locationRow)
         {
             for (int i = 0; i < Items.Count; i++)
-                if (((Item)Items[i]).Row == locationRow) Items[i] = new Item(locationRow, _column);
+                if (((Item)Items[i]).Row == locationRow) RefreshItem(i);
         }
 
         private class Item
         {
-            public Item(DataRow row, string column) { Row = row; Text = row[column].ToString(); }
+            public Item(DataRow row, string column) { Row = row; _column = column; }
             public readonly DataRow Row;
-            private readonly string Text;
-            public override string ToString() { return Text; }
+            private readonly string _column;
+            public override string ToString() { return Row.RowState == DataRowState.Deleted || Row.RowState == DataRowState.Detached ? "" : Row[_column].ToString(); }
         }
     }
 }

@@ -135,9 +135,11 @@ namespace SyreRa.EDGE.Forms
             }
             var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
             LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
-            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); };
+            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); else LocationChooser.UpdateDataStatus(e.Row); };
             TaskChooser.Fill(Edd);
             TabForms.Clear();
+            var tablePages = Tabs.TabPages.Cast<TabPage>().ToArray();
+            Tabs.TabPages.Clear();
             foreach (var type in _tabFormTypes)
             {
                 var tab = CreateTabForm(type.Name);
@@ -148,10 +150,11 @@ namespace SyreRa.EDGE.Forms
                 form.Dock = DockStyle.Fill;
                 var page = new TabPage(Format.Config.GetTabCaption(tab.Name)) { Name = tab.Name };
                 page.Controls.Add(form);
-                Tabs.TabPages.Insert(TabForms.Count, page);
+                Tabs.TabPages.Add(page);
                 form.Show();
                 TabForms.Add(tab);
             }
+            Tabs.TabPages.AddRange(tablePages);
             var edd = new EventArgsEdd(Edd, Format.Rvf);
             _opening = true;
             Tabs.SelectedIndex = -1;
@@ -173,7 +176,7 @@ namespace SyreRa.EDGE.Forms
         {
             if (_opening) return;
             var selected = TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
-            foreach (var tab in TabForms) tab.Handler_AfterTabSelected(this, selected);
+            if (selected != null) foreach (var tab in TabForms) tab.Handler_AfterTabSelected(this, selected);
         }
     }
 }

@@ -56,7 +56,7 @@ Partial Public Class EDGE_Handler
         Try
             ' The table name picks the refresh routine. Any failure here, including a row that is
             ' not a DataRowView, is only logged.
-            Dim tableName As String = CType(e.cell.row.listObject, Data.DataRowView).DataView.Table.TableName
+            Dim tableName As String = CType(e.cell.row.listObject, System.Data.DataRowView).DataView.Table.TableName
             Select Case tableName
                 Case "FieldResults_v1"
                     FieldResults_Refresh(sender, e, edp)

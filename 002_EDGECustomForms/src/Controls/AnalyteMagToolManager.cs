@@ -7,10 +7,9 @@ using Infragistics.Win.UltraWinToolbars;
 using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinGrid;
 using SyreRa.EDP;
-using Syrera.EDGE.Data;
-using Syrera.EDGE.Forms;
+using SyreRa.EDGE.Data;
+using SyreRa.EDGE.Forms;
 using Infragistics.Win;
-using Infragistics.Win.UltraWinPrintPreviewDialog;
 using Infragistics.Win.UltraWinEditors;
 
 namespace EDGE.CustomForms.Controls {

@@ -14,16 +14,15 @@ using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinToolbars;
 using EDGE.CustomForms.Properties;
-using Syrera.EDGE;
-using Syrera.EDGE.Data;
-using Syrera.EDGE.Extra.COC;
-using Syrera.EDGE.Extra.Constants;
-using Syrera.EDGE.Extra.Controls;
-using Syrera.EDGE.Extra.Helpers;
-using Syrera.EDGE.Forms;
-using Syrera.EDGE.Helpers;
-using Syrera.EDGE.Objects;
-using ExtensionMethods = Syrera.EDGE.Extra.Helpers.ExtensionMethods;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Data;
+using SyreRa.EDGE.Extra.COC;
+using SyreRa.EDGE.Extra.Constants;
+using SyreRa.EDGE.Extra.Controls;
+using SyreRa.EDGE.Extra.Helpers;
+using SyreRa.EDGE.Forms;
+using SyreRa.EDGE.Helpers;
+using SyreRa.EDGE.Objects;
 
 namespace EDGE.CustomForms.Forms
 {
@@ -901,7 +900,7 @@ namespace EDGE.CustomForms.Forms
             // first call to size. 50 px is added below the auto-sized height.
             if (_resultUltraGrid.Rows.Count != _currentGridRows)
             {
-                GridSizer.AutoSizeGrid(_resultUltraGrid);
+                Helpers.GridSizer.AutoSizeGrid(_resultUltraGrid);
                 _resultUltraGrid.Height += 50;
 
                 _currentGridRows = _resultUltraGrid.Rows.Count;

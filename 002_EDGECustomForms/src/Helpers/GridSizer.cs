@@ -1,4 +1,3 @@
-using SyreRa.EDGE.Extra.Forms;
 using SyreRa.EDGE.Extra.Helpers;
 using Infragistics.Win.UltraWinGrid;
 using System.Windows.Forms;

@@ -7,5 +7,6 @@ namespace SyreRa.EDGE
         public static OptionsEdge GetInstance() { return _instance; }
 
         public bool Trigger_Task_Code_Generator { get; set; }
+        public bool EddTaskCodeRequired { get; set; }
     }
 }

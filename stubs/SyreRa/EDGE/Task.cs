@@ -3,6 +3,8 @@ namespace SyreRa.EDGE
 {
     public class Task
     {
+        public Task() { }
+        public Task(string taskCode) { TaskCode = taskCode; }
         public string TaskCode { get; set; }
         public override string ToString() { return TaskCode; }
     }

@@ -61,6 +61,12 @@ namespace SyreRa.EDP
         {
             var read = new DataSet();
             read.ReadXmlSchema(schemaFile);
+            var types = new System.Collections.Generic.Dictionary<string, XmlSchemaSimpleType>();
+            foreach (XmlSchemaElement root in Schema.Elements.Values)
+                foreach (XmlSchemaElement table in Children(root))
+                    foreach (XmlSchemaElement column in Children(table))
+                        if (column.ElementSchemaType is XmlSchemaSimpleType)
+                            types[table.Name + "." + column.Name] = (XmlSchemaSimpleType)column.ElementSchemaType;
             foreach (DataTable t in read.Tables)
             {
                 var et = new EddTable(t.TableName) { Namespace = t.Namespace };
@@ -70,6 +76,18 @@ namespace SyreRa.EDP
                         DefaultValue = c.DefaultValue, ColumnMapping = c.ColumnMapping, Caption = c.Caption,
                         AutoIncrement = c.AutoIncrement, Namespace = c.Namespace };
                     foreach (var k in c.ExtendedProperties.Keys) ec.ExtendedProperties[k] = c.ExtendedProperties[k];
+                    ec.DefinedLength = c.MaxLength;
+                    if (c.DataType == typeof(System.DateTime)) ec.DateTimeType = EddColumn.DateTimeTypes.datetime;
+                    XmlSchemaSimpleType type;
+                    if (types.TryGetValue(t.TableName + "." + c.ColumnName, out type))
+                    {
+                        var restriction = type.Content as XmlSchemaSimpleTypeRestriction;
+                        var values = new System.Collections.Generic.List<string>();
+                        if (restriction != null)
+                            foreach (var facet in restriction.Facets)
+                                if (facet is XmlSchemaEnumerationFacet) values.Add(((XmlSchemaEnumerationFacet)facet).Value);
+                        if (values.Count > 0) ec.Enumeration = new EddColumn.EddEnumeration(values);
+                    }
                     et.Columns.Add(ec);
                 }
                 et.PrimaryKey = t.PrimaryKey.Select(c => et.Columns[c.ColumnName]).ToArray();
@@ -81,6 +99,15 @@ namespace SyreRa.EDP
                     r.ParentColumns.Select(c => base.Tables[c.Table.TableName].Columns[c.ColumnName]).ToArray(),
                     r.ChildColumns.Select(c => base.Tables[c.Table.TableName].Columns[c.ColumnName]).ToArray(),
                     r.ChildKeyConstraint != null) { Nested = r.Nested });
+        }
+
+        private static System.Collections.Generic.IEnumerable<XmlSchemaElement> Children(XmlSchemaElement element)
+        {
+            var complex = element.ElementSchemaType as XmlSchemaComplexType;
+            var group = complex == null ? null : complex.ContentTypeParticle as XmlSchemaGroupBase;
+            if (group != null)
+                foreach (var item in group.Items)
+                    if (item is XmlSchemaElement) yield return (XmlSchemaElement)item;
         }
     }
 }

@@ -6,6 +6,8 @@ using System.Linq;
 using System.Data;
 using System.Windows.Forms;
 using SyreRa.EDP;
+using System.Collections.Generic;
+using System.Reflection;
 
 namespace SyreRa.EDGE.Forms
 {
@@ -41,9 +43,12 @@ namespace SyreRa.EDGE.Forms
             FormatFolder = Path.GetFullPath(folder);
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
-            Edd = new EddFormatDefinition(xsd);
+            Format = new Format(xsd, Path.GetFileNameWithoutExtension(xsd), this, Path.ChangeExtension(xsd, ".rvf"));
+            Edd = Format.Edd;
+            SyreRa.EDGE.Extra.Constants.FORMAT_INFO.Format = Format;
             Text = "EDGE - " + Edd.Name;
             ShowTables();
+            ShowTabForms();
         }
 
         private void ShowTables()
@@ -56,25 +61,132 @@ namespace SyreRa.EDGE.Forms
                 Tabs.TabPages.Add(page);
             }
         }
-    
+
+        // Host services the tab forms call.
+        public readonly ucLocationChooser LocationChooser = new ucLocationChooser { Dock = DockStyle.Left, Width = 160 };
+        public readonly ucTaskChooserMini TaskChooser = new ucTaskChooserMini();
+        public string EddFile { get; set; }
+
+        public IApplicationComponentLocationChooser GetLocationChooser() { return LocationChooser; }
+        public IApplicationComponentTaskChooser GetTaskChooser() { return TaskChooser; }
+
+        public void MaximizeRestore() { WindowState = WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized; }
+
+        /// <summary>Writes the EDD (the format's data set) to its file, asking for one the first time.</summary>
+        public void SaveExistingEdd()
+        {
+            if (EddFile == null)
+                using (var dialog = new SaveFileDialog { Filter = "EDD (*.xml)|*.xml" })
+                    if (dialog.ShowDialog(this) == DialogResult.OK) EddFile = dialog.FileName; else return;
+            var args = new EventArgsEdd(Edd, Format.Rvf);
+            foreach (var tab in TabForms) tab.Handler_BeforeEddSave(this, args);
+            Edd.WriteXml(EddFile, XmlWriteMode.IgnoreSchema);
+        }
+
+        /// <summary>A value of one tab for the open format, kept in the user options.</summary>
+        public void SetValueForFormatTab(ref ITabForm form, string name, string value)
+        {
+            new UserOptions(form.Name, SyreRa.Common.CurrentUser.GetCurrentUser()).SetValue(Edd.Name + "|" + name, value);
+        }
+
+        public string GetValueForFormatTab(ref ITabForm form, string name, string defaultValue)
+        {
+            string value = new UserOptions(form.Name, SyreRa.Common.CurrentUser.GetCurrentUser()).GetValue(Edd.Name + "|" + name);
+            return value.Length > 0 ? value : defaultValue;
+        }
+
+        // Tab forms: registered by assembly, made by Name, shown as tabs before the table grids.
+        private readonly List<Type> _tabFormTypes = new List<Type>();
+        public readonly List<ITabForm> TabForms = new List<ITabForm>();
+        public Format Format { get; private set; }
+
+        /// <summary>Registers the assembly's tab forms (forms implementing ITabForm).</summary>
+        public void RegisterTabForms(Assembly assembly)
+        {
+            _tabFormTypes.AddRange(assembly.GetTypes().Where(t => typeof(ITabForm).IsAssignableFrom(t) && typeof(Form).IsAssignableFrom(t) && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null));
+        }
+
+        /// <summary>Makes the registered tab form of that Name (null if none).</summary>
+        public ITabForm CreateTabForm(string name)
+        {
+            var type = _tabFormTypes.FirstOrDefault(t => t.Name == name);
+            var tab = type == null ? null : (ITabForm)Activator.CreateInstance(type);
+            return tab != null && tab.Name == name ? tab : null;
+        }
+
+        /// <summary>Shows a tab per registered form and tells each, while it is shown, that the format
+        /// opened, then that the EDD (the format's data set) opens, then which tab is selected.</summary>
+        private void ShowTabForms()
+        {
+            if (!Controls.Contains(LocationChooser))
+            {
+                var bar = new ToolStrip();
+                bar.Items.Add(new ToolStripLabel("Task:"));
+                bar.Items.Add(new ToolStripControlHost(TaskChooser));
+                Controls.Add(LocationChooser);
+                Controls.Add(bar);
+                Controls.SetChildIndex(Tabs, 0);
+                Controls.SetChildIndex(LocationChooser, 1);
+                Controls.SetChildIndex(bar, 2);
+                Controls.SetChildIndex(MainMenuStrip, 3);
+                Tabs.SelectedIndexChanged += (s, e) => TabSelected();
+                LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterLocationSelected(this, LocationChooser); };
+                TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter()); };
+            }
+            var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
+            LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
+            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); else LocationChooser.UpdateDataStatus(e.Row); };
+            TaskChooser.Fill(Edd);
+            TabForms.Clear();
+            var tablePages = Tabs.TabPages.Cast<TabPage>().ToArray();
+            Tabs.TabPages.Clear();
+            foreach (var type in _tabFormTypes)
+            {
+                var tab = CreateTabForm(type.Name);
+                if (tab == null) continue;
+                var form = tab.Form;
+                form.TopLevel = false;
+                form.FormBorderStyle = FormBorderStyle.None;
+                form.Dock = DockStyle.Fill;
+                var page = new TabPage(Format.Config.GetTabCaption(tab.Name)) { Name = tab.Name };
+                page.Controls.Add(form);
+                Tabs.TabPages.Add(page);
+                form.Show();
+                TabForms.Add(tab);
+            }
+            Tabs.TabPages.AddRange(tablePages);
+            var edd = new EventArgsEdd(Edd, Format.Rvf);
+            _opening = true;
+            Tabs.SelectedIndex = -1;
+            foreach (var tab in TabForms)
+            {
+                Tabs.SelectedTab = Tabs.TabPages[tab.Name];
+                tab.Handler_AfterFormatOpened(this, new EventArgsFormat(Format));
+            }
+            foreach (var tab in TabForms) tab.Handler_BeforeEddOpen(this, edd);
+            foreach (var tab in TabForms) tab.Handler_AfterEddOpen(this, edd);
+            if (Tabs.TabCount > 0) Tabs.SelectedIndex = 0;
+            _opening = false;
+            TabSelected();
+        }
+
+        private bool _opening;
+
+        private void TabSelected()
+        {
+            if (_opening) return;
+            var selected = TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
+            if (selected != null) foreach (var tab in TabForms) tab.Handler_AfterTabSelected(this, selected);
+        }
+
         // Members the format's handler calls.
         private readonly EdpOptions _edpOptions = new EdpOptions();
-        private readonly LocationChooser _locationChooser = new LocationChooser();
-        private TaskChooser _taskChooser;
         private IntelligentBar _intelligentBar;
-        private Format _format;
 
         public bool EddModified { get; set; }
         public EdpOptions GetEdpOptions() { return _edpOptions; }
-        public LocationChooser GetLocationChooser() { return _locationChooser; }
-        public TaskChooser GetTaskChooser() { return _taskChooser ?? (_taskChooser = new TaskChooser(this)); }
         public Probes.ProbeManager GetProbeManager() { return new Probes.ProbeManager(); }
-
-        public Format GetFormat()
-        {
-            if (_format == null || _format.Edd != Edd) _format = new Format { Folder = FormatFolder, Edd = Edd };
-            return _format;
-        }
+        public Format GetFormat() { return Format; }
 
         public IntelligentBar GetIntelligentBar()
         {
@@ -82,15 +194,11 @@ namespace SyreRa.EDGE.Forms
             return _intelligentBar;
         }
 
-        /// <summary>The tab forms shown in the tab pages.</summary>
-        public System.Collections.Generic.List<ITabForm> GetTabs()
-        {
-            return Tabs.TabPages.Cast<TabPage>().SelectMany(p => p.Controls.OfType<ITabForm>()).ToList();
-        }
+        public List<ITabForm> GetTabs() { return new List<ITabForm>(TabForms); }
 
         public ITabForm GetSelectedITabForm()
         {
-            return Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Controls.OfType<ITabForm>().FirstOrDefault();
+            return TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
         }
     }
 }

@@ -1,25 +1,28 @@
-// Stand-in for the host's task helper: pick one of the tasks, or type a new task code.
+// Stand-in for the host's task helper: asks for a task (chosen from the list or typed new) and makes it the current task.
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using SyreRa.EDGE.Extra.Forms;
-
+using SyreRa.EDGE.Forms;
 namespace SyreRa.EDGE.Helpers
 {
     public static class TaskHelper
     {
-        public static Task SelectOrCreate(ref Format format, bool allowCreate, string message, bool select, ref List<Task> tasks)
+        public static Task SelectOrCreate(ref Format format, bool allowCreate, string message, bool setCurrent, ref List<Task> tasks)
         {
-            if (select && tasks != null && tasks.Count > 0)
-                using (var dlg = new ChooseDialog(message, tasks.Select(t => t.TaskCode)))
-                    if (dlg.ShowDialog() == DialogResult.OK && dlg.Choice != null)
-                        return tasks.First(t => t.TaskCode == dlg.Choice);
-            if (!allowCreate) return null;
-            string code = Microsoft.VisualBasic.Interaction.InputBox(message);
-            if (string.IsNullOrEmpty(code)) return null;
-            var task = new Task { TaskCode = code };
-            if (tasks != null) tasks.Add(task);
-            return task;
+            using (var dialog = new Form { Text = message, Width = 360, Height = 120, FormBorderStyle = FormBorderStyle.FixedDialog })
+            {
+                var combo = new ComboBox { Dock = DockStyle.Top, DropDownStyle = allowCreate ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList };
+                combo.Items.AddRange((tasks ?? new List<Task>()).Select(t => (object)t.TaskCode).ToArray());
+                var ok = new Button { Text = "OK", Dock = DockStyle.Bottom, DialogResult = DialogResult.OK };
+                dialog.Controls.Add(combo);
+                dialog.Controls.Add(ok);
+                dialog.AcceptButton = ok;
+                if (dialog.ShowDialog() != DialogResult.OK || string.IsNullOrEmpty(combo.Text)) return null;
+                var task = (tasks ?? new List<Task>()).FirstOrDefault(t => t.TaskCode == combo.Text) ?? new Task(combo.Text);
+                if (tasks != null && !tasks.Contains(task)) tasks.Add(task);
+                if (setCurrent && Main.GetInstance() != null) ((ucTaskChooserMini)Main.GetInstance().GetTaskChooser()).SetTask(task);
+                return task;
+            }
         }
     }
 }

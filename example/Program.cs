@@ -1,5 +1,5 @@
 // The start: creates the host window and opens it on the format folder (the first argument, else
-// 003_Forms/format found upward from the working folder).
+// 003_Forms/format found upward from the working folder), with the configuration tool in its Tools menu.
 using System;
 using System.IO;
 using System.Windows.Forms;
@@ -13,6 +13,7 @@ static class Program
         string folder = args.Length > 0 ? args[0] : FindFormat(Directory.GetCurrentDirectory());
         var main = new SyreRa.EDGE.Forms.Main();
         main.OpenFormat(folder);
+        main.AddTool(typeof(EDGE_Configuration.Forms.ConfigurationForm));
         Application.Run(main);
     }
 

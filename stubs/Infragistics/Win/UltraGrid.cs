@@ -1,9 +1,86 @@
-// Stand-in for the Infragistics grid: a WinForms DataGridView.
+// Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows,
+// cells and events mapped onto its own.
+using System.Collections.Generic;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
 {
+    public delegate void CellEventHandler(object sender, CellEventArgs e);
+    public delegate void RowEventHandler(object sender, RowEventArgs e);
+    public delegate void ClickCellEventHandler(object sender, ClickCellEventArgs e);
+    public delegate void CancelableCellEventHandler(object sender, CancelableCellEventArgs e);
+    public delegate void InitializeLayoutEventHandler(object sender, InitializeLayoutEventArgs e);
+
     public class UltraGrid : DataGridView
     {
+        private readonly Dictionary<DataGridViewRow, UltraGridRow> _rows = new Dictionary<DataGridViewRow, UltraGridRow>();
+        private readonly Dictionary<DataGridViewColumn, UltraGridColumn> _columns = new Dictionary<DataGridViewColumn, UltraGridColumn>();
+        private bool _rowChanged;
+
+        public UltraGrid() { DisplayLayout = new UltraGridLayout(new UltraGridBand(this)); AllowUserToAddRows = false; }
+
+        public UltraGridLayout DisplayLayout { get; private set; }
+        public new RowsCollection Rows { get { var list = new List<UltraGridRow>(); foreach (DataGridViewRow r in base.Rows) list.Add(Wrap(r)); return new RowsCollection(list); } }
+
+        public event CellEventHandler AfterCellUpdate;
+        public event CellEventHandler CellChange;
+        public event RowEventHandler AfterRowUpdate;
+        public event ClickCellEventHandler ClickCell;
+        public event CancelableCellEventHandler BeforeCellActivate;
+        public event InitializeLayoutEventHandler InitializeLayout;
+
+        internal UltraGridRow Wrap(DataGridViewRow r)
+        {
+            UltraGridRow row;
+            if (!_rows.TryGetValue(r, out row)) _rows[r] = row = new UltraGridRow(r, this);
+            return row;
+        }
+
+        internal UltraGridColumn Wrap(DataGridViewColumn c)
+        {
+            UltraGridColumn col;
+            if (!_columns.TryGetValue(c, out col)) _columns[c] = col = new UltraGridColumn(c);
+            return col;
+        }
+
+        private UltraGridCell Cell(int row, int column) { return Wrap(base.Rows[row]).Cells[Wrap(Columns[column]).Key]; }
+
+        protected override void OnDataSourceChanged(System.EventArgs e)
+        {
+            _rows.Clear();
+            base.OnDataSourceChanged(e);
+            if (DataSource != null) InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs());
+        }
+
+        protected override void OnCellValueChanged(DataGridViewCellEventArgs e)
+        {
+            base.OnCellValueChanged(e);
+            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            _rowChanged = true;
+            var cell = Cell(e.RowIndex, e.ColumnIndex);
+            CellChange?.Invoke(this, new CellEventArgs(cell));
+            AfterCellUpdate?.Invoke(this, new CellEventArgs(cell));
+        }
+
+        protected override void OnRowValidated(DataGridViewCellEventArgs e)
+        {
+            base.OnRowValidated(e);
+            if (_rowChanged && e.RowIndex >= 0) { _rowChanged = false; AfterRowUpdate?.Invoke(this, new RowEventArgs(Wrap(base.Rows[e.RowIndex]))); }
+        }
+
+        protected override void OnCellClick(DataGridViewCellEventArgs e)
+        {
+            base.OnCellClick(e);
+            if (e.RowIndex >= 0 && e.ColumnIndex >= 0) ClickCell?.Invoke(this, new ClickCellEventArgs(Cell(e.RowIndex, e.ColumnIndex)));
+        }
+
+        protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
+        {
+            base.OnCellBeginEdit(e);
+            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            var args = new CancelableCellEventArgs(Cell(e.RowIndex, e.ColumnIndex));
+            BeforeCellActivate?.Invoke(this, args);
+            e.Cancel = args.Cancel;
+        }
     }
 }

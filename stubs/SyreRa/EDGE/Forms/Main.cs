@@ -41,9 +41,39 @@ namespace SyreRa.EDGE.Forms
             FormatFolder = Path.GetFullPath(folder);
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
-            Edd = new EddFormatDefinition(xsd);
+            _format = new Format(FormatFolder);
+            Edd = _format.Edd;
             Text = "EDGE - " + Edd.Name;
             ShowTables();
+        }
+
+        private Format _format;
+        public Format GetFormat() { return _format; }
+
+        /// <summary>Opens the format again from its folder (after its files changed).</summary>
+        public bool ReopenFormat(bool backup, bool quiet) { OpenFormat(FormatFolder); return _format != null; }
+
+        public System.Collections.Generic.List<string> GetTabNames() { return Tabs.TabPages.Cast<TabPage>().Select(p => p.Name).ToList(); }
+
+        /// <summary>The EDP options: the option files in the EDP folder beside the program.</summary>
+        public Form GetEdpOptions()
+        {
+            string folder = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "EDP");
+            var list = new ListBox { Dock = DockStyle.Fill };
+            if (Directory.Exists(folder)) list.Items.AddRange(Directory.GetFiles(folder, "*.xml").Select(Path.GetFileName).ToArray());
+            var form = new Form { Text = "EDP options - " + folder, Width = 500, Height = 300, StartPosition = FormStartPosition.CenterParent };
+            form.Controls.Add(list);
+            return form;
+        }
+
+        public void RefreshCurrentUser() { Format.RefreshCurrentUser(); }
+
+        /// <summary>Lists a plug-in command in the Tools menu; each click runs a new instance of it.</summary>
+        public void AddTool(Type toolType)
+        {
+            var tool = (IPluginForm)Activator.CreateInstance(toolType);
+            ToolsMenu.DropDownItems.Add(tool.GetName(), tool.GetImage(), (s, e) => ((IPluginForm)Activator.CreateInstance(toolType)).Execute());
+            if (tool is IDisposable) ((IDisposable)tool).Dispose();
         }
 
         private void ShowTables()

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics button: a WinForms Button.
+namespace Infragistics.Win.Misc
+{
+    public class UltraButton : System.Windows.Forms.Button { }
+}

@@ -1,0 +1,15 @@
+// Stand-in for the Infragistics rows collection of a grid or combo.
+using System.Collections.Generic;
+
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class RowsCollection : IEnumerable<UltraGridRow>
+    {
+        private readonly List<UltraGridRow> _rows;
+        public RowsCollection(List<UltraGridRow> rows) { _rows = rows; }
+        public int Count { get { return _rows.Count; } }
+        public UltraGridRow this[int index] { get { return _rows[index]; } }
+        public IEnumerator<UltraGridRow> GetEnumerator() { return _rows.GetEnumerator(); }
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
+    }
+}

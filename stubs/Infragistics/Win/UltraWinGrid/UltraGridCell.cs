@@ -1,0 +1,41 @@
+// Stand-in for the Infragistics grid cell: a DataGridView cell; values go to the bound row.
+using System;
+using System.Data;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class UltraGridCell
+    {
+        private readonly DataGridViewCell _cell;
+        public UltraGridCell(DataGridViewCell cell, UltraGridRow row, UltraGridColumn column) { _cell = cell; Row = row; Column = column; }
+        public UltraGridRow Row { get; private set; }
+        public UltraGridColumn Column { get; private set; }
+        public Appearance Appearance { get { return new Appearance(_cell.Style); } }
+
+        public object Value
+        {
+            get
+            {
+                var view = Row.Bound as DataRowView;
+                return view != null && view.Row.Table.Columns.Contains(Column.Key) ? view.Row[Column.Key] : _cell.Value;
+            }
+            set
+            {
+                var view = Row.Bound as DataRowView;
+                if (view != null && view.Row.Table.Columns.Contains(Column.Key)) view.Row[Column.Key] = value ?? DBNull.Value;
+                else _cell.Value = value;
+            }
+        }
+
+        public string Text { get { var v = Value; return v == null || v is DBNull ? string.Empty : v.ToString(); } }
+
+        public Activation Activation
+        {
+            get { return _cell.ReadOnly ? Activation.ActivateOnly : Activation.AllowEdit; }
+            set { _cell.ReadOnly = value != Activation.AllowEdit; }
+        }
+    }
+
+    public enum Activation { AllowEdit, ActivateOnly, NoEdit, Disabled }
+}

@@ -1,0 +1,40 @@
+// Stand-in for the Infragistics grid column: a DataGridView column.
+using System;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class UltraGridColumn
+    {
+        public UltraGridColumn(DataGridViewColumn column) { GridColumn = column; Header = new ColumnHeader(column); }
+        internal DataGridViewColumn GridColumn { get; private set; }
+        public ColumnHeader Header { get; private set; }
+        public string Key
+        {
+            get { return string.IsNullOrEmpty(GridColumn.DataPropertyName) ? GridColumn.Name : GridColumn.DataPropertyName; }
+            set { GridColumn.Name = value; if (GridColumn.DataGridView == null || GridColumn.IsDataBound == false) GridColumn.DataPropertyName = value; }
+        }
+        public int Width { get { return GridColumn.Width; } set { GridColumn.Width = value; } }
+        public bool Hidden { get { return !GridColumn.Visible; } set { GridColumn.Visible = !value; } }
+        public Type DataType { get { return GridColumn.ValueType; } set { GridColumn.ValueType = value; } }
+        public ColumnStyle Style { get; set; }
+        public ValueList ValueList { get; set; }
+        public object EditorComponent { get; set; }
+    }
+
+    public class ColumnHeader
+    {
+        private readonly DataGridViewColumn _column;
+        public ColumnHeader(DataGridViewColumn column) { _column = column; }
+        public string Caption { get { return _column.HeaderText; } set { _column.HeaderText = value; } }
+        public int VisiblePosition
+        {
+            get { return _column.DataGridView == null ? _column.Index : _column.DisplayIndex; }
+            set { if (_column.DataGridView != null) _column.DisplayIndex = Math.Min(value, _column.DataGridView.Columns.Count - 1); }
+        }
+        public HeaderCheckBoxVisibility CheckBoxVisibility { get; set; }
+    }
+
+    public enum ColumnStyle { Default, Edit, DropDownList }
+    public enum HeaderCheckBoxVisibility { Default, Never, Always }
+}

@@ -1,0 +1,17 @@
+// Stand-in for the Infragistics grid layout: value lists and the (single) band of a grid or combo.
+using System.Collections.Generic;
+
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class UltraGridLayout
+    {
+        public UltraGridLayout(UltraGridBand band) { Bands = new List<UltraGridBand> { band }; }
+        public ValueListsCollection ValueLists { get; } = new ValueListsCollection();
+        public List<UltraGridBand> Bands { get; private set; }
+        public NewColumnLoadStyle NewColumnLoadStyle { get; set; }
+        public void PerformAutoResizeColumns(bool sizeHiddenColumns, PerformAutoSizeType type) { Bands[0].PerformAutoResizeColumns(sizeHiddenColumns, type); }
+    }
+
+    public enum NewColumnLoadStyle { Show, Hide }
+    public enum PerformAutoSizeType { None, VisibleRows, AllRowsInBand }
+}

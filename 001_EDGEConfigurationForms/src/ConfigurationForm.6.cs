@@ -643,6 +643,8 @@ namespace EDGE_Configuration.Forms
         public bool Execute()
         {
             SetEdits();
+            // A refused load has already closed (and disposed) the form.
+            if (_failLoad) return false;
             // The flag is cleared before each showing so that a value left from an earlier run
             // does not trigger ReopenFormat.
             isMigrate = false;

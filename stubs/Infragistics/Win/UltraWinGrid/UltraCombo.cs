@@ -31,8 +31,7 @@ namespace Infragistics.Win.UltraWinGrid
                 string text = Text;
                 IList list = value is DataTable ? ((DataTable)value).DefaultView : value as IList;
                 _rows = list == null ? new List<UltraGridRow>() : list.Cast<object>().Select(o => new UltraGridRow(o, this)).ToList();
-                _band.SetColumns(list is ITypedList ? ((ITypedList)list).GetItemProperties(null)
-                    : list != null && list.Count > 0 ? TypeDescriptor.GetProperties(list[0]) : null,
+                _band.SetColumns(list == null ? null : System.Windows.Forms.ListBindingHelper.GetListItemProperties(list),
                     DisplayLayout.NewColumnLoadStyle == NewColumnLoadStyle.Hide);
                 base.DataSource = list;
                 if (list == null) Items.Clear();

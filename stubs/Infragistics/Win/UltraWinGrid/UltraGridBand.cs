@@ -17,6 +17,11 @@ namespace Infragistics.Win.UltraWinGrid
             get
             {
                 if (_grid == null) return new ColumnsCollection(_own, () => { var c = new UltraGridColumn(new DataGridViewTextBoxColumn()); _own.Add(c); return c; });
+                var table = _grid.DataSource as System.Data.DataTable;
+                if (table != null)   // columns added to the table after it was bound
+                    foreach (System.Data.DataColumn dc in table.Columns)
+                        if (!_grid.Columns.Cast<DataGridViewColumn>().Any(c => c.DataPropertyName == dc.ColumnName))
+                            _grid.Columns.Add(new DataGridViewTextBoxColumn { Name = dc.ColumnName, DataPropertyName = dc.ColumnName, HeaderText = dc.ColumnName });
                 return new ColumnsCollection(_grid.Columns.Cast<DataGridViewColumn>().Select(_grid.Wrap).ToList(),
                     () => { var c = new DataGridViewTextBoxColumn(); _grid.Columns.Add(c); return _grid.Wrap(c); });
             }

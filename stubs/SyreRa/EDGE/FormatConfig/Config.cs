@@ -59,7 +59,7 @@ namespace SyreRa.EDGE.FormatConfig
         public void Save()
         {
             var doc = new XmlDocument();
-            using (var w = new StringWriter()) { WriteXml(w, XmlWriteMode.WriteSchema); doc.LoadXml(w.ToString()); }
+            using (var w = new StringWriter()) { WriteXml(w); doc.LoadXml(w.ToString()); }
             doc.DocumentElement.SetAttribute("version", Version);
             doc.Save(_file);
         }
@@ -106,9 +106,6 @@ namespace SyreRa.EDGE.FormatConfig
         {
             if (Tables.Contains(tab.TableName)) return;
             DataTable t = Table(tab.TableName, "name", "caption", "visible", "order", "default", "lookup", "lookupcolumn", "includecolumn", "filter_column", "filter_value", "required");
-            t.Columns["visible"].DataType = typeof(bool);
-            t.Columns["order"].DataType = typeof(int);
-            t.Columns["required"].DataType = typeof(bool);
             foreach (DataColumn c in tab.Columns) t.Rows.Add(c.ColumnName, c.Caption, true, c.Ordinal);
         }
     }

@@ -54,15 +54,25 @@ class Host : IDisposable
     public bool Run(Action<ConfigurationForm> steps = null, bool close = true)
     {
         var tool = new ConfigurationForm();
+        Exception failed = null;
         tool.Shown += (s, e) => tool.BeginInvoke((Action)(() =>
         {
-            if (steps != null) steps(tool);
-            if (close) Click(tool, "_closeUltraButton");
+            try
+            {
+                if (steps != null) steps(tool);
+                if (close) Click(tool, "_closeUltraButton");
+            }
+            catch (Exception ex) { failed = ex; tool.DialogResult = DialogResult.Cancel; }
         }));
         var timer = new Timer { Interval = 50 };
         timer.Tick += (s, e) => Answer();
         timer.Start();
-        try { return tool.Execute(); }
+        try
+        {
+            bool result = tool.Execute();
+            if (failed != null) throw new Exception("A step failed", failed);
+            return result;
+        }
         finally { timer.Dispose(); }
     }
 
@@ -78,10 +88,10 @@ class Host : IDisposable
                 if (f.DialogResult == DialogResult.OK && !f.Controls.OfType<Button>().Any(b => b.DialogResult == DialogResult.OK))
                     f.DialogResult = DialogResult.Yes;
             }
-            else if (f.Modal && Find<TextBox>(f, "answer") != null)
+            else if (f.Modal && (Find<TextBox>(f, "answer") ?? Find<TextBox>(f, "filter")) != null)
             {
-                Find<TextBox>(f, "answer").Text = Typed.Dequeue();
-                f.DialogResult = DialogResult.OK;
+                (Find<TextBox>(f, "answer") ?? Find<TextBox>(f, "filter")).Text = Typed.Dequeue();
+                f.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
             }
         }
     }

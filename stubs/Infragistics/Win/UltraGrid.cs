@@ -13,7 +13,7 @@ namespace Infragistics.Win.UltraWinGrid
 
     public class UltraGrid : DataGridView
     {
-        private readonly Dictionary<DataGridViewRow, UltraGridRow> _rows = new Dictionary<DataGridViewRow, UltraGridRow>();
+        private readonly Dictionary<object, UltraGridRow> _rows = new Dictionary<object, UltraGridRow>();
         private readonly Dictionary<DataGridViewColumn, UltraGridColumn> _columns = new Dictionary<DataGridViewColumn, UltraGridColumn>();
         private bool _rowChanged;
 
@@ -32,7 +32,8 @@ namespace Infragistics.Win.UltraWinGrid
         internal UltraGridRow Wrap(DataGridViewRow r)
         {
             UltraGridRow row;
-            if (!_rows.TryGetValue(r, out row)) _rows[r] = row = new UltraGridRow(r, this);
+            object key = r.DataBoundItem is System.Data.DataRowView ? ((System.Data.DataRowView)r.DataBoundItem).Row : (object)r;
+            if (!_rows.TryGetValue(key, out row)) _rows[key] = row = new UltraGridRow(r, this);
             return row;
         }
 

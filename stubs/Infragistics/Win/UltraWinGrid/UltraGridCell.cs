@@ -7,8 +7,8 @@ namespace Infragistics.Win.UltraWinGrid
 {
     public class UltraGridCell
     {
-        private readonly DataGridViewCell _cell;
-        public UltraGridCell(DataGridViewCell cell, UltraGridRow row, UltraGridColumn column) { _cell = cell; Row = row; Column = column; }
+        public UltraGridCell(UltraGridRow row, UltraGridColumn column) { Row = row; Column = column; }
+        private DataGridViewCell _cell { get { return Row.GridRow().Cells[Column.GridColumn.Index]; } }
         public UltraGridRow Row { get; private set; }
         public UltraGridColumn Column { get; private set; }
         public Appearance Appearance { get { return new Appearance(_cell.Style); } }
@@ -17,12 +17,12 @@ namespace Infragistics.Win.UltraWinGrid
         {
             get
             {
-                var view = Row.Bound as DataRowView;
+                var view = Row.ListObject as DataRowView;
                 return view != null && view.Row.Table.Columns.Contains(Column.Key) ? view.Row[Column.Key] : _cell.Value;
             }
             set
             {
-                var view = Row.Bound as DataRowView;
+                var view = Row.ListObject as DataRowView;
                 if (view != null && view.Row.Table.Columns.Contains(Column.Key)) view.Row[Column.Key] = value ?? DBNull.Value;
                 else _cell.Value = value;
             }

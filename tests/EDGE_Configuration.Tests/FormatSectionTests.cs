@@ -1,0 +1,73 @@
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Schema;
+using Infragistics.Win.UltraWinGrid;
+using Xunit;
+using R = EDGE_Configuration.My.Resources;
+
+/// <summary>C3 and C6: column settings of an EDD table, and dynamic enumerations.</summary>
+public class FormatSectionTests
+{
+    /// <summary>Types a value into a cell of the format grid, as the user does.</summary>
+    static void Type(Control tool, string row, string column, object value)
+    {
+        var grid = Host.Find<UltraGrid>(tool, "_formatUltraGrid");
+        var r = ((DataGridView)grid).Rows.Cast<DataGridViewRow>().First(x => x.Cells["name"].Value.Equals(row));
+        r.Cells[column].Value = value;
+    }
+
+    static DataRow Row(Control tool, string name)
+    {
+        return ((DataTable)Host.Find<UltraGrid>(tool, "_formatUltraGrid").DataSource).Select("name = '" + name + "'")[0];
+    }
+
+    [Fact]
+    public void InheritedValuesShowAndALookupWithoutColumnBlocksSaving()   // C3
+    {
+        using (var host = new Host())
+        {
+            host.Run(tool =>
+            {
+                Host.Select(tool, "FormatSections/Location_v1");
+                Host.Click(tool, "_saveUltraButton");
+                Assert.Equal("rt_location_type", Row(tool, "loc_type")["lookup(read-only)"]);
+                Assert.Equal("location_type_code", Row(tool, "loc_type")["lookupcolumn"]);
+                Assert.Equal("Y", Row(tool, "edge_update_yn")["default(read-only)"]);
+                Assert.Equal("True", Row(tool, "sys_loc_code")["required"].ToString());
+
+                Type(tool, "loc_type", "lookup", "_blank");
+                Type(tool, "loc_type", "lookup", "rt_location_type");
+                Host.Click(tool, "_saveUltraButton");
+                Type(tool, "loc_type", "lookupcolumn", "location_type_desc");
+                Host.Click(tool, "_saveUltraButton");
+            });
+            Assert.Equal(new[] { R.msg_InvalidLookup + "• Location_v1 - loc_type\n" }, host.Messages);
+            DataRow saved = host.Main.GetFormat().Config.Tables["Location_v1"].Select("name = 'loc_type'")[0];
+            Assert.Equal("rt_location_type", saved["lookup"]);
+            Assert.Equal("location_type_desc", saved["lookupcolumn"]);
+        }
+    }
+
+    [Fact]
+    public void DynamicEnumerationTakesItsValuesFromAReferenceTable()   // C6
+    {
+        using (var host = new Host())
+        {
+            host.Typed.Enqueue("location_type_code <> 'SW'");
+            host.Run(tool =>
+            {
+                Host.Select(tool, "Enum/doc_type");
+                Host.Find<CheckBox>(tool, "ultraCheckEditor_dynamic").Checked = true;
+                Host.Find<ComboBox>(tool, "ultraCombo_filterTable").Text = "rt_location_type";
+                Host.Find<ComboBox>(tool, "ultraCombo_filterField").Text = "location_type_desc";
+                Host.Find<ComboBox>(tool, "ultraCombo_filterField2").Text = "location_type_code";
+                Host.Click(tool, "ultraButton_buildFilter");
+                Host.Click(tool, "_saveUltraButton");
+            });
+            string table = "", display = "", value = "", filter = "";
+            Assert.True(host.Main.GetFormat().GetDynamicEnumParams(new XmlSchemaSimpleType { Name = "doc_type" }, ref table, ref display, ref value, ref filter));
+            Assert.Equal(new[] { "rt_location_type", "location_type_desc", "location_type_code", "location_type_code <> 'SW'" }, new[] { table, display, value, filter });
+        }
+    }
+}

@@ -33,6 +33,15 @@ class Host : IDisposable
 
     public string File(string name) { return Path.Combine(Folder, name); }
 
+    /// <summary>Writes a file of an older installation (under old/ in the test folder); returns its path.</summary>
+    public string Old(string name, string text)
+    {
+        string path = Path.Combine(Folder + "-old", name);
+        Directory.CreateDirectory(Path.GetDirectoryName(path));
+        System.IO.File.WriteAllText(path, text);
+        return path;
+    }
+
     public static string FormatFolder()
     {
         for (var d = new DirectoryInfo(Directory.GetCurrentDirectory()); d != null; d = d.Parent)
@@ -50,8 +59,8 @@ class Host : IDisposable
         foreach (string d in Directory.GetDirectories(from)) Copy(d, Path.Combine(to, Path.GetFileName(d)));
     }
 
-    /// <summary>Runs the tool from the host; the steps run once it shows, then Close is pressed.</summary>
-    public bool Run(Action<ConfigurationForm> steps = null, bool close = true)
+    /// <summary>Runs the tool from the host; the steps run once it shows, then Close is pressed if it is still open.</summary>
+    public bool Run(Action<ConfigurationForm> steps = null)
     {
         var tool = new ConfigurationForm();
         Exception failed = null;
@@ -60,7 +69,7 @@ class Host : IDisposable
             try
             {
                 if (steps != null) steps(tool);
-                if (close) Click(tool, "_closeUltraButton");
+                if (tool.DialogResult == DialogResult.None) Click(tool, "_closeUltraButton");
             }
             catch (Exception ex) { failed = ex; tool.DialogResult = DialogResult.Cancel; }
         }));
@@ -84,9 +93,26 @@ class Host : IDisposable
             {
                 var text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
                 Messages.Add(text == null ? f.Text : (string)text.GetValue(f));
-                f.DialogResult = Answers.Count > 0 ? Answers.Dequeue() : DialogResult.OK;
-                if (f.DialogResult == DialogResult.OK && !f.Controls.OfType<Button>().Any(b => b.DialogResult == DialogResult.OK))
-                    f.DialogResult = DialogResult.Yes;
+                bool hasOk = f.Controls.OfType<Button>().Any(b => b.Text.Replace("&", "") == "OK");
+                f.DialogResult = Answers.Count > 0 ? Answers.Dequeue() : hasOk ? DialogResult.OK : DialogResult.Yes;
+            }
+            else if (f.GetType().Name == "DialogForm" && f.Controls.OfType<Button>().Any(b => b.Text == "Open"))
+            {
+                f.Controls.Cast<Control>().Where(c => c.GetType() == typeof(ComboBox)).OrderBy(c => c.Top).First().Text = Typed.Dequeue();
+                f.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
+            }
+            else if (f.GetType().Name == "DialogForm" && f.Controls.OfType<TreeView>().Any())
+            {
+                var tree = f.Controls.OfType<TreeView>().First();
+                tree.GetType().GetProperty("SelectedPath").SetValue(tree, Typed.Dequeue());
+                f.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
+            }
+            else if (f.Modal && Find<CheckedListBox>(f, "errors") != null)
+            {
+                var list = Find<CheckedListBox>(f, "errors");
+                string text = Typed.Dequeue();
+                for (int i = 0; i < list.Items.Count; i++) list.SetItemChecked(i, text.Split('|').Contains((string)list.Items[i]));
+                f.AcceptButton.PerformClick();
             }
             else if (f.Modal && (Find<TextBox>(f, "answer") ?? Find<TextBox>(f, "filter")) != null)
             {
@@ -116,6 +142,6 @@ class Host : IDisposable
     public void Dispose()
     {
         Main.Dispose();
-        try { Directory.Delete(Folder, true); } catch (IOException) { }
+        try { Directory.Delete(Folder, true); if (Directory.Exists(Folder + "-old")) Directory.Delete(Folder + "-old", true); } catch (IOException) { }
     }
 }

@@ -1,11 +1,15 @@
-// Stand-in for the Infragistics appearance (colours, image, font of a control or tool).
+// Stand-in for the Infragistics appearance (colours, image, font of a control, tool or grid cell; a cell's colours are its cell style's).
 using System.Drawing;
+using System.Windows.Forms;
 namespace Infragistics.Win
 {
     public class Appearance
     {
-        public Color ForeColor { get; set; }
-        public Color BackColor { get; set; }
+        private readonly DataGridViewCellStyle _style;
+        public Appearance() : this(new DataGridViewCellStyle()) { }
+        public Appearance(DataGridViewCellStyle style) { _style = style; }
+        public Color ForeColor { get { return _style.ForeColor; } set { _style.ForeColor = value; } }
+        public Color BackColor { get { return _style.BackColor; } set { _style.BackColor = value; } }
         public Color BackColor2 { get; set; }
         public Color BorderColor { get; set; }
         public GradientStyle BackGradientStyle { get; set; }

@@ -1,6 +1,6 @@
 // Stand-in for the host's EDD column: a DataColumn with the schema's enumeration (its values and the
 // separator of multi-value entries), its lookup (rows of the valid values, searchable by key),
-// defined length and date/time kind.
+// defined length, date/time kind and schema element.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -44,6 +44,8 @@ namespace SyreRa.EDP
 
         public EddEnumeration Enumeration { get; set; }
         public EddLookup Lookup { get; set; }
+        public System.Xml.Schema.XmlSchemaElement Element { get; set; }
+        public bool IsRequired { get { return Element != null && Element.MinOccurs > 0; } }
         public int DefinedLength { get; set; }
         public DateTimeTypes DateTimeType { get; set; }
     }

@@ -12,7 +12,7 @@ namespace SyreRa.EDP
     public class EddFormatDefinition : EddBase
     {
         public XmlSchema Schema { get; private set; }
-        public string FileName { get; private set; }
+        public string Filename { get; private set; }
         public string Name { get { return Schema != null ? Schema.Id : DataSetName; } }
 
         public EddFormatDefinition() { }
@@ -21,15 +21,41 @@ namespace SyreRa.EDP
         /// each XmlSchemaInclude holds its schema.</summary>
         public EddFormatDefinition(string schemaFile)
         {
-            FileName = Path.GetFullPath(schemaFile);
-            using (var reader = XmlReader.Create(FileName))
+            Filename = Path.GetFullPath(schemaFile);
+            ReadSchema();
+            var read = new DataSet();
+            read.ReadXmlSchema(Filename);
+            ReadTables(read);
+            DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(Filename);
+        }
+
+        private void ReadSchema()
+        {
+            using (var reader = XmlReader.Create(Filename))
                 Schema = XmlSchema.Read(reader, null);
-            Schema.SourceUri = new System.Uri(FileName).AbsoluteUri;
+            Schema.SourceUri = new System.Uri(Filename).AbsoluteUri;
             var set = new XmlSchemaSet { XmlResolver = new XmlUrlResolver() };
             set.Add(Schema);
             set.Compile();
-            ReadTables(FileName);
-            DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(FileName);
+        }
+
+        /// <summary>Loads the definition of an EDD (the format schema, or an EDD saved with its schema):
+        /// EddTables of EddColumns, with lookups (msprop:Lookup) resolved in the reference values.</summary>
+        public void Load(string eddFile, EddPackage rvf)
+        {
+            Filename = Path.GetFullPath(eddFile);
+            var read = new DataSet();
+            if (Path.GetExtension(eddFile).ToLower() == ".xsd") { ReadSchema(); read.ReadXmlSchema(Filename); }
+            else read.ReadXml(Filename, XmlReadMode.ReadSchema);
+            ReadTables(read);
+            DataSetName = Schema != null ? Schema.Id : read.DataSetName;
+            foreach (DataTable t in base.Tables)
+                foreach (EddColumn c in t.Columns)
+                {
+                    string lookup = c.ExtendedProperties["Lookup"] as string;
+                    if (lookup != null && rvf != null && rvf.Tables.Contains(lookup))
+                        c.Lookup = new EddColumn.EddLookup(rvf.Tables[lookup], c.ExtendedProperties["LookupColumn"] as string) { IncludeColumns = c.ExtendedProperties["IncludeColumns"] as string ?? string.Empty };
+                }
         }
     
         /// <summary>The format's tables, as EddTables.</summary>
@@ -57,16 +83,14 @@ namespace SyreRa.EDP
         }
 
         /// <summary>Reads the schema's tables as EddTables (columns as EddColumns), with their keys and relations.</summary>
-        private void ReadTables(string schemaFile)
+        private void ReadTables(DataSet read)
         {
-            var read = new DataSet();
-            read.ReadXmlSchema(schemaFile);
-            var types = new System.Collections.Generic.Dictionary<string, XmlSchemaSimpleType>();
-            foreach (XmlSchemaElement root in Schema.Elements.Values)
-                foreach (XmlSchemaElement table in Children(root))
-                    foreach (XmlSchemaElement column in Children(table))
-                        if (column.ElementSchemaType is XmlSchemaSimpleType)
-                            types[table.Name + "." + column.Name] = (XmlSchemaSimpleType)column.ElementSchemaType;
+            var elements = new System.Collections.Generic.Dictionary<string, XmlSchemaElement>();
+            if (Schema != null)
+                foreach (XmlSchemaElement root in Schema.Elements.Values)
+                    foreach (XmlSchemaElement table in Children(root))
+                        foreach (XmlSchemaElement column in Children(table))
+                            elements[table.Name + "." + column.Name] = column;
             foreach (DataTable t in read.Tables)
             {
                 var et = new EddTable(t.TableName) { Namespace = t.Namespace };
@@ -78,8 +102,11 @@ namespace SyreRa.EDP
                     foreach (var k in c.ExtendedProperties.Keys) ec.ExtendedProperties[k] = c.ExtendedProperties[k];
                     ec.DefinedLength = c.MaxLength;
                     if (c.DataType == typeof(System.DateTime)) ec.DateTimeType = EddColumn.DateTimeTypes.datetime;
-                    XmlSchemaSimpleType type;
-                    if (types.TryGetValue(t.TableName + "." + c.ColumnName, out type))
+                    XmlSchemaElement element;
+                    elements.TryGetValue(t.TableName + "." + c.ColumnName, out element);
+                    ec.Element = element;
+                    var type = element == null ? null : element.ElementSchemaType as XmlSchemaSimpleType;
+                    if (type != null)
                     {
                         var restriction = type.Content as XmlSchemaSimpleTypeRestriction;
                         var values = new System.Collections.Generic.List<string>();

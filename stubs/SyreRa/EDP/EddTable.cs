@@ -1,5 +1,5 @@
 // Stand-in for the host's EDD table: a DataTable with load events (before/after a file is loaded
-// into it), the file it came from, and row access by index.
+// into it), the file it came from, its group (msprop:Group) and row access by index.
 using System.Data;
 
 namespace SyreRa.EDP
@@ -19,6 +19,7 @@ namespace SyreRa.EDP
         public EddTable(string tableName) : base(tableName) { }
 
         public DataRow this[int index] { get { return Rows[index]; } }
+        public string Group { get { return ExtendedProperties["Group"] as string ?? string.Empty; } }
 
         public void InitializeLoad()
         {

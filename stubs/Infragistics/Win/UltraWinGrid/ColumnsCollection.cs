@@ -1,18 +1,20 @@
-// Stand-in for the Infragistics band's columns, over the DataGridView's columns.
+// Stand-in for the Infragistics column collection of a band.
+using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.Windows.Forms;
+
 namespace Infragistics.Win.UltraWinGrid
 {
     public class ColumnsCollection : IEnumerable<UltraGridColumn>
     {
-        private readonly DataGridView _grid;
-        public ColumnsCollection(DataGridView grid) { _grid = grid; }
-        public UltraGridColumn this[string key] { get { return new UltraGridColumn(_grid.Columns[key]); } }
-        public IEnumerator<UltraGridColumn> GetEnumerator()
-        {
-            return _grid.Columns.Cast<DataGridViewColumn>().Select(c => new UltraGridColumn(c)).GetEnumerator();
-        }
+        private readonly List<UltraGridColumn> _columns;
+        private readonly Func<UltraGridColumn> _add;
+        public ColumnsCollection(List<UltraGridColumn> columns, Func<UltraGridColumn> add) { _columns = columns; _add = add; }
+        public UltraGridColumn this[string key] { get { return _columns.First(c => c.Key == key); } }
+        public UltraGridColumn this[int index] { get { return _columns[index]; } }
+        public int Count { get { return _columns.Count; } }
+        public UltraGridColumn Add() { return _add(); }
+        public IEnumerator<UltraGridColumn> GetEnumerator() { return _columns.GetEnumerator(); }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 }

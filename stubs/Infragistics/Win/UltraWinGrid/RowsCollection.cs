@@ -1,12 +1,16 @@
-// Stand-in for the Infragistics grid rows, over the DataGridView's rows.
-using System.Windows.Forms;
+// Stand-in for the Infragistics rows collection of a grid or combo.
+using System.Collections.Generic;
+
 namespace Infragistics.Win.UltraWinGrid
 {
-    public class RowsCollection
+    public class RowsCollection : IEnumerable<UltraGridRow>
     {
-        private readonly DataGridView _grid;
-        public RowsCollection(DataGridView grid) { _grid = grid; }
-        public int Count { get { return _grid.Rows.Count - (_grid.AllowUserToAddRows ? 1 : 0); } }
-        public int VisibleRowCount { get { return _grid.Rows.GetRowCount(DataGridViewElementStates.Visible) - (_grid.AllowUserToAddRows ? 1 : 0); } }
+        private readonly List<UltraGridRow> _rows;
+        public RowsCollection(List<UltraGridRow> rows) { _rows = rows; }
+        public int Count { get { return _rows.Count; } }
+        public int VisibleRowCount { get { int n = 0; foreach (var r in _rows) { var g = r.GridRow(); if (g == null || g.Visible) n++; } return n; } }
+        public UltraGridRow this[int index] { get { return _rows[index]; } }
+        public IEnumerator<UltraGridRow> GetEnumerator() { return _rows.GetEnumerator(); }
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 }

@@ -1,12 +1,14 @@
-// Stand-in for the Infragistics grid's display layout; its one band shows the grid's columns.
-using Infragistics.Win;
+// Stand-in for the Infragistics grid layout: value lists and the (single) band of a grid or combo.
+using System.Collections.Generic;
+
 namespace Infragistics.Win.UltraWinGrid
 {
     public class UltraGridLayout
     {
-        private readonly UltraGrid _grid;
-        public UltraGridLayout(UltraGrid grid) { _grid = grid; }
-        public UltraGridBand[] Bands { get { return new[] { new UltraGridBand(_grid) }; } }
+        public UltraGridLayout(UltraGridBand band) { Bands = new List<UltraGridBand> { band }; }
+        public ValueListsCollection ValueLists { get; } = new ValueListsCollection();
+        public List<UltraGridBand> Bands { get; private set; }
+        public NewColumnLoadStyle NewColumnLoadStyle { get; set; }
         public Appearance Appearance { get; set; }
         public UIElementBorderStyle BorderStyle { get; set; }
         public DefaultableBoolean CaptionVisible { get; set; }
@@ -19,5 +21,9 @@ namespace Infragistics.Win.UltraWinGrid
         public bool UseFixedHeaders { get; set; }
         public ViewStyle ViewStyle { get; set; }
         public ViewStyleBand ViewStyleBand { get; set; }
+        public void PerformAutoResizeColumns(bool sizeHiddenColumns, PerformAutoSizeType type) { Bands[0].PerformAutoResizeColumns(sizeHiddenColumns, type); }
     }
+
+    public enum NewColumnLoadStyle { Show, Hide }
+    public enum PerformAutoSizeType { None, VisibleRows, AllRowsInBand }
 }

@@ -43,12 +43,27 @@ namespace SyreRa.EDGE.Forms
             FormatFolder = Path.GetFullPath(folder);
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
-            Format = new Format(xsd, Path.GetFileNameWithoutExtension(xsd), this, Path.ChangeExtension(xsd, ".rvf"));
+            Format = new Format(FormatFolder);
             Edd = Format.Edd;
             SyreRa.EDGE.Extra.Constants.FORMAT_INFO.Format = Format;
             Text = "EDGE - " + Edd.Name;
             ShowTables();
             ShowTabForms();
+        }
+
+        /// <summary>Opens the format again from its folder (after its files changed).</summary>
+        public bool ReopenFormat(bool backup, bool quiet) { OpenFormat(FormatFolder); return Format != null; }
+
+        public System.Collections.Generic.List<string> GetTabNames() { return Tabs.TabPages.Cast<TabPage>().Select(p => p.Name).ToList(); }
+
+        public void RefreshCurrentUser() { SyreRa.EDGE.Format.RefreshCurrentUser(); }
+
+        /// <summary>Lists a plug-in command in the Tools menu; each click runs a new instance of it.</summary>
+        public void AddTool(Type toolType)
+        {
+            var tool = (IPluginForm)Activator.CreateInstance(toolType);
+            ToolsMenu.DropDownItems.Add(tool.GetName(), tool.GetImage(), (s, e) => ((IPluginForm)Activator.CreateInstance(toolType)).Execute());
+            if (tool is IDisposable) ((IDisposable)tool).Dispose();
         }
 
         private void ShowTables()

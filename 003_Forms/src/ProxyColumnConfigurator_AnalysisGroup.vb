@@ -1,5 +1,5 @@
 Imports SyreRa.EDGE
-Imports SyreRa.EDGE.Data.DataTableProxyMulti.IProxyColumnConfigurator
+Imports SyreRa.EDGE.Data.DataTableProxyMulti
 Imports SyreRa.EDGE.Data.DataTableProxyMultiRel
 Imports Infragistics.Win
 

@@ -1,6 +1,6 @@
 Imports SyreRa.Common.log4net
 Imports SyreRa.EDGE
-Imports SyreRa.EDGE.Data.DataTableProxyMulti.IProxyColumnConfigurator
+Imports SyreRa.EDGE.Data.DataTableProxyMulti
 Imports SyreRa.EDGE.Data.DataTableProxyMultiRel
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid

@@ -373,7 +373,7 @@ Namespace Forms
       '
       resources.ApplyResources(Me, "$this")
       Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-      Me.Name = "TabFieldSamples"
+      MyBase.Name = "TabFieldSamples"
       Me.helpProvider.SetShowHelp(Me, CType(resources.GetObject("$this.ShowHelp"), Boolean))
       Me.BaseFormMenu_Fill_Panel.ClientArea.ResumeLayout(False)
       Me.BaseFormMenu_Fill_Panel.ResumeLayout(False)

@@ -710,13 +710,13 @@ Namespace Forms
 
     End Sub
 
-    Public Sub Print() Implements ICustomViewForm.Print
+    Public Sub Print() Implements ICustomViewForm.Print, ITabForm.Print
       Me.dmProxySamples.Print()
     End Sub
-    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements ITabFormTables.GetUsedTableNames
       Return New List(Of String)
     End Function
-    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabFormTables.IsCompatibleFormat
       Return CheckCompatibleFormat(aFormat, Me.GetUsedTableNames)
     End Function
 
@@ -1199,7 +1199,7 @@ Namespace Forms
     Public Sub ToggleView(DisplayMode As DataDisplayMode) Implements ICustomGridForm.ToggleView
       dmProxySamples.DisplayDataAs(DisplayMode)
     End Sub
-    Public Function Config() As Boolean Implements ICustomGridForm.Config
+    Public Function Config() As Boolean
       Throw New NotImplementedException()
     End Function
 
@@ -1251,7 +1251,7 @@ Namespace Forms
         BaseFormMenu.AttachVoice(Me.FileTool, dmFormat, parentRow, extraData, PhotoManager.CleanFileName(currentLocation() & "_" & currentTask() & "_" & currentDate()) & ".mp3")
       End If
     End Sub
-    Public Sub Sign() Implements ICustomAttachmentsForm.Sign
+    Public Sub Sign()
       Throw New NotImplementedException()
     End Sub
     Public Sub AttachSketch() Implements ICustomAttachmentsForm.AttachSketch
@@ -1269,19 +1269,19 @@ Namespace Forms
 #End Region 'Implementation of ICustomAttachmentsForm
 
 #Region "Implementation of ICustomNavigateForm"
-    Public Function SelectRecord() As Boolean Implements ICustomNavigateForm.SelectRecord
+    Public Function SelectRecord() As Boolean
       Throw New NotImplementedException()
     End Function
-    Public Function FirstRecord() As Boolean Implements ICustomNavigateForm.FirstRecord
+    Public Function FirstRecord() As Boolean
       Throw New NotImplementedException()
     End Function
-    Public Function NextRecord() As Boolean Implements ICustomNavigateForm.NextRecord
+    Public Function NextRecord() As Boolean
       Throw New NotImplementedException()
     End Function
-    Public Function PrevRecord() As Boolean Implements ICustomNavigateForm.PrevRecord
+    Public Function PrevRecord() As Boolean
       Throw New NotImplementedException()
     End Function
-    Public Function LastRecord() As Boolean Implements ICustomNavigateForm.LastRecord
+    Public Function LastRecord() As Boolean
       Throw New NotImplementedException()
     End Function
     Private Function SelectLocation() As Boolean Implements ICustomNavigateForm.SelectLocation
@@ -1318,7 +1318,7 @@ Namespace Forms
         Return False
       End Try
     End Function
-    Public Sub DeleteSignatures() Implements ICustomEditForm.DeleteSignatures
+    Public Sub DeleteSignatures()
       Throw New NotImplementedException()
     End Sub
     Public Sub AttachPhoto() Implements ICustomEditForm.AttachPhoto
@@ -1335,7 +1335,7 @@ Namespace Forms
       ' whose implementation can give us an handly access to the form defined properties
       BaseFormMenu.PrintConfig(Me)
     End Sub
-    Public Sub ChangeHeaderOrientation() Implements ICustomEditForm.ChangeHeaderOrientation
+    Public Sub ChangeHeaderOrientation()
       Throw New NotImplementedException()
     End Sub
 

@@ -103,7 +103,7 @@ Public Class TabInspection
             dmProxy.FilterMasterTable_Master("activity_type", oList, True)
         End If
     End Sub
-    Public Sub Handler_AfterFormatOpened(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsFormat)
+    Public Sub Handler_AfterFormatOpened(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsFormat) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterFormatOpened
         Try
             dmFormat = e.Format
 
@@ -144,10 +144,10 @@ Public Class TabInspection
         dmProxy.Handler_AfterFormatOpened(sender, e)
         dmProxy.SetColumnCaption_Master_RefValue("sys_loc_code", My.Resources.LocationName)
     End Sub
-    Public Sub Handler_BeforeEddOpen(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd)
+    Public Sub Handler_BeforeEddOpen(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd) Implements SyreRa.EDGE.Forms.ITabForm.Handler_BeforeEddOpen
         dmProxy.Handler_BeforeEddOpened(sender, e)
     End Sub
-    Public Sub Handler_AfterEddOpen(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd)
+    Public Sub Handler_AfterEddOpen(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterEddOpen
         Dim tStart As Long = DateTime.Now.Ticks
         dmProxy.Handler_AfterEddOpened(sender, e)
         Me.Enabled = True
@@ -164,27 +164,27 @@ Public Class TabInspection
         Dim tPassed As Double = (DateTime.Now.Ticks - tStart) / TimeSpan.TicksPerSecond
         Main.GetInstance().GetIntelligentBar().AddLine(String.Format(My.Resources.intelliTabProcessed, Me.Name, dmProxy.Rows.Count, tPassed.ToString("N2")))
     End Sub
-    Public Sub Handler_AfterEddClosed(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd)
+    Public Sub Handler_AfterEddClosed(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterEddClosed
         ' This sets the Enabled property below, which disables only the activity-type panel. The
         ' grid itself is not touched.
         Me.Enabled() = False
     End Sub
-    Public Sub Handler_BeforeEddSave(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd)
+    Public Sub Handler_BeforeEddSave(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsEdd) Implements SyreRa.EDGE.Forms.ITabForm.Handler_BeforeEddSave
     End Sub
-    Public Sub Handler_AfterTabSelected(ByVal sender As System.Object, ByVal selectedTab As SyreRa.EDGE.Forms.ITabForm) Implements SyreRa.EDGE.Forms.ITabForm.AfterTabSelected
+    Public Sub Handler_AfterTabSelected(ByVal sender As System.Object, ByVal selectedTab As SyreRa.EDGE.Forms.ITabForm) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterTabSelected
         ' Every tab receives this event, so only the tab that was actually selected forwards it to
         ' the proxy.
         If Me Is selectedTab Then
             dmProxy.Handler_AfterTabSelected(sender, selectedTab, True)
         End If
     End Sub
-    Public Sub Handler_AfterLocationFilterChanged(ByVal sender As System.Object, ByVal e As SyreRa.EDGE.EventArgsLocationFilter) Implements SyreRa.EDGE.Forms.ITabForm.AfterLocationFilterChanged
+    Public Sub Handler_AfterLocationFilterChanged(ByVal sender As System.Object, ByVal e As SyreRa.EDGE.EventArgsLocationFilter) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterLocationFilterChanged
         dmProxy.Handler_AfterLocationFilterChanged(sender, e)
     End Sub
-    Public Sub Handler_AfterLocationSelected(ByVal sender As System.Object, ByVal locationChooser As SyreRa.EDGE.IApplicationComponentLocationChooser) Implements SyreRa.EDGE.Forms.ITabForm.AfterLocationSelected
+    Public Sub Handler_AfterLocationSelected(ByVal sender As System.Object, ByVal locationChooser As SyreRa.EDGE.IApplicationComponentLocationChooser) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterLocationSelected
         dmProxy.Handler_AfterLocationSelected(sender, locationChooser)
     End Sub
-    Public Sub Handler_AfterTaskFilterChanged(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsTaskFilter) Implements SyreRa.EDGE.Forms.ITabForm.AfterTaskFilterChanged
+    Public Sub Handler_AfterTaskFilterChanged(ByVal sender As Object, ByVal e As SyreRa.EDGE.EventArgsTaskFilter) Implements SyreRa.EDGE.Forms.ITabForm.Handler_AfterTaskFilterChanged
         dmProxy.Handler_AfterTaskFilterChanged(sender, e)
     End Sub
 
@@ -217,12 +217,12 @@ Public Class TabInspection
     Public Sub Print() Implements SyreRa.EDGE.Forms.ITabForm.Print
         dmProxy.Print()
     End Sub
-    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements SyreRa.EDGE.Forms.ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements SyreRa.EDGE.Forms.ITabFormTables.GetUsedTableNames
         ' These tables must exist in a format for this tab to be compatible with it.
         Return New List(Of String) From {"Location_v1", "LocationParameter_v1", "Files_v1"}
 
     End Function
-    Public Function IsCompatibleFormat(ByVal aFormat As Format) As Boolean Implements SyreRa.EDGE.Forms.ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(ByVal aFormat As Format) As Boolean Implements SyreRa.EDGE.Forms.ITabFormTables.IsCompatibleFormat
         Return CheckCompatibleFormat(aFormat, GetUsedTableNames())
     End Function
     Public Sub EnableExportToLite(liteManager As LiteManager, ByVal enableFlag As Boolean) Implements SyreRa.EDGE.Forms.ITabExporterLite.EnableExportToLite
@@ -266,7 +266,7 @@ Public Class TabInspection
         End If
 
     End Sub
-    Public Sub Handler_Form_LiteToolbar_AddItemsToExport(sender As Object) Implements SyreRa.EDGE.Forms.ITabExporterLite.Handler_Form_LiteToolbar_AddItemsToExport
+    Public Sub Handler_Form_LiteToolbar_AddItemsToExport(sender As Object) Implements SyreRa.EDGE.Forms.ITabExporterLite.Handler_LiteToolbar_AddItemsToExport
         If dmLiteManager Is Nothing Then
             Throw New NotSupportedException(My.Resources.LiteExportImpossible)
         End If
@@ -304,50 +304,50 @@ Public Class TabInspection
 
         Return modelHasError
     End Function
-    Public Sub ColumnChooser() Implements SyreRa.EDGE.Forms.ITabForm.ColumnChooser
+    Public Sub ColumnChooser() Implements ICustomGridForm.ColumnChooser
         dmProxy.ColumnChooser()
     End Sub
-    Public Sub ExcelCopy() Implements SyreRa.EDGE.Forms.ITabForm.ExcelCopy
+    Public Sub ExcelCopy() Implements ICustomGridForm.ExcelCopy
         dmProxy.ExcelCopy()
     End Sub
-    Public Sub ExcelPaste() Implements SyreRa.EDGE.Forms.ITabForm.ExcelPaste
+    Public Sub ExcelPaste() Implements ICustomGridForm.ExcelPaste
         dmProxy.ExcelPaste()
     End Sub
-    Public Sub ExcelUndo() Implements SyreRa.EDGE.Forms.ITabForm.ExcelUndo
+    Public Sub ExcelUndo() Implements ICustomGridForm.ExcelUndo
         dmProxy.ExcelUndo()
     End Sub
-    Public Sub Filter() Implements SyreRa.EDGE.Forms.ITabForm.Filter
+    Public Sub Filter() Implements ICustomGridForm.Filter
         dmProxy.FilteringOnOff()
     End Sub
-    Public Sub RowCopyPaste() Implements SyreRa.EDGE.Forms.ITabForm.RowCopyPaste
+    Public Sub RowCopyPaste() Implements ICustomGridForm.RowCopyPaste
         dmProxy.CopyRows()
         dmProxy.PasteRows(False)
     End Sub
-    Public Sub RowCopyPasteLocation() Implements SyreRa.EDGE.Forms.ITabForm.RowCopyPasteLocation
+    Public Sub RowCopyPasteLocation() Implements ICustomGridForm.RowCopyPasteLocation
         ' The copy step is the same as a plain row copy. Only the flag passed to PasteRows
         ' differs.
         dmProxy.CopyRows()
         dmProxy.PasteRows(True)
     End Sub
-    Public Sub SelectAll() Implements SyreRa.EDGE.Forms.ITabForm.SelectAll
+    Public Sub SelectAll() Implements ICustomGridForm.SelectAll
         dmProxy.SelectRows(RowSelectionMode.All)
     End Sub
-    Public Sub SelectInvert() Implements SyreRa.EDGE.Forms.ITabForm.SelectInvert
+    Public Sub SelectInvert() Implements ICustomGridForm.SelectInvert
         dmProxy.SelectRows(RowSelectionMode.Invert)
     End Sub
-    Public Sub SelectNone() Implements SyreRa.EDGE.Forms.ITabForm.SelectNone
+    Public Sub SelectNone() Implements ICustomGridForm.SelectNone
         dmProxy.SelectRows(RowSelectionMode.None)
     End Sub
-    Public Sub RefreshAll() Implements SyreRa.EDGE.Forms.ITabForm.RefreshAll
+    Public Sub RefreshAll() Implements ICustomGridForm.RefreshAll
         dmProxy.RefreshTable(True)
     End Sub
-    Public Sub RefreshSelected() Implements SyreRa.EDGE.Forms.ITabForm.RefreshSelected
+    Public Sub RefreshSelected() Implements ICustomGridForm.RefreshSelected
         dmProxy.RefreshRows()
     End Sub
-    Public Sub AutoFill() Implements SyreRa.EDGE.Forms.ITabForm.AutoFill
+    Public Sub AutoFill() Implements ICustomGridForm.AutoFill
         dmProxy.AutoFill()
     End Sub
-    Public Function LoadEDD() As Boolean Implements SyreRa.EDGE.Forms.ITabFormDataStatus.LoadEDD
+    Public Function LoadEDD() As Boolean Implements ICustomFileForm.LoadEDD
         Try
             ' Failures are logged and reported as False instead of propagating to the caller.
             BaseFormMenu.loadEdd()
@@ -358,7 +358,7 @@ Public Class TabInspection
         End Try
     End Function
 
-    Public Function SaveEDD() As Boolean Implements SyreRa.EDGE.Forms.ITabFormDataStatus.SaveEDD
+    Public Function SaveEDD() As Boolean Implements ICustomFileForm.SaveEDD
         Try
             BaseFormMenu.saveEdd()
             Return True
@@ -382,11 +382,11 @@ Public Class TabInspection
     Public Sub AttachFile() Implements SyreRa.EDGE.BaseForms.Interfaces.ICustomFileForm.AttachFile
         dmProxy.AttachFile()
     End Sub
-    Public Function currentTask() As String
+    Public Function currentTask() As String Implements ICustomAttachmentsForm.currentTask
         Dim tComponent As IApplicationComponentTaskChooser = Main.GetInstance().GetTaskChooser()
         Return tComponent.GetTaskCode()
     End Function
-    Public Function currentLocation() As String
+    Public Function currentLocation() As String Implements ICustomAttachmentsForm.currentLocation
         Dim tComponent As IApplicationComponentLocationChooser = Main.GetInstance().GetLocationChooser()
         Dim tSelected As List(Of DataRow) = tComponent.GetSelectedLocations()
         ' Only the first selected location is used. With no selection the name starts with "_".
@@ -396,7 +396,7 @@ Public Class TabInspection
             currentLocation = ""
         End If
     End Function
-    Public Function currentDate() As String
+    Public Function currentDate() As String Implements ICustomAttachmentsForm.currentDate
         currentDate = Now.ToString("yyyyMMdd")
     End Function
     Public Sub AttachVoice() Implements SyreRa.EDGE.BaseForms.Interfaces.ICustomFileForm.AttachVoice

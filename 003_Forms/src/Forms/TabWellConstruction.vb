@@ -168,7 +168,7 @@ Public Class TabWellConstruction
     ''' so a call before a format is opened leaves them out for good. The two default unit combos
     ''' are added as plain input fields because no binder covers them.
     ''' </summary>
-    Public Function GetUserInputFields() As List(Of IUserInputField) Implements ITabForm.GetUserInputFields
+    Public Function GetUserInputFields() As List(Of IUserInputField) Implements ITabFormTouchUI.GetUserInputFields
         If dmUserInputFields Is Nothing Then
             dmUserInputFields = New List(Of IUserInputField)()
             Dim controlsList As List(Of Control) = SyreRa.EDGE.Helpers.ControlHelper.GetControls(Me)
@@ -405,11 +405,11 @@ Public Class TabWellConstruction
         MessageBox.Show("N/A")
     End Sub
 
-    Public Function GetUsedTableNames() As List(Of String) Implements ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As List(Of String) Implements ITabFormTables.GetUsedTableNames
         Return New List(Of String)
     End Function
 
-    Public Function IsCompatibleFormat(aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabFormTables.IsCompatibleFormat
         Return BaseFormMenu.CheckCompatibleFormat(aFormat, GetUsedTableNames)
     End Function
 #Region "Updating the Tab's Data"

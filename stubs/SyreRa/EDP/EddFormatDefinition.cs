@@ -1,6 +1,8 @@
 // Stand-in for the host's EDD format definition: a DataSet whose tables and columns come from the
 // format's schema (.xsd), with the schema and its includes (the -enum settings) kept in Schema.
+using System;
 using System.Data;
+using System.Linq;
 using System.IO;
 using System.Xml;
 using System.Xml.Schema;
@@ -28,6 +30,27 @@ namespace SyreRa.EDP
             set.Compile();
             ReadXmlSchema(FileName);
             DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(FileName);
+        }
+
+        /// <summary>The format's custom handler (set by the host when it opens the format).</summary>
+        public EddCustomHandler CustomHandler { get; set; }
+        /// <summary>The reference-value package of the format.</summary>
+        public EddPackage package { get; set; } = new EddPackage();
+        /// <summary>A row whose first column starts with this text is a comment row.</summary>
+        public string CommentIndicator { get; set; } = "#";
+        public bool IsCommentRow(DataRow row)
+        {
+            if (row.RowState == DataRowState.Deleted || row.Table.Columns.Count == 0) return false;
+            return Convert.ToString(row[0]).StartsWith(CommentIndicator, StringComparison.Ordinal);
+        }
+        /// <summary>Saves the EDD signed by the user (signature signatures come later).</summary>
+        public bool SignAndSave(string fileName, string user, string hashedPassword, string dateFormat, string timeFormat)
+        {
+            throw new NotImplementedException("SignAndSave");
+        }
+        public bool SignAndSave(MemoryStream stream, string user, string hashedPassword, string dateFormat, string timeFormat)
+        {
+            throw new NotImplementedException("SignAndSave");
         }
     }
 }

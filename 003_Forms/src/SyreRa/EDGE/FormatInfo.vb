@@ -733,16 +733,16 @@ Partial Public Class FormatInfo
                 newObj = New SyreRa.EDGE.Forms.TabActivitySPM_WaterLevel
 
             Case TAB_NAME_FIELD_SAMPLES
-                newObj = New SyreRa.EDGE.Forms.TabFieldSamples
+                newObj = New Global.Forms.TabFieldSamples
 
             Case TAB_NAME_FIELD_SAMPLES_2
                 newObj = New SyreRa.EDGE.Forms.TabFieldSamples2
 
             Case TAB_NAME_Inspection
-                newObj = New SyreRa.EDGE.Forms.TabInspection
+                newObj = New Global.Forms.TabInspection
 
             Case TAB_NAME_WellConstruction
-                newObj = New SyreRa.EDGE.Forms.TabWellConstruction
+                newObj = New Global.Forms.TabWellConstruction
 
             Case TAB_NAME_Drill_Parameter
                 newObj = New GenericForms.Forms.TabGenericProxyMulti(TABLE_Drill_Parameter, Data.DataTableProxyMulti.SpmTables.Activity, TAB_NAME_Drill_Parameter)

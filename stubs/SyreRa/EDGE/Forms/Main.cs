@@ -3,6 +3,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
 using SyreRa.EDP;
@@ -56,5 +57,23 @@ namespace SyreRa.EDGE.Forms
                 Tabs.TabPages.Add(page);
             }
         }
+
+        public Format Format { get; private set; } = new Format();
+        private readonly ucTaskChooserMini _taskChooser = new ucTaskChooserMini { Dock = DockStyle.Top };
+        private readonly ucLocationChooser _locationChooser = new ucLocationChooser { Dock = DockStyle.Left, Width = 150 };
+        private readonly IntelligentBar _intelligentBar = new IntelligentBar { Dock = DockStyle.Bottom, Height = 60 };
+        public IApplicationComponentTaskChooser GetTaskChooser() { return _taskChooser; }
+        public IApplicationComponentLocationChooser GetLocationChooser() { return _locationChooser; }
+        public IntelligentBar GetIntelligentBar() { return _intelligentBar; }
+        /// <summary>The selected task code, upper case and trimmed (empty when none).</summary>
+        public static string GetNormalizedTaskCode() { var c = _instance == null ? null : _instance._taskChooser.GetTaskCode(); return (c ?? "").Trim().ToUpperInvariant(); }
+        private static string TabKey(ITabForm form, string name) { return (_instance.Edd == null ? "" : _instance.Edd.Name) + "_" + form.Name + "_" + name; }
+        /// <summary>Per-format, per-tab setting, kept in the user's settings.</summary>
+        public void SetValueForFormatTab(ref ITabForm form, string name, string value) { SyreRa.Common.CurrentUser.GetCurrentUser().SetValue(TabKey(form, name), value); }
+        public string GetValueForFormatTab(ref ITabForm form, string name, string defaultValue) { return SyreRa.Common.CurrentUser.GetCurrentUser().GetValue(TabKey(form, name), defaultValue); }
+        /// <summary>Asks for an EDD file and opens it.</summary>
+        public void OpenEddDialog() { }
+        /// <summary>Saves the EDD to its file.</summary>
+        public void SaveEdd() { }
     }
 }

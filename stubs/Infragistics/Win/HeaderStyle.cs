@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enumeration HeaderStyle.
+namespace Infragistics.Win
+{
+    public enum HeaderStyle { Default, Standard, WindowsXPCommand, XPThemed }
+}

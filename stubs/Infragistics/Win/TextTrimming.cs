@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enumeration TextTrimming.
+namespace Infragistics.Win
+{
+    public enum TextTrimming { Default, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
+}

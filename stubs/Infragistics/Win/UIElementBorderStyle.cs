@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics enumeration UIElementBorderStyle.
+namespace Infragistics.Win
+{
+    public enum UIElementBorderStyle { Default, None, Solid, Dotted, Dashed, Rounded1, Raised, Inset }
+}

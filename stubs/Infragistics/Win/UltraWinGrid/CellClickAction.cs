@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics grid enumeration CellClickAction.
+namespace Infragistics.Win.UltraWinGrid
+{
+    public enum CellClickAction { Default, Edit, EditAndSelectText, RowSelect, CellSelect }
+}

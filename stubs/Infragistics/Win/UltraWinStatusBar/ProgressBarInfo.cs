@@ -1,0 +1,10 @@
+// Stand-in for the Infragistics progress settings of a status panel.
+namespace Infragistics.Win.UltraWinStatusBar
+{
+    public class ProgressBarInfo
+    {
+        public int Value { get; set; }
+        public int Minimum { get; set; }
+        public int Maximum { get; set; } = 100;
+    }
+}

@@ -1,0 +1,5 @@
+// Stand-in for the Infragistics toolbar enumeration DockedPosition.
+namespace Infragistics.Win.UltraWinToolbars
+{
+    public enum DockedPosition { Top, Bottom, Left, Right }
+}

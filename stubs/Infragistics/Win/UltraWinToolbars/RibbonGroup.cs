@@ -1,0 +1,13 @@
+// Stand-in for the Infragistics ribbon group: a captioned set of tools.
+namespace Infragistics.Win.UltraWinToolbars
+{
+    public class RibbonGroup
+    {
+        public RibbonGroup(string key) { Key = key; Caption = key; }
+        public string Key { get; private set; }
+        public string Caption { get; set; }
+        public RibbonToolSize PreferredToolSize { get; set; }
+        public bool Visible { get; set; } = true;
+        public ToolsCollection Tools { get; } = new ToolsCollection();
+    }
+}

@@ -1,0 +1,8 @@
+// Stand-in for the host's edit ribbon commands of a custom form.
+namespace SyreRa.EDGE.BaseForms.Interfaces
+{
+    public interface ICustomEditForm : ICustomForm
+    {
+
+    }
+}

@@ -1,0 +1,232 @@
+// Stand-in for the host's grid proxy: a DataTable showing chosen columns of an EDD master table (columns "master|<table>|<column>"), kept in step with the EDD rows both ways, bound to a grid.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinGrid;
+using SyreRa.EDGE.Enums;
+using SyreRa.EDP;
+namespace SyreRa.EDGE.Data
+{
+    public class DataTableProxyMulti : DataTable
+    {
+        public enum SpmTables { None, FieldSample, Activity }
+        /// <summary>A dynamic column's per-cell setup (style, value list) before a cell is edited.</summary>
+        public interface IProxyColumnConfigurator
+        {
+            void SetupUltraWinGridCell(ref UltraGridCell cell, ref DataRow eddRow, ref DataRow spmRow, ref Format format);
+            void Handler_Grid_BeforeCellActivate(object sender, CancelableCellEventArgs e, ref DataRow eddRow, ref DataRow spmRow, ref Format format);
+        }
+
+        private const string LinkColumn = "proxy|row";
+        private readonly List<string> _shown = new List<string>();
+        private readonly Dictionary<string, string> _captions = new Dictionary<string, string>();
+        private readonly Dictionary<string, IProxyColumnConfigurator> _configurators = new Dictionary<string, IProxyColumnConfigurator>();
+        private readonly HashSet<string> _noCopy = new HashSet<string>();
+        private readonly List<DataRow> _copied = new List<DataRow>();
+        private bool _all, _syncing;
+        private Format _format;
+        private DataTable _master;
+        private UltraGrid _grid;
+        private List<object> _filterValues;
+        private string _filterColumn;
+
+        public DataTableProxyMulti() { Columns.Add(LinkColumn, typeof(object)); }
+        public string TableNameMaster { get; set; }
+        public SpmTables TableSpm { get; set; }
+        public object TableSpmActivityType { get; set; }
+        public int DefaultWidthForCardView { get; set; }
+        public bool DisableProxyColumnFile { get; set; }
+        public bool PersistColumnOrder { get; set; }
+        public bool AddRowsNeedParentRows { get; set; }
+        public bool HasSpmData { get { return false; } }
+        /// <summary>Tells whether an EDD row is in error (the host sets the rule).</summary>
+        public Func<DataRow, bool> TabHasError { get; set; }
+        public event EventHandler<UltraGridColumn> ColumnVisibleChanged;
+
+        private string Key(string col) { return "master|" + TableNameMaster + "|" + col; }
+        public void AddMappingMaster(string masterColumn, string spmColumn) { }
+        public void ShowColumnMaster(string col, Type type, string caption, bool readOnly = false) { if (!_shown.Contains(col)) _shown.Add(col); _captions[col] = caption; }
+        public void ShowColumnMaster_DynamicColumn(string col, string caption, IProxyColumnConfigurator cfg, bool flag) { ShowColumnMaster(col, typeof(string), caption); _configurators[col] = cfg; }
+        public void ShowColumnMaster_RefValue(string col, string caption, string refTable, string refField) { ShowColumnMaster(col, typeof(string), caption); }
+        public void ShowColumnMaster_Boolean(string col, string caption, string trueText, string falseText, bool flag) { ShowColumnMaster(col, typeof(string), caption); }
+        public void ShowColumnMaster_Splitter(string caption, int position) { }
+        public void ShowColumnMaster_All() { _all = true; }
+        public void SetColumnCaption_Master_RefValue(string col, string caption) { _captions[col] = caption; }
+        public void AddCompletnessCheckAll(string col) { }
+        public void DoNotCopyColumnOnCopy(string col) { _noCopy.Add(col); }
+        public void CopyMasterToDetail(string col) { }
+        public void SeparateDateTimeNot(string col) { }
+        public void AddDropDown_FromTable(string col, string rvfTable, string valueCol, string displayCol, bool flag) { }
+        public Format GetFormat() { return _format; }
+        public EddTable GetTableMaster() { return _master as EddTable; }
+        public string GetColumnNameMasterFromEDD(string col) { return Key(col); }
+        public string GetColumnNameMasterFromProxy(string key) { return key != null && key.StartsWith("master|") ? key.Substring(key.LastIndexOf('|') + 1) : key; }
+        public DataColumn GetColumnEdd(UltraGridColumn col) { string c = GetColumnNameMasterFromProxy(col.Key); return _master != null && _master.Columns.Contains(c) ? _master.Columns[c] : null; }
+        public DataRow GetProxyRow(UltraGridCell cell) { var v = cell.Row.ListObject as DataRowView; return v == null ? null : v.Row; }
+        public DataRow GetEddMasterRow(DataRow proxyRow) { return proxyRow == null || proxyRow.Table != this ? proxyRow : proxyRow[LinkColumn] as DataRow; }
+        public object GetValueFromRowMaster(UltraGridRow row, string col) { DataRow r = row == null ? null : GetEddMasterRow(((DataRowView)row.ListObject).Row); return r == null ? null : r[col]; }
+        public List<DataRow> GetSelectedRowsEdd()
+        {
+            if (_grid == null) return new List<DataRow>();
+            return _grid.SelectedRows.Cast<DataGridViewRow>().Concat(_grid.SelectedCells.Cast<DataGridViewCell>().Select(c => c.OwningRow)).Distinct()
+                .Select(r => r.DataBoundItem as DataRowView).Where(v => v != null).Select(v => GetEddMasterRow(v.Row)).Where(r => r != null).ToList();
+        }
+        public DataColumn IgnoredColumnChangedEdd(DataColumn col) { return col; }
+        public bool IsVisibleResultColumns() { return _shown.Count > 0; }
+
+        public void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { _format = e.Format; }
+        public void Handler_BeforeEddOpened(object sender, EventArgsEdd e) { if (_master != null) { _master.RowChanged -= Master_RowChanged; _master.RowDeleted -= Master_RowChanged; } _master = null; Rows.Clear(); }
+        public void Handler_AfterEddOpened(object sender, EventArgsEdd e)
+        {
+            _master = e.Edd != null && TableNameMaster != null && e.Edd.Tables.Contains(TableNameMaster) ? e.Edd.Tables[TableNameMaster] : null;
+            if (_master == null) return;
+            if (_format != null && _format.Edd != e.Edd) _format.Edd = e.Edd;
+            foreach (DataColumn c in _master.Columns)
+                if ((_all || _shown.Contains(c.ColumnName)) && !Columns.Contains(Key(c.ColumnName)))
+                    Columns.Add(Key(c.ColumnName), typeof(object)).Caption = _captions.ContainsKey(c.ColumnName) ? _captions[c.ColumnName] : c.ColumnName;
+            _master.RowChanged += Master_RowChanged;
+            _master.RowDeleted += Master_RowChanged;
+            RefreshTable(true);
+        }
+        public void Handler_AfterTaskFilterChanged(object sender, EventArgsTaskFilter e) { }
+        public void Handler_AfterLocationFilterChanged(object sender, EventArgsLocationFilter e) { }
+        public void Handler_AfterLocationSelected(object sender, IApplicationComponentLocationChooser chooser) { }
+        public void Handler_AfterTabSelected(object sender, Forms.ITabForm tab, bool isSelf) { }
+
+        private void Master_RowChanged(object sender, DataRowChangeEventArgs e) { if (!_syncing) RefreshTable(true); }
+        /// <summary>Rebuilds the proxy rows from the EDD master rows (filtered, comment rows left out).</summary>
+        public void RefreshTable(bool flag)
+        {
+            if (_master == null) return;
+            _syncing = true;
+            try
+            {
+                Rows.Clear();
+                foreach (DataRow m in _master.Rows)
+                {
+                    if (m.RowState == DataRowState.Deleted) continue;
+                    if (_format != null && _format.Edd != null && _format.Edd.IsCommentRow(m)) continue;
+                    if (_filterValues != null && _master.Columns.Contains(_filterColumn) && !_filterValues.Any(v => Equals(Convert.ToString(v), Convert.ToString(m[_filterColumn])))) continue;
+                    DataRow p = NewRow();
+                    p[LinkColumn] = m;
+                    foreach (DataColumn c in Columns) if (c.ColumnName != LinkColumn) p[c] = m[GetColumnNameMasterFromProxy(c.ColumnName)];
+                    Rows.Add(p);
+                }
+                AcceptChanges();
+            }
+            finally { _syncing = false; }
+        }
+        public void RefreshRows() { RefreshTable(true); }
+        protected override void OnColumnChanged(DataColumnChangeEventArgs e)
+        {
+            if (!_syncing && e.Column.ColumnName != LinkColumn)
+            {
+                DataRow m = GetEddMasterRow(e.Row);
+                if (m != null) { _syncing = true; try { m[GetColumnNameMasterFromProxy(e.Column.ColumnName)] = e.ProposedValue ?? DBNull.Value; } finally { _syncing = false; } }
+            }
+            base.OnColumnChanged(e);
+        }
+        protected override void OnRowDeleted(DataRowChangeEventArgs e)
+        {
+            base.OnRowDeleted(e);
+            if (_syncing) return;
+            var m = e.Row[LinkColumn, DataRowVersion.Original] as DataRow;
+            if (m != null && m.RowState != DataRowState.Deleted) { _syncing = true; try { m.Delete(); } finally { _syncing = false; } }
+        }
+
+        /// <summary>Adds one master row per given row (location or sample), copying its location (and sample) key and the task code.</summary>
+        public List<DataRow> AddRows(List<DataRow> rows, string taskCode, string source, bool flag, object extra, int count)
+        {
+            var added = new List<DataRow>();
+            if (_master == null || rows == null) return added;
+            foreach (DataRow r in rows)
+                for (int i = 0; i < count; i++)
+                {
+                    DataRow m = _master.NewRow();
+                    foreach (string c in new[] { "sys_loc_code", "sys_sample_code" })
+                        if (_master.Columns.Contains(c) && r.Table.Columns.Contains(c)) m[c] = r[c];
+                    if (taskCode != null && _master.Columns.Contains("task_code")) m["task_code"] = taskCode;
+                    _master.Rows.Add(m);
+                    added.Add(m);
+                }
+            return added;
+        }
+        public List<DataRow> AddRows_Master_Activity(List<DataRow> locations, string taskCode, object activityType)
+        {
+            var added = AddRows(locations, taskCode, "location", true, null, 1);
+            if (activityType != null && _master != null && _master.Columns.Contains("activity_type")) foreach (DataRow m in added) m["activity_type"] = activityType;
+            return added;
+        }
+        public void RemoveRows() { foreach (DataRow m in GetSelectedRowsEdd()) m.Delete(); }
+        public void FilterMasterTable_Master(string col, List<object> values, bool flag) { _filterColumn = col; _filterValues = values; RefreshTable(true); }
+        public void FilterMasterTable_SPM(string col, object value) { FilterMasterTable_Master(col, value == null ? null : new List<object> { value }, true); }
+
+        public void AssignUltraGrid(UltraGrid grid, Form form)
+        {
+            _grid = grid;
+            grid.AutoGenerateColumns = true;
+            grid.DataSource = this;
+            grid.DataBindingComplete += (s, e) =>
+            {
+                foreach (DataGridViewColumn c in grid.Columns) { c.Visible = c.Name != LinkColumn; if (Columns.Contains(c.Name)) c.HeaderText = Columns[c.Name].Caption; }
+            };
+            grid.BeforeCellActivate += (s, e) =>
+            {
+                IProxyColumnConfigurator cfg;
+                if (!_configurators.TryGetValue(GetColumnNameMasterFromProxy(e.Cell.Column.Key), out cfg)) return;
+                DataRow m = GetEddMasterRow(GetProxyRow(e.Cell)); DataRow spm = null; Format f = _format; UltraGridCell cell = e.Cell;
+                cfg.SetupUltraWinGridCell(ref cell, ref m, ref spm, ref f);
+                cfg.Handler_Grid_BeforeCellActivate(s, e, ref m, ref spm, ref f);
+            };
+        }
+        public void SelectRows(RowSelectionMode mode, bool flag = true)
+        {
+            if (_grid == null) return;
+            foreach (DataGridViewRow r in ((DataGridView)_grid).Rows)
+                r.Selected = mode == RowSelectionMode.All ? true : mode == RowSelectionMode.None ? false : !r.Selected;
+        }
+        public void CardView(bool card, bool flag) { if (_grid != null) _grid.DisplayLayout.Bands[0].CardView = card; }
+        public void DisplayDataAs(DataDisplayMode mode) { }
+        public void Print() { }
+        public void ColumnChooser() { }
+        public void ExcelCopy() { if (_grid != null && _grid.GetClipboardContent() != null) Clipboard.SetDataObject(_grid.GetClipboardContent()); }
+        public void ExcelPaste() { }
+        public void ExcelUndo() { RejectChanges(); }
+        public void FilteringOnOff() { }
+        public void AutoFill() { }
+        public void AttachFile() { }
+        /// <summary>Remembers the selected rows for PasteRows.</summary>
+        public void CopyRows() { _copied.Clear(); _copied.AddRange(GetSelectedRowsEdd()); }
+        /// <summary>Adds a copy of each copied row, without the columns marked not to copy (and the location unless withLocation).</summary>
+        public void PasteRows(bool withLocation)
+        {
+            foreach (DataRow r in _copied)
+            {
+                DataRow m = _master.NewRow();
+                foreach (DataColumn c in _master.Columns)
+                    if (!_noCopy.Contains(c.ColumnName) && (withLocation || c.ColumnName != "sys_loc_code") && !(c.AutoIncrement)) m[c] = r[c.ColumnName];
+                _master.Rows.Add(m);
+            }
+        }
+        public bool GetAttachmentData(ref DataRow parentRow, ref DataRow extraData, bool flag)
+        {
+            var sel = GetSelectedRowsEdd();
+            parentRow = sel.FirstOrDefault();
+            extraData = null;
+            return parentRow != null;
+        }
+        public List<LiteForm> GetLiteForms(string name, ref string errorText) { return new List<LiteForm> { new LiteForm(name, _master) }; }
+        public void AddToLiteForm_Master(LiteForm form, string caption) { form.Tables.Add(_master); }
+        public void AddToLiteForm_Detail(LiteForm form, string caption, bool flag) { form.Tables.Add(_master); }
+        private IEnumerable<DataRow> RowsOf(DataRow locationRow)
+        {
+            if (_master == null || locationRow == null || !_master.Columns.Contains("sys_loc_code")) return Enumerable.Empty<DataRow>();
+            return _master.Select().Where(r => Convert.ToString(r["sys_loc_code"]) == Convert.ToString(locationRow["sys_loc_code"]) && !(_format != null && _format.Edd.IsCommentRow(r)));
+        }
+        public int TabRowsCount(DataRow locationRow) { return RowsOf(locationRow).Count(); }
+        public bool HasSPMRows(DataRow locationRow) { return false; }
+        public bool TabInError(DataRow locationRow) { return TabHasError != null && RowsOf(locationRow).Any(TabHasError); }
+    }
+}

@@ -1,0 +1,22 @@
+// Stand-in for the host's geology sample/specimen tab: samples above, their specimens below.
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinGrid;
+using SyreRa.EDGE.Data;
+namespace SyreRa.EDGE.GenericForms.Forms
+{
+    public class TabFieldSampleSpecimen : TabGenericProxyMulti
+    {
+        private readonly DataTableProxyMulti _specimen = new DataTableProxyMulti();
+        private readonly UltraGrid _specimenGrid = new UltraGrid { Dock = DockStyle.Bottom, Height = 200 };
+        public TabFieldSampleSpecimen(IFormatInfoGeo fi, object tabName) : base(fi.GetTableGeoSample(), DataTableProxyMulti.SpmTables.None, System.Convert.ToString(tabName))
+        {
+            _specimen.TableNameMaster = fi.GetTableGeoSampleSpecimen();
+            Controls.Add(_specimenGrid);
+            _specimen.AssignUltraGrid(_specimenGrid, this);
+        }
+        public DataTableProxyMulti GetProxySample { get { return GetProxy; } }
+        public DataTableProxyMulti GetProxySpecimen { get { return _specimen; } }
+        public override void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { base.Handler_AfterFormatOpened(sender, e); _specimen.Handler_AfterFormatOpened(sender, e); }
+        public override void Handler_AfterEddOpen(object sender, EventArgsEdd e) { base.Handler_AfterEddOpen(sender, e); _specimen.Handler_BeforeEddOpened(sender, e); _specimen.Handler_AfterEddOpened(sender, e); }
+    }
+}

@@ -1,0 +1,32 @@
+// Stand-in for the host's EDP helpers: remaps and unrelated-row clean-up.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using SyreRa.EDP;
+namespace SyreRa.EDGE.Helpers
+{
+    public static class EdpHelper
+    {
+        /// <summary>The internal value of a remap (rvf table rt_remap: group, column, external value, internal value), else the value.</summary>
+        public static string GetRemapInternal(string group, string column, string value, EddPackage rvf)
+        {
+            DataTable t = rvf == null ? null : rvf.Tables["rt_remap"];
+            if (t == null) return value;
+            var r = t.Select().FirstOrDefault(x => Convert.ToString(x["remap_group"]) == group && Convert.ToString(x["remap_column"]) == column && Convert.ToString(x["external_value"]) == value);
+            return r == null ? value : Convert.ToString(r["internal_value"]);
+        }
+        /// <summary>Deletes rows of task-less tables whose location no kept task row uses.</summary>
+        public static void DeleteUnrelatedNonTaskRows(EddFormatDefinition edd, FormatInfoEQEDD fi)
+        {
+            string task = fi.GetTaskCodeKey(), loc = fi.GetLocationColKey();
+            var used = new HashSet<string>();
+            foreach (DataTable t in edd.Tables)
+                if (t.Columns.Contains(task) && t.Columns.Contains(loc))
+                    foreach (DataRow r in t.Select()) used.Add(Convert.ToString(r[loc]));
+            foreach (DataTable t in edd.Tables)
+                if (!t.Columns.Contains(task) && t.Columns.Contains(loc) && t.TableName != fi.GetLocationTableKey())
+                    foreach (DataRow r in t.Select().Where(r => !edd.IsCommentRow(r) && !used.Contains(Convert.ToString(r[loc])))) r.Delete();
+        }
+    }
+}

@@ -1,0 +1,9 @@
+// Stand-in for the host's tab form for the touch interface: its input fields.
+using System.Collections.Generic;
+namespace SyreRa.EDGE
+{
+    public interface ITabFormTouchUI : Forms.ITabForm, Forms.ITabFormTables
+    {
+        List<IUserInputField> GetUserInputFields();
+    }
+}

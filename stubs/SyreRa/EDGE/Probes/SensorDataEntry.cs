@@ -1,0 +1,9 @@
+// Stand-in for the host's probe reading entry: a parameter and its value.
+namespace SyreRa.EDGE.Probes
+{
+    public class SensorDataEntry
+    {
+        public string Parameter { get; set; }
+        public object Value { get; set; }
+    }
+}

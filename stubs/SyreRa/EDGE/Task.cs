@@ -1,0 +1,36 @@
+// Stand-in for the host's task: a task row of the EDD, deleting its data for sign-and-submit.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using SyreRa.EDP;
+namespace SyreRa.EDGE
+{
+    public class Task : IComparable<Task>
+    {
+        public Task(DataRow row, FormatInfoEQEDD fi) { Row = row; Code = Convert.ToString(row[fi.GetTaskCodeKey()]); }
+        public DataRow Row { get; private set; }
+        public string Code { get; private set; }
+        /// <summary>Deletes the rows of every table keyed by this task's code.</summary>
+        public void DeleteTaskData(EddFormatDefinition edd, FormatInfoEQEDD fi)
+        {
+            string key = fi.GetTaskCodeKey();
+            foreach (DataTable t in edd.Tables)
+                if (t.Columns.Contains(key))
+                    foreach (DataRow r in t.Select().Where(r => !edd.IsCommentRow(r) && Convert.ToString(r[key]) == Code)) r.Delete();
+        }
+        /// <summary>Deletes the rows of tasks not in the list.</summary>
+        public static void DeleteOtherTaskRows(List<Task> tasks, EddFormatDefinition edd, FormatInfoEQEDD fi)
+        {
+            string key = fi.GetTaskCodeKey();
+            var keep = new HashSet<string>(tasks.Select(t => t.Code));
+            foreach (DataTable t in edd.Tables)
+                if (t.Columns.Contains(key))
+                    foreach (DataRow r in t.Select().Where(r => !edd.IsCommentRow(r) && !r.IsNull(key) && !keep.Contains(Convert.ToString(r[key])))) r.Delete();
+        }
+        public int CompareTo(Task other) { return string.Compare(Code, other == null ? null : other.Code, StringComparison.Ordinal); }
+        public override bool Equals(object obj) { var t = obj as Task; return t != null && t.Code == Code; }
+        public override int GetHashCode() { return (Code ?? "").GetHashCode(); }
+        public override string ToString() { return Code; }
+    }
+}

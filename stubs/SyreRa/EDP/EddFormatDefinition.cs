@@ -30,6 +30,7 @@ namespace SyreRa.EDP
             set.Compile();
             ReadXmlSchema(FileName);
             DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(FileName);
+            UseEddTables();
         }
 
         /// <summary>The format's custom handler (set by the host when it opens the format).</summary>
@@ -51,6 +52,20 @@ namespace SyreRa.EDP
         public bool SignAndSave(MemoryStream stream, string user, string hashedPassword, string dateFormat, string timeFormat)
         {
             throw new NotImplementedException("SignAndSave");
+        }
+
+        /// <summary>Replaces the tables read from the schema by EddTables (group from the table's msprop:Group).</summary>
+        private void UseEddTables()
+        {
+            Relations.Clear();
+            foreach (DataTable t in Tables.Cast<DataTable>().ToList())
+            {
+                foreach (var fk in t.Constraints.OfType<ForeignKeyConstraint>().ToList()) t.Constraints.Remove(fk);
+                var e = new EddTable(t.TableName) { Group = t.ExtendedProperties["Group"] as string ?? "" };
+                e.Merge(t, false, MissingSchemaAction.AddWithKey);
+                Tables.Remove(t);
+                Tables.Add(e);
+            }
         }
     }
 }

@@ -167,6 +167,7 @@ namespace SyreRa.EDGE.Data
         {
             _grid = grid;
             grid.AutoGenerateColumns = true;
+            grid.ColumnAdded += (s, e) => { if (e.Column.Name == LinkColumn) e.Column.Visible = false; };
             grid.DataSource = this;
             grid.DataBindingComplete += (s, e) =>
             {

@@ -4,6 +4,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Collections.Generic;
+using System.Reflection;
 using System.Data;
 using System.Windows.Forms;
 using SyreRa.EDP;
@@ -45,6 +46,7 @@ namespace SyreRa.EDGE.Forms
             Edd = new EddFormatDefinition(xsd);
             Text = "EDGE - " + Edd.Name;
             ShowTables();
+            OpenFormatInfo();
         }
 
         private void ShowTables()
@@ -75,5 +77,82 @@ namespace SyreRa.EDGE.Forms
         public void OpenEddDialog() { }
         /// <summary>Saves the EDD to its file.</summary>
         public void SaveEdd() { }
+
+        public FormatInfoEQEDD FormatInfo { get; private set; }
+        public List<ITabForm> TabForms { get; } = new List<ITabForm>();
+
+        /// <summary>The format's info class: a FormatInfoEQEDD subclass in the program's assemblies.</summary>
+        private static Type FindFormatInfoType()
+        {
+            foreach (string dll in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll"))
+                try { Assembly.LoadFrom(dll); } catch (BadImageFormatException) { }
+            return AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
+                .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
+                .FirstOrDefault(t => typeof(FormatInfoEQEDD).IsAssignableFrom(t) && t != typeof(FormatInfoEQEDD) && !t.IsAbstract);
+        }
+
+        /// <summary>Runs a tab's handler; a failing tab writes its error to the message bar.</summary>
+        private void Call(ITabForm tab, string what, Action action)
+        {
+            try { action(); }
+            catch (Exception ex) { _intelligentBar.AddLine(tab.Name + " " + what + ": " + ex.GetType().Name + ": " + ex.Message); Console.Error.WriteLine(tab.Name + " " + what + ": " + ex); }
+        }
+
+        /// <summary>Creates the format info, one tab per name it can create (tab order first), and
+        /// hands every tab the format and the EDD.</summary>
+        private void OpenFormatInfo()
+        {
+            Controls.Add(_locationChooser);
+            Controls.Add(_taskChooser);
+            Controls.Add(_intelligentBar);
+            Format.Edd = Edd;
+            Format.Rvf = Edd.package;
+            Type type = FindFormatInfoType();
+            if (type == null) return;
+            FormatInfo = (FormatInfoEQEDD)Activator.CreateInstance(type);
+            FormatInfo.Format = Format;
+            Format.FormatInfo = FormatInfo;
+            if (Edd.Tables.Contains(FormatInfo.GetLocationTableKey())) _locationChooser.DataSource = new DataView(Edd.Tables[FormatInfo.GetLocationTableKey()]);
+            var provider = FormatInfo as IFormatInfoTabProvider;
+            var names = FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Distinct().ToList();
+            int index = 0;
+            foreach (string name in names)
+            {
+                if (provider == null || !provider.CanCreateITabForm(name)) continue;
+                ITabForm tab = null;
+                try { tab = provider.CreateITabForm(name); }
+                catch (Exception ex) { _intelligentBar.AddLine(name + ": " + ex.GetType().Name + ": " + ex.Message); }
+                if (tab == null) continue;
+                Form form = tab.Form ?? tab as Form;
+                form.TopLevel = false;
+                form.FormBorderStyle = FormBorderStyle.None;
+                form.Dock = DockStyle.Fill;
+                var page = new TabPage(Format.Config.GetTabCaption(name)) { Name = name, Tag = tab };
+                page.Controls.Add(form);
+                form.Visible = true;
+                Tabs.TabPages.Insert(index++, page);
+                TabForms.Add(tab);
+            }
+            var fe = new EventArgsFormat(Format);
+            var ee = new EventArgsEdd(Edd, Format.Rvf);
+            FormatInfo.Handler_AfterFormatOpened(this, fe);
+            foreach (ITabForm tab in TabForms) Call(tab, "AfterFormatOpened", () => tab.Handler_AfterFormatOpened(this, fe));
+            foreach (ITabForm tab in TabForms) Call(tab, "BeforeEddOpen", () => tab.Handler_BeforeEddOpen(this, ee));
+            foreach (ITabForm tab in TabForms) Call(tab, "AfterEddOpen", () => tab.Handler_AfterEddOpen(this, ee));
+            Tabs.Selected += (s, e) =>
+            {
+                var selected = e.TabPage == null ? null : e.TabPage.Tag as ITabForm;
+                foreach (ITabForm tab in TabForms) Call(tab, "AfterTabSelected", () => tab.Handler_AfterTabSelected(this, selected));
+            };
+            _locationChooser.SelectedIndexChanged += (s, e) =>
+            {
+                foreach (ITabForm tab in TabForms) Call(tab, "AfterLocationSelected", () => tab.Handler_AfterLocationSelected(this, _locationChooser));
+            };
+            _taskChooser.AfterTaskSelected += (s, e) =>
+            {
+                foreach (ITabForm tab in TabForms) Call(tab, "AfterTaskFilterChanged", () => tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter()));
+            };
+            if (Tabs.TabPages.Count > 0) { Tabs.SelectedIndex = 0; var first = Tabs.TabPages[0].Tag as ITabForm; foreach (ITabForm tab in TabForms) Call(tab, "AfterTabSelected", () => tab.Handler_AfterTabSelected(this, first)); }
+        }
     }
 }

@@ -15,7 +15,6 @@ namespace Infragistics.Win.UltraWinGrid
         }
         public bool HiddenResolved { get { return !Row.Visible; } }
         public bool Selected { get { return Row.Selected; } set { Row.Selected = value; } }
-        public UltraGridCell GetCell(string key) { return new UltraGridCell(Row.Cells[key]); }
         public override bool Equals(object obj) { var r = obj as UltraGridRow; return r != null && r.Row == Row; }
         public override int GetHashCode() { return Row.GetHashCode(); }
     }

@@ -4,7 +4,5 @@ namespace Infragistics.Win.UltraWinStatusBar
     public class ProgressBarInfo
     {
         public int Value { get; set; }
-        public int Minimum { get; set; }
-        public int Maximum { get; set; } = 100;
     }
 }

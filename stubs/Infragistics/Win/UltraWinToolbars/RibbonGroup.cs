@@ -7,7 +7,6 @@ namespace Infragistics.Win.UltraWinToolbars
         public string Key { get; private set; }
         public string Caption { get; set; }
         public RibbonToolSize PreferredToolSize { get; set; }
-        public bool Visible { get; set; } = true;
         public ToolsCollection Tools { get; } = new ToolsCollection();
     }
 }

@@ -10,6 +10,5 @@ namespace Infragistics.Win.UltraWinToolbars
         public string Category { get; set; }
         public ToolDisplayStyle DisplayStyle { get; set; }
         public AppearancesSmall AppearancesSmall { get; } = new AppearancesSmall();
-        public AppearancesSmall AppearancesLarge { get; } = new AppearancesSmall();
     }
 }

@@ -16,8 +16,6 @@ namespace Infragistics.Win.UltraWinToolbars
         public void AddRange(ToolBase[] tools) { _tools.AddRange(tools); }
         public void Remove(ToolBase tool) { _tools.Remove(tool); }
         public void Clear() { _tools.Clear(); }
-        public event EventHandler Changed;
-        internal void OnChanged() { Changed?.Invoke(this, EventArgs.Empty); }
         public IEnumerator<ToolBase> GetEnumerator() { return _tools.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }

@@ -128,6 +128,23 @@ namespace SyreRa.EDGE.Data
             }
             base.OnColumnChanged(e);
         }
+        /// <summary>A row added in the grid becomes a new EDD master row.</summary>
+        protected override void OnRowChanged(DataRowChangeEventArgs e)
+        {
+            if (!_syncing && e.Action == DataRowAction.Add && _master != null && e.Row[LinkColumn] == DBNull.Value)
+            {
+                _syncing = true;
+                try
+                {
+                    DataRow m = _master.NewRow();
+                    foreach (DataColumn c in Columns) if (c.ColumnName != LinkColumn) m[GetColumnNameMasterFromProxy(c.ColumnName)] = e.Row[c];
+                    _master.Rows.Add(m);
+                    e.Row[LinkColumn] = m;
+                }
+                finally { _syncing = false; }
+            }
+            base.OnRowChanged(e);
+        }
         protected override void OnRowDeleted(DataRowChangeEventArgs e)
         {
             base.OnRowDeleted(e);
@@ -167,7 +184,7 @@ namespace SyreRa.EDGE.Data
         {
             _grid = grid;
             grid.AutoGenerateColumns = true;
-            grid.ColumnAdded += (s, e) => { if (e.Column.Name == LinkColumn) e.Column.Visible = false; };
+            grid.ColumnAdded += (s, e) => { e.Column.Visible = e.Column.Name != LinkColumn; if (Columns.Contains(e.Column.Name)) e.Column.HeaderText = Columns[e.Column.Name].Caption; };
             grid.DataSource = this;
             grid.DataBindingComplete += (s, e) =>
             {

@@ -8,13 +8,13 @@ namespace SyreRa.EDGE.Helpers
 {
     public static class EdpHelper
     {
-        /// <summary>The internal value of a remap (rvf table rt_remap: group, column, external value, internal value), else the value.</summary>
-        public static string GetRemapInternal(string group, string column, string value, EddPackage rvf)
+        /// <summary>The internal value of a remap (reference table rt_remap_detail: remap_code, external_field, external_value, internal_value), else the value.</summary>
+        public static string GetRemapInternal(string remapCode, string externalField, string value, EddPackage rvf)
         {
-            DataTable t = rvf == null ? null : rvf.Tables["rt_remap"];
+            DataTable t = rvf == null ? null : rvf.Tables["rt_remap_detail"];
             if (t == null) return value;
-            var r = t.Select().FirstOrDefault(x => Convert.ToString(x["remap_group"]) == group && Convert.ToString(x["remap_column"]) == column && Convert.ToString(x["external_value"]) == value);
-            return r == null ? value : Convert.ToString(r["internal_value"]);
+            var r = t.Select().Where(x => Convert.ToString(x["remap_code"]) == remapCode && Convert.ToString(x["external_field"]) == externalField && Convert.ToString(x["external_value"]) == value).ToList();
+            return r.Count == 1 && !string.IsNullOrEmpty(Convert.ToString(r[0]["internal_value"])) ? Convert.ToString(r[0]["internal_value"]).Trim() : value;
         }
         /// <summary>Deletes rows of task-less tables whose location no kept task row uses.</summary>
         public static void DeleteUnrelatedNonTaskRows(EddFormatDefinition edd, FormatInfoEQEDD fi)

@@ -3,7 +3,5 @@ namespace SyreRa.EDGE.Probes
 {
     public class SensorDataEntry
     {
-        public string Parameter { get; set; }
-        public object Value { get; set; }
     }
 }

@@ -168,7 +168,7 @@ Public Class TabWellConstruction
     ''' so a call before a format is opened leaves them out for good. The two default unit combos
     ''' are added as plain input fields because no binder covers them.
     ''' </summary>
-    Public Function GetUserInputFields() As List(Of IUserInputField) Implements ITabForm.GetUserInputFields
+    Public Function GetUserInputFields() As List(Of IUserInputField) Implements ITabFormTouchUI.GetUserInputFields
         If dmUserInputFields Is Nothing Then
             dmUserInputFields = New List(Of IUserInputField)()
             Dim controlsList As List(Of Control) = SyreRa.EDGE.Helpers.ControlHelper.GetControls(Me)
@@ -405,11 +405,11 @@ Public Class TabWellConstruction
         MessageBox.Show("N/A")
     End Sub
 
-    Public Function GetUsedTableNames() As List(Of String) Implements ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As List(Of String) Implements ITabFormTables.GetUsedTableNames
         Return New List(Of String)
     End Function
 
-    Public Function IsCompatibleFormat(aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(aFormat As SyreRa.EDGE.Format) As Boolean Implements ITabFormTables.IsCompatibleFormat
         Return BaseFormMenu.CheckCompatibleFormat(aFormat, GetUsedTableNames)
     End Function
 #Region "Updating the Tab's Data"
@@ -471,7 +471,7 @@ Public Class TabWellConstruction
     ''' matching row. The new row gets the location key here, and PopulateRow is left to fill the
     ''' binder's own columns. Nothing is created when no location is displayed.
     ''' </summary>
-    Private Sub Handler_NoRowPresentForDataEntry(ByVal sender As IControlRowBinder, value As String)
+    Private Sub Handler_NoRowPresentForDataEntry(ByRef sender As IControlRowBinder, value As String)
         If dmRowLocation Is Nothing Then Return
         Dim tblWell As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = tblWell.NewRow()
@@ -487,7 +487,7 @@ Public Class TabWellConstruction
     ''' filter pack row exists. For example, total_depth 30 with a filter pack ending at 25 gives a
     ''' backfill from 25 to 30. dmRowLocation is read directly, so a location must be displayed.
     ''' </summary>
-    Private Sub Handler_NoRowPresentForDataEntryBackfillBase(ByVal sender As IControlRowBinder, value As String)
+    Private Sub Handler_NoRowPresentForDataEntryBackfillBase(ByRef sender As IControlRowBinder, value As String)
 
         Dim tblWellConstruction As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = tblWellConstruction.NewRow()
@@ -512,7 +512,7 @@ Public Class TabWellConstruction
     ''' start. A screen ending at 20 and an end cap starting at 22 give a sump from 20 to 22. Any
     ''' value not found stays null.
     ''' </summary>
-    Private Sub Handler_NoRowPresentForDataEntrySump(ByVal sender As IControlRowBinder, value As String)
+    Private Sub Handler_NoRowPresentForDataEntrySump(ByRef sender As IControlRowBinder, value As String)
 
         Dim tblWellConstruction As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = tblWellConstruction.NewRow()

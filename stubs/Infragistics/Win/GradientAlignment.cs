@@ -1,5 +1,5 @@
 // Stand-in for the Infragistics enum GradientAlignment.
 namespace Infragistics.Win
 {
-    public enum GradientAlignment { Default, Element }
+    public enum GradientAlignment { Default, Element, Client, Form }
 }

@@ -1,16 +1,11 @@
 // Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows,
 // cells and events mapped onto its own.
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace Infragistics.Win.UltraWinGrid
 {
-    public delegate void CellEventHandler(object sender, CellEventArgs e);
-    public delegate void RowEventHandler(object sender, RowEventArgs e);
-    public delegate void ClickCellEventHandler(object sender, ClickCellEventArgs e);
-    public delegate void CancelableCellEventHandler(object sender, CancelableCellEventArgs e);
-    public delegate void InitializeLayoutEventHandler(object sender, InitializeLayoutEventArgs e);
-
     public class UltraGrid : DataGridView
     {
         private readonly Dictionary<object, UltraGridRow> _rows = new Dictionary<object, UltraGridRow>();
@@ -29,6 +24,17 @@ namespace Infragistics.Win.UltraWinGrid
         public event CancelableCellEventHandler BeforeCellActivate;
         public event InitializeLayoutEventHandler InitializeLayout;
         public event AfterSelectChangeEventHandler AfterSelectChange;
+
+        public UltraGridRow ActiveRow
+        {
+            get { return CurrentRow == null ? null : Wrap(CurrentRow); }
+            set { var r = value == null ? null : value.GridRow(); CurrentCell = r == null ? null : r.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => c.Visible); }
+        }
+        public UltraGridCell ActiveCell
+        {
+            get { return CurrentCell == null ? null : Cell(CurrentCell.RowIndex, CurrentCell.ColumnIndex); }
+            set { CurrentCell = value == null ? null : value.Row.GridRow().Cells[value.Column.GridColumn.Index]; }
+        }
 
         public void DataBind() { if (BindingContext == null) BindingContext = new BindingContext(); }
 
@@ -59,7 +65,7 @@ namespace Infragistics.Win.UltraWinGrid
         {
             _rows.Clear();
             base.OnDataSourceChanged(e);
-            if (DataSource != null) InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs());
+            if (DataSource != null) InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout));
         }
 
         protected override void OnCellValueChanged(DataGridViewCellEventArgs e)

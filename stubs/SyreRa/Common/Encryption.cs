@@ -1,4 +1,4 @@
-// Stand-in for the host's encryption of format files (.xse): AES with this stand-in's own key.
+// Stand-in for the host's encryption of format files (.xse): AES with this stand-in's own key; and of a user's secrets.
 using System.IO;
 using System.Security.Cryptography;
 using System.Text;
@@ -7,6 +7,10 @@ namespace SyreRa.Common
 {
     public static class Encryption
     {
+        /// <summary>A user's secret, protected for the current user (Windows data protection), as Base64.</summary>
+        public static string EncryptStringBase64(string s) { return System.Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(s ?? ""), null, DataProtectionScope.CurrentUser)); }
+        public static string DecryptStringBase64(string s) { return Encoding.UTF8.GetString(ProtectedData.Unprotect(System.Convert.FromBase64String(s), null, DataProtectionScope.CurrentUser)); }
+
         private static Aes Create()
         {
             var aes = Aes.Create();

@@ -1,6 +1,9 @@
-// Stand-in for the host's control-row binder: shows a column of the bound rows in a control and writes edits back; typing with no row bound raises NoRowPresentForDataEntry.
+// Stand-in for the host's control-row binder: shows a column of the bound rows (the first meeting its conditions) in a
+// control and writes edits back; typing with no row bound raises NoRowPresentForDataEntry.
 using System;
+using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using System.Windows.Forms;
 using SyreRa.EDP;
 using SyreRa.EDGE.Objects;
@@ -9,11 +12,16 @@ namespace SyreRa.EDGE
     public class ControlRowBinder : IControlRowBinder, IUserInputField
     {
         private readonly string _table, _column;
+        private readonly Dictionary<string, string> _conditions = new Dictionary<string, string>();
+        private readonly Dictionary<string, object> _newRowValues = new Dictionary<string, object>();
         private DataRow[] _rows = new DataRow[0];
         private bool _showing;
 
         public ControlRowBinder(ref Control control, ref EddFormatDefinition edd, string table, string column)
             : this(control, table, column) { }
+
+        public ControlRowBinder(Control control, EddFormatDefinition edd, string table, string column, string caption)
+            : this(control, table, column) { Caption = caption; }
 
         protected ControlRowBinder(Control control, string table, string column)
         {
@@ -25,6 +33,10 @@ namespace SyreRa.EDGE
 
         public event IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowPresentForDataEntry;
         public Control Control { get; private set; }
+        public string Caption { get; private set; }
+        public string TableName { get { return _table; } }
+        public string ColumnName { get { return _column; } }
+        public bool IgnoreControlEvents { get; set; }
         public bool AllowNoRowDataEntry { get; set; }
         public bool Enabled { get { return Control.Enabled; } set { Control.Enabled = value; } }
 
@@ -32,9 +44,13 @@ namespace SyreRa.EDGE
         public void ClearRow() { _rows = new DataRow[0]; Show(null); }
         public void Reset() { ClearRow(); }
 
+        /// <summary>Only rows of the binder's table whose column holds the value are shown; a new row gets the value.</summary>
+        public void AddCondition(string column, string value) { _conditions[column] = value; _newRowValues[column] = value; }
+        public void AddNewRowValue(string column, object value) { _newRowValues[column] = value; }
+
         public void DisplayRows(ref DataRow[] rows)
         {
-            _rows = rows ?? new DataRow[0];
+            _rows = (rows ?? new DataRow[0]).Where(r => _conditions.Count == 0 || (r.RowState != DataRowState.Deleted && r.Table.TableName == _table && _conditions.All(c => System.Convert.ToString(r[c.Key]) == c.Value))).ToArray();
             var row = GetRow();
             Show(row == null || !row.Table.Columns.Contains(_column) || row.IsNull(_column) ? null : row[_column]);
         }
@@ -42,9 +58,12 @@ namespace SyreRa.EDGE
         /// <summary>Writes the control's value into the row and binds the control to it.</summary>
         public void PopulateRow(ref DataRow row)
         {
+            foreach (var v in _newRowValues) if (row.Table.Columns.Contains(v.Key)) row[v.Key] = v.Value ?? DBNull.Value;
             _rows = new[] { row };
             Write(ReadValue());
         }
+
+        public static IControlRowBinder GetBinderForControl(List<IControlRowBinder> binders, Control control) { return binders.FirstOrDefault(b => b.Control == control); }
 
         protected virtual void Hook(Control control)
         {
@@ -73,7 +92,7 @@ namespace SyreRa.EDGE
 
         protected void Edited(object sender, EventArgs e)
         {
-            if (_showing) return;
+            if (_showing || IgnoreControlEvents) return;
             string value = ReadValue();
             if (_rows.Length == 0)
             {

@@ -1,4 +1,4 @@
-// Stand-in for the host's format event arguments.
+// Stand-in for the host's event data of a format event.
 using System;
 namespace SyreRa.EDGE
 {

@@ -1,4 +1,4 @@
-// Stand-in for the host's task filter event arguments.
+// Stand-in for the host's event data of a task filter change.
 using System;
 namespace SyreRa.EDGE
 {

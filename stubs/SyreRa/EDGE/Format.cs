@@ -26,7 +26,20 @@ namespace SyreRa.EDGE
             Rvf = new EddPackage();
             if (File.Exists(rvf)) Rvf.ReadXml(rvf);
             Config = new Config(Path.Combine(FormatFolder, FormatName + "_Config.xml")) { Edd = Edd };
-            FormatInfo = new FormatInfoEQEDD { Format = this };
+            Type type = FindFormatInfoType();
+            FormatInfo = type == null ? new FormatInfoEQEDD() : (FormatInfoEQEDD)Activator.CreateInstance(type);
+            FormatInfo.Format = this;
+            Edd.package = Rvf;
+        }
+
+        /// <summary>The format's info class: a FormatInfoEQEDD subclass in the program's assemblies.</summary>
+        private static Type FindFormatInfoType()
+        {
+            foreach (string dll in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll"))
+                try { System.Reflection.Assembly.LoadFrom(dll); } catch (BadImageFormatException) { }
+            return AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
+                .SelectMany(a => { try { return a.GetTypes(); } catch (System.Reflection.ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
+                .FirstOrDefault(t => typeof(FormatInfoEQEDD).IsAssignableFrom(t) && t != typeof(FormatInfoEQEDD) && !t.IsAbstract);
         }
 
         public string FormatFolder { get; private set; }

@@ -5,6 +5,7 @@ namespace SyreRa.EDGE
     public interface IApplicationComponentTaskChooser
     {
         Task GetTask();
+        string GetTaskCode();
         List<Task> GetTasks();
     }
 }

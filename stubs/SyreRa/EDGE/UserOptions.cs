@@ -9,7 +9,7 @@ namespace SyreRa.EDGE
         private static readonly string File = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "EDGE", "UserOptions.xml");
         private readonly string _prefix;
 
-        public UserOptions(string formTypeName, string user) { _prefix = user + "|" + formTypeName + "|"; }
+        public UserOptions(string formTypeName, SyreRa.Common.CurrentUser user) { _prefix = user.Name + "|" + formTypeName + "|"; }
 
         private static DataTable Load()
         {

@@ -1,5 +1,9 @@
 // Stand-in for the host's field chemistry control: a grid of the field results of the chosen samples, over a master/detail proxy.
+using System;
 using System.Collections.Generic;
+using System.Data;
+using SyreRa.EDGE.Forms;
+using SyreRa.EDGE.Probes;
 using System.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinGrid;
@@ -28,6 +32,14 @@ namespace SyreRa.EDGE
         public bool DefaultDeleteAnswerIsYes { get { return _proxy.DefaultDeleteAnswerIsYes; } set { _proxy.DefaultDeleteAnswerIsYes = value; } }
 
         public DataTableProxyMulti GetProxy() { return _proxy; }
+        public void SetGridSamples(UltraGrid grid) { }
+        public int GetRowCount() { return _proxy.Rows.Count; }
+        public void Handler_AfterTabSelected(object sender, ITabForm tab, bool isSelf) { _proxy.Handler_AfterTabSelected(sender, tab, isSelf); }
+        public bool IsValidToReceiveSensorData(ref string msg) { msg = _proxy.Rows.Count == 0 ? "No sample selected." : null; return _proxy.Rows.Count > 0; }
+        public void DisplayData(ref UltraGrid grid, bool flag) { }
+        public void MergeData(ref DataRow row, string col, object value) { row[col] = value ?? DBNull.Value; }
+        public void ReceiveSensorData(ref SensorData sd) { }
+        public void ReceiveSensorDataEntry(ref List<SensorDataEntry> sde) { }
         public UltraGrid GetChemistryGrid() { return _grid; }
         public void FormReadOnly(bool readOnly) { _grid.ReadOnly = readOnly; }
 

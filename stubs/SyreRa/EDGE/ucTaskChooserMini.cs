@@ -1,4 +1,5 @@
 // Stand-in for the host's task chooser: a drop-down of the EDD's task codes; the chosen one is the current task.
+using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
@@ -29,6 +30,9 @@ namespace SyreRa.EDGE
         }
 
         public Task GetTask() { return SelectedItem as Task; }
+        public string GetTaskCode() { var task = GetTask(); return task == null ? null : task.TaskCode; }
+        public event EventHandler AfterTaskSelected;
+        protected override void OnSelectedIndexChanged(EventArgs e) { base.OnSelectedIndexChanged(e); AfterTaskSelected?.Invoke(this, e); }
         public List<Task> GetTasks() { return new List<Task>(_tasks); }
     }
 }

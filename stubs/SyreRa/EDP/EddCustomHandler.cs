@@ -14,6 +14,8 @@ namespace SyreRa.EDP
         public virtual void AddDataHandlers(ref EddFormatDefinition Efd) { }
         public virtual string ErrorMessage(EddErrors err) { return err.ToString(); }
         public virtual string edpSubmit_Url { get { return null; } }
+        /// <summary>The client of the submit web service at the URL.</summary>
+        public virtual SyreRa.enterprise.syrera.com.edpSubmit CreateEDPSubmit(string url) { return new SyreRa.enterprise.syrera.com.edpSubmit(url); }
         public virtual void Grid_AfterCellUpdate(object sender, object e, object edp) { }
         public virtual void Grid_ClickCellButton(object sender, object e, object edp) { }
         public virtual bool Open(string filename, ref EddFormatDefinition Efd, string tablename = "") { return false; }

@@ -64,6 +64,10 @@ namespace SyreRa.EDP
             private readonly DataTableCollection _tables;
             public EddTableCollection(DataTableCollection tables) { _tables = tables; }
             public EddTable this[string name] { get { return _tables[name] as EddTable; } }
+            public EddTable this[int index] { get { return _tables[index] as EddTable; } }
+            public int Count { get { return _tables.Count; } }
+            public void Remove(string name) { _tables.Remove(name); }
+            public void Remove(DataTable table) { _tables.Remove(table); }
             public bool Contains(string name) { return _tables.Contains(name); }
             public IEnumerator GetEnumerator() { return _tables.GetEnumerator(); }
         }
@@ -72,6 +76,28 @@ namespace SyreRa.EDP
         public EddPackage package { get; set; }
         public EddCustomHandler CustomHandler { get; set; }
         public string[] CommentIndicator { get; set; } = { "#" };
+
+        /// <summary>Saves the EDD with its schema, signed: the user, password hash and time in its properties.</summary>
+        public bool SignAndSave(string fileName, string user, string hashedPassword, string dateFormat, string timeFormat)
+        {
+            Sign(user, hashedPassword, dateFormat, timeFormat);
+            WriteXml(fileName, XmlWriteMode.WriteSchema);
+            return true;
+        }
+
+        public bool SignAndSave(MemoryStream stream, string user, string hashedPassword, string dateFormat, string timeFormat)
+        {
+            Sign(user, hashedPassword, dateFormat, timeFormat);
+            WriteXml(stream, XmlWriteMode.WriteSchema);
+            return true;
+        }
+
+        private void Sign(string user, string hashedPassword, string dateFormat, string timeFormat)
+        {
+            ExtendedProperties["signed_by"] = user;
+            ExtendedProperties["signature"] = hashedPassword;
+            ExtendedProperties["signed_at"] = System.DateTime.Now.ToString(dateFormat + " " + timeFormat);
+        }
 
         public EddTable GetTable(string name) { return Tables[name] as EddTable; }
 

@@ -19,6 +19,7 @@ namespace SyreRa.EDP
         public EddTable(string tableName) : base(tableName) { }
 
         public DataRow this[int index] { get { return Rows[index]; } }
+        public bool IsCommentRow(DataRow row) { var edd = DataSet as EddFormatDefinition; return edd != null && edd.IsCommentRow(row); }
         public string Group { get { return ExtendedProperties["Group"] as string ?? string.Empty; } }
 
         public void InitializeLoad()

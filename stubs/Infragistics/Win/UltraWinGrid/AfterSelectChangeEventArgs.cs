@@ -1,8 +1,9 @@
-// Stand-in for the Infragistics grid's after-select-change event arguments.
+// Stand-in for the Infragistics grid event data AfterSelectChangeEventArgs.
 using System;
 namespace Infragistics.Win.UltraWinGrid
 {
     public class AfterSelectChangeEventArgs : EventArgs
     {
+
     }
 }

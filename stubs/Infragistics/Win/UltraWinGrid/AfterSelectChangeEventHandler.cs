@@ -1,4 +1,4 @@
-// Stand-in for the Infragistics grid's after-select-change event delegate.
+// Stand-in for the Infragistics grid event delegate AfterSelectChangeEventHandler.
 namespace Infragistics.Win.UltraWinGrid
 {
     public delegate void AfterSelectChangeEventHandler(object sender, AfterSelectChangeEventArgs e);

@@ -13,6 +13,7 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridColumn this[string key] { get { return _columns.First(c => c.Key == key); } }
         public UltraGridColumn this[int index] { get { return _columns[index]; } }
         public int Count { get { return _columns.Count; } }
+        public bool Exists(string key) { return _columns.Any(c => c.Key == key); }
         public UltraGridColumn Add() { return _add(); }
         public IEnumerator<UltraGridColumn> GetEnumerator() { return _columns.GetEnumerator(); }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }

@@ -10,7 +10,8 @@ namespace Infragistics.Win.UltraWinGrid
         public int Count { get { return _rows.Count; } }
         public int VisibleRowCount { get { int n = 0; foreach (var r in _rows) { var g = r.GridRow(); if (g == null || g.Visible) n++; } return n; } }
         public UltraGridRow this[int index] { get { return _rows[index]; } }
-        public IEnumerator<UltraGridRow> GetEnumerator() { return _rows.GetEnumerator(); }
+        public RowEnumerator GetEnumerator() { return new RowEnumerator(_rows); }
+        IEnumerator<UltraGridRow> IEnumerable<UltraGridRow>.GetEnumerator() { return GetEnumerator(); }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 }

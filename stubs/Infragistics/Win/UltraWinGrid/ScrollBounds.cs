@@ -1,5 +1,5 @@
 // Stand-in for the Infragistics grid enum ScrollBounds.
 namespace Infragistics.Win.UltraWinGrid
 {
-    public enum ScrollBounds { Default, ScrollToFill }
+    public enum ScrollBounds { Default, ScrollToFill, ScrollToLastItem }
 }

@@ -17,6 +17,8 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridLayout DisplayLayout { get; private set; }
         public CheckedListSettings CheckedListSettings { get; } = new CheckedListSettings();
         public RowsCollection Rows { get { return new RowsCollection(_rows); } }
+        public object Value { get { return SelectedValue ?? (object)Text; } set { if (value == null) SelectedIndex = -1; else SelectedValue = value; } }
+        public event InitializeLayoutEventHandler InitializeLayout;
 
         public UltraGridRow SelectedRow
         {
@@ -37,6 +39,7 @@ namespace Infragistics.Win.UltraWinGrid
                 if (list == null) Items.Clear();
                 SelectedIndex = -1;
                 Text = text;
+                if (list != null && InitializeLayout != null) InitializeLayout(this, new InitializeLayoutEventArgs(DisplayLayout));
             }
         }
 

@@ -28,6 +28,7 @@ namespace Infragistics.Win.UltraWinGrid
         }
 
         public SortedColumnsCollection SortedColumns { get; private set; }
+        public bool CardView { get; set; }
 
         /// <summary>Columns of a combo: one per property of the listed objects.</summary>
         internal void SetColumns(PropertyDescriptorCollection properties, bool hidden)
@@ -41,18 +42,6 @@ namespace Infragistics.Win.UltraWinGrid
         public void PerformAutoResizeColumns(bool sizeHiddenColumns, PerformAutoSizeType type)
         {
             if (_grid != null && type != PerformAutoSizeType.None) _grid.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells);
-        }
-
-        public class SortedColumnsCollection
-        {
-            private readonly UltraGrid _grid;
-            public SortedColumnsCollection(UltraGrid grid) { _grid = grid; }
-            public void Clear() { }
-            public void Add(UltraGridColumn column, bool descending)
-            {
-                if (_grid != null && column.GridColumn.DataGridView == _grid)
-                    _grid.Sort(column.GridColumn, descending ? ListSortDirection.Descending : ListSortDirection.Ascending);
-            }
         }
     }
 }

@@ -12,6 +12,9 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridRow Row { get; private set; }
         public UltraGridColumn Column { get; private set; }
         public Appearance Appearance { get { return new Appearance(_cell.Style); } }
+        public ColumnStyle Style { get; set; }
+        public object ValueList { get { return _cell.Tag; } set { _cell.Tag = value; } }
+        public object ValueListResolved { get { return ValueList; } }
 
         public object Value
         {

@@ -21,7 +21,4 @@ namespace Infragistics.Win.UltraWinGrid
         public ValueList ValueList { get; set; }
         public object EditorComponent { get; set; }
     }
-
-    public enum ColumnStyle { Default, Edit, DropDownList }
-    public enum HeaderCheckBoxVisibility { Default, Never, Always }
 }

@@ -10,6 +10,7 @@ namespace Infragistics.Win.UltraWinGrid
         public List<UltraGridBand> Bands { get; private set; }
         public NewColumnLoadStyle NewColumnLoadStyle { get; set; }
         public Appearance Appearance { get; set; }
+        public AutoFitStyle AutoFitStyle { get; set; }
         public UIElementBorderStyle BorderStyle { get; set; }
         public DefaultableBoolean CaptionVisible { get; set; }
         public GroupByBox GroupByBox { get; } = new GroupByBox();

@@ -19,6 +19,9 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridRow(object listObject, UltraCombo combo) { _listObject = listObject; _combo = combo; }
 
         public object Tag { get; set; }
+        public int Index { get { var r = GridRow(); return r == null ? -1 : r.Index; } }
+        public bool HiddenResolved { get { return Hidden; } }
+        public bool Hidden { get { var r = GridRow(); return r != null && !r.Visible; } set { var r = GridRow(); if (r != null) r.Visible = !value; } }
         public object ListObject { get { var r = GridRow(); return r != null && r.DataBoundItem != null ? r.DataBoundItem : _listObject; } }
 
         /// <summary>The DataGridView row now showing this row's data.</summary>

@@ -1,5 +1,5 @@
 // Stand-in for the Infragistics grid enum ViewStyle.
 namespace Infragistics.Win.UltraWinGrid
 {
-    public enum ViewStyle { Default, SingleBand }
+    public enum ViewStyle { Default, SingleBand, MultiBand }
 }

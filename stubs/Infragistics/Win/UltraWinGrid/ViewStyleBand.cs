@@ -1,5 +1,5 @@
 // Stand-in for the Infragistics grid enum ViewStyleBand.
 namespace Infragistics.Win.UltraWinGrid
 {
-    public enum ViewStyleBand { Default, OutlookGroupBy }
+    public enum ViewStyleBand { Default, OutlookGroupBy, Vertical, Horizontal }
 }

@@ -1,4 +1,4 @@
-// Stand-in for the Infragistics properties of one instance of a tool.
+// Stand-in for the Infragistics properties of one placement of a tool.
 namespace Infragistics.Win.UltraWinToolbars
 {
     public class InstanceProps

@@ -6,6 +6,7 @@ namespace Infragistics.Win.UltraWinToolbars
         protected ToolBase(string key) { Key = key; SharedPropsInternal = new SharedProps(this); }
         public string Key { get; private set; }
         public object Tag { get; set; }
+        public string ForceApplyResources { get; set; }
         public SharedProps SharedPropsInternal { get; private set; }
         public SharedProps SharedProps { get { return SharedPropsInternal; } }
         public InstanceProps InstanceProps { get; } = new InstanceProps();

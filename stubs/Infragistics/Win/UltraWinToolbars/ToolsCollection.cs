@@ -15,7 +15,8 @@ namespace Infragistics.Win.UltraWinToolbars
                 var manager = _owner as UltraToolbarsManager;
                 if (manager != null) return manager;
                 var tool = _owner as ToolBase;
-                return tool != null ? tool.Manager : ((UltraToolbar)_owner).Manager;
+                var toolbar = _owner as UltraToolbar;
+                return tool != null ? tool.Manager : toolbar != null ? toolbar.Manager : null;
             }
         }
 

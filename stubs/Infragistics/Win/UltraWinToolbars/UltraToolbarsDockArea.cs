@@ -1,4 +1,4 @@
-// Stand-in for the Infragistics toolbars dock area: a WinForms ToolStrip showing the manager's toolbars (top area only).
+// Stand-in for the Infragistics toolbars dock area: a WinForms ToolStrip showing the manager's toolbars and ribbon groups (top area only).
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
@@ -11,6 +11,8 @@ namespace Infragistics.Win.UltraWinToolbars
         private DockedPosition _position;
 
         public UltraToolbarsDockArea() { GripStyle = ToolStripGripStyle.Hidden; Visible = false; }
+
+        public int InitialResizeAreaExtent { get; set; }
 
         public DockedPosition DockedPosition
         {
@@ -33,6 +35,12 @@ namespace Infragistics.Win.UltraWinToolbars
                 if (Items.Count > 0) Items.Add(new ToolStripSeparator());
                 foreach (var tool in toolbar.NonInheritedTools) Items.Add(MakeItem(tool, false));
             }
+            foreach (RibbonTab tab in _manager.Ribbon.Tabs)
+                foreach (RibbonGroup group in tab.Groups)
+                {
+                    if (Items.Count > 0) Items.Add(new ToolStripSeparator());
+                    foreach (var tool in group.Tools) Items.Add(MakeItem(tool, false));
+                }
             Visible = Items.Count > 0;
         }
 
@@ -64,6 +72,7 @@ namespace Infragistics.Win.UltraWinToolbars
             if (tool.SharedProps.AppearancesSmall.Appearance.FontData.Bold == DefaultableBoolean.True)
                 item.Font = new Font(Font, FontStyle.Bold);
             item.Enabled = tool.SharedProps.Enabled;
+            item.Visible = tool.SharedProps.Visible;
             return item;
         }
 

@@ -1,4 +1,5 @@
-// Stand-in for the Infragistics toolbars manager: holds the tools and toolbars, shows the toolbars in its top dock area (a ToolStrip) and raises ToolClick.
+// Stand-in for the Infragistics toolbars manager: holds the tools, toolbars and ribbon, shows the toolbars and the ribbon's
+// groups in its top dock area (a ToolStrip) and raises ToolClick.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -9,6 +10,7 @@ namespace Infragistics.Win.UltraWinToolbars
     {
         private bool _initializing, _pending;
 
+        public UltraToolbarsManager() : this(null) { }
         public UltraToolbarsManager(IContainer container)
         {
             if (container != null) container.Add(this);
@@ -19,6 +21,17 @@ namespace Infragistics.Win.UltraWinToolbars
         public ToolsCollection Tools { get; private set; }
         public UltraToolbarsCollection Toolbars { get; private set; }
         public int DesignerFlags { get; set; }
+        public Appearance Appearance { get; set; } = new Appearance();
+        public DefaultableBoolean IsGlassSupported { get; set; }
+        public bool LockToolbars { get; set; }
+        public bool Office2007UICompatibility { get; set; }
+        public OptionSetsCollection OptionSets { get; } = new OptionSetsCollection();
+        public Ribbon Ribbon { get; } = new Ribbon();
+        public bool ShowQuickCustomizeButton { get; set; }
+        public ToolbarStyle Style { get; set; }
+        public ToolbarSettings ToolbarSettings { get; } = new ToolbarSettings();
+        public MenuSettings MenuSettings { get; } = new MenuSettings();
+        public event BeforeToolbarListDropdownEventHandler BeforeToolbarListDropdown;
         public ContainerControl DockWithinContainer { get; set; }
         public Type DockWithinContainerBaseType { get; set; }
         public int ShowFullMenusDelay { get; set; }

@@ -115,6 +115,8 @@ namespace SyreRa.EDGE.FormatConfig
         public string GetFormatFilePlaceCode(string table) { return Get("FormatFile", "table", table, "code"); }
         public string GetFormatFilePlaceSubCode(string table) { return Get("FormatFile", "table", table, "subcode"); }
         public string GetFormatFilePlaceFilter(string table) { return Get("FormatFile", "table", table, "filter"); }
+        /// <summary>The document-file options row of a table (null when it has none).</summary>
+        public DataRow GetFileAttachementInfo(string table) { return Row("FormatFile", "table", table, false); }
         public bool GetFormatFileMonitor(string table) { return "true" == Get("FormatFile", "table", table, "monitor"); }
         public void UpdateFormatFileConfig(string table, bool enabled, string placeType, string placeCode, string placeSubCode, bool monitor, string filter)
         {

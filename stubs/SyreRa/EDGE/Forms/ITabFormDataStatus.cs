@@ -1,12 +1,7 @@
-// Stand-in for the host's data status of a tab: its rows of a location, their errors and counts.
-using System.Collections.Generic;
-using System.Data;
+// Stand-in for the host's tab form with a data status (told when a format opens).
 namespace SyreRa.EDGE.Forms
 {
-    public interface ITabFormDataStatus
+    public interface ITabFormDataStatus : IFormatHandlers
     {
-        List<DataRow> GetTabDataRows(List<Task> tasks, DataRow locationRow);
-        void EvaluateErrorCounter(List<DataRow> tabRows, ref int countErrors);
-        void EvaluateRowCounters(List<DataRow> tabRows, ref int countSpm, ref int countSpmEdd, ref int countEddAdHoc);
     }
 }

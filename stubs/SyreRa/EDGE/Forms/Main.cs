@@ -84,6 +84,8 @@ namespace SyreRa.EDGE.Forms
 
         public IApplicationComponentLocationChooser GetLocationChooser() { return LocationChooser; }
         public IApplicationComponentTaskChooser GetTaskChooser() { return TaskChooser; }
+        /// <summary>The selected task code, upper case and trimmed (empty when none).</summary>
+        public static string GetNormalizedTaskCode() { var c = _instance == null ? null : _instance.TaskChooser.GetTaskCode(); return (c ?? "").Trim().ToUpperInvariant(); }
 
         public void MaximizeRestore() { WindowState = WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized; }
 
@@ -98,6 +100,23 @@ namespace SyreRa.EDGE.Forms
             Edd.WriteXml(EddFile, XmlWriteMode.IgnoreSchema);
         }
 
+        public void SaveEdd() { SaveExistingEdd(); }
+
+        /// <summary>Asks for an EDD file and reads it into the EDD.</summary>
+        public void OpenEddDialog()
+        {
+            using (var dialog = new OpenFileDialog { Filter = "EDD (*.xml)|*.xml" })
+            {
+                if (dialog.ShowDialog(this) != DialogResult.OK) return;
+                var args = new EventArgsEdd(Edd, Format.Rvf);
+                foreach (var tab in TabForms) Call(tab, "BeforeEddOpen", () => tab.Handler_BeforeEddOpen(this, args));
+                Edd.Clear();
+                Edd.ReadXml(dialog.FileName, XmlReadMode.IgnoreSchema);
+                EddFile = dialog.FileName;
+                foreach (var tab in TabForms) Call(tab, "AfterEddOpen", () => tab.Handler_AfterEddOpen(this, args));
+            }
+        }
+
         /// <summary>A value of one tab for the open format, kept in the user options.</summary>
         public void SetValueForFormatTab(ref ITabForm form, string name, string value)
         {
@@ -110,7 +129,8 @@ namespace SyreRa.EDGE.Forms
             return value.Length > 0 ? value : defaultValue;
         }
 
-        // Tab forms: registered by assembly, made by Name, shown as tabs before the table grids.
+        // Tabs: one per name of the format info's GetTabOrder()/GetITabNames(), made by CreateITabForm, else
+        // the registered tab form (registered by assembly) of that Name; shown before the table grids.
         private readonly List<Type> _tabFormTypes = new List<Type>();
         public readonly List<ITabForm> TabForms = new List<ITabForm>();
         public Format Format { get; private set; }
@@ -145,8 +165,8 @@ namespace SyreRa.EDGE.Forms
                 Controls.SetChildIndex(bar, 2);
                 Controls.SetChildIndex(MainMenuStrip, 3);
                 Tabs.SelectedIndexChanged += (s, e) => TabSelected();
-                LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterLocationSelected(this, LocationChooser); };
-                TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter()); };
+                LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterLocationSelected", () => tab.Handler_AfterLocationSelected(this, LocationChooser)); };
+                TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterTaskFilterChanged", () => tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter())); };
             }
             var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
             LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
@@ -155,15 +175,19 @@ namespace SyreRa.EDGE.Forms
             TabForms.Clear();
             var tablePages = Tabs.TabPages.Cast<TabPage>().ToArray();
             Tabs.TabPages.Clear();
-            foreach (var type in _tabFormTypes)
+            var provider = Format.FormatInfo as IFormatInfoTabProvider;
+            var names = Format.FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Distinct();
+            foreach (string name in names)
             {
-                var tab = CreateTabForm(type.Name);
+                ITabForm tab = null;
+                try { tab = provider != null && provider.CanCreateITabForm(name) ? provider.CreateITabForm(name) : CreateTabForm(name); }
+                catch (Exception ex) { GetIntelligentBar().AddLine(name + ": " + ex.GetType().Name + ": " + ex.Message); }
                 if (tab == null) continue;
-                var form = tab.Form;
+                var form = tab.Form ?? tab as Form;
                 form.TopLevel = false;
                 form.FormBorderStyle = FormBorderStyle.None;
                 form.Dock = DockStyle.Fill;
-                var page = new TabPage(Format.Config.GetTabCaption(tab.Name)) { Name = tab.Name };
+                var page = new TabPage(Format.Config.GetTabCaption(name)) { Name = name, Tag = tab };
                 page.Controls.Add(form);
                 Tabs.TabPages.Add(page);
                 form.Show();
@@ -173,13 +197,17 @@ namespace SyreRa.EDGE.Forms
             var edd = new EventArgsEdd(Edd, Format.Rvf);
             _opening = true;
             Tabs.SelectedIndex = -1;
-            foreach (var tab in TabForms)
+            var fe = new EventArgsFormat(Format);
+            Format.FormatInfo.Handler_AfterFormatOpened(this, fe);
+            foreach (TabPage page in Tabs.TabPages)
             {
-                Tabs.SelectedTab = Tabs.TabPages[tab.Name];
-                tab.Handler_AfterFormatOpened(this, new EventArgsFormat(Format));
+                var tab = page.Tag as ITabForm;
+                if (tab == null) continue;
+                Tabs.SelectedTab = page;
+                Call(tab, "AfterFormatOpened", () => tab.Handler_AfterFormatOpened(this, fe));
             }
-            foreach (var tab in TabForms) tab.Handler_BeforeEddOpen(this, edd);
-            foreach (var tab in TabForms) tab.Handler_AfterEddOpen(this, edd);
+            foreach (var tab in TabForms) Call(tab, "BeforeEddOpen", () => tab.Handler_BeforeEddOpen(this, edd));
+            foreach (var tab in TabForms) Call(tab, "AfterEddOpen", () => tab.Handler_AfterEddOpen(this, edd));
             if (Tabs.TabCount > 0) Tabs.SelectedIndex = 0;
             _opening = false;
             TabSelected();
@@ -187,11 +215,18 @@ namespace SyreRa.EDGE.Forms
 
         private bool _opening;
 
+        /// <summary>Runs a tab's handler; a failing tab writes its error to the message bar.</summary>
+        private void Call(ITabForm tab, string what, Action action)
+        {
+            try { action(); }
+            catch (Exception ex) { GetIntelligentBar().AddLine(tab.Name + " " + what + ": " + ex.GetType().Name + ": " + ex.Message); Console.Error.WriteLine(tab.Name + " " + what + ": " + ex); }
+        }
+
         private void TabSelected()
         {
             if (_opening) return;
-            var selected = TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
-            if (selected != null) foreach (var tab in TabForms) tab.Handler_AfterTabSelected(this, selected);
+            var selected = Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Tag as ITabForm;
+            if (selected != null) foreach (var tab in TabForms) Call(tab, "AfterTabSelected", () => tab.Handler_AfterTabSelected(this, selected));
         }
 
         // Members the format's handler calls.
@@ -213,7 +248,7 @@ namespace SyreRa.EDGE.Forms
 
         public ITabForm GetSelectedITabForm()
         {
-            return TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
+            return Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Tag as ITabForm;
         }
     }
 }

@@ -13,5 +13,9 @@ namespace SyreRa.EDGE.Helpers
         {
             return grid.SelectedRows.Cast<DataGridViewRow>().Select(r => r.DataBoundItem as DataRowView).Where(v => v != null).Select(v => v.Row).ToList();
         }
+        public static List<UltraGridRow> GetSelectedRowsUltra(UltraGrid grid)
+        {
+            return grid.Rows.Where(r => r.Selected).ToList();
+        }
     }
 }

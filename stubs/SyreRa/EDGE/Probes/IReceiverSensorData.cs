@@ -1,8 +1,15 @@
-// Stand-in for the host's interface of a tab that takes sensor data.
+// Stand-in for the host's receiver of probe (sensor) data.
+using System.Collections.Generic;
+using System.Data;
+using Infragistics.Win.UltraWinGrid;
 namespace SyreRa.EDGE.Probes
 {
     public interface IReceiverSensorData
     {
-        void ReceiveSensorData(SensorData data);
+        bool IsValidToReceiveSensorData(ref string notReadyReasonMessage);
+        void DisplayData(ref UltraGrid ultraGrid, bool displayFlag);
+        void MergeData(ref DataRow rowEdd, string eddColumnName, object value);
+        void ReceiveSensorData(ref SensorData sd);
+        void ReceiveSensorDataEntry(ref List<SensorDataEntry> sde);
     }
 }

@@ -22,6 +22,7 @@ namespace SyreRa.EDGE.Extra.COC
         public bool AutoExpandControlHeightToGrid { get; set; }
 
         public void Initialise(EddFormatDefinition edd, EddPackage rvf) { _edd = edd; RefreshData(); }
+        public void Initialise(EddFormatDefinition edd, EddPackage rvf, string commentIndicator) { Initialise(edd, rvf); }
         public void FilterSamples(List<string> samples) { _samples = samples ?? new List<string>(); RefreshData(); }
 
         public void RefreshData()

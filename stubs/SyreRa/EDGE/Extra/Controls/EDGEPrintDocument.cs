@@ -7,8 +7,8 @@ namespace SyreRa.EDGE.Extra.Controls
 {
     public class EDGEPrintDocument : PrintDocument
     {
-        public enum HorazontalPresentation { Center, FitToPage }
-        public enum VerticalPresentation { Top, MultiplePages }
+        public enum HorazontalPresentation { Center, FitToPage, PageFit }
+        public enum VerticalPresentation { Top, MultiplePages, PageFit }
 
         private Image _image;
         private int _offset;
@@ -24,6 +24,15 @@ namespace SyreRa.EDGE.Extra.Controls
             var image = new Bitmap(Math.Max(1, control.Width), Math.Max(1, control.Height));
             control.DrawToBitmap(image, new Rectangle(Point.Empty, image.Size));
             return image;
+        }
+
+        /// <summary>The image of the document's control, as a stream in the given image format.</summary>
+        public static SyreRa.EDGE.Extra.Helpers.TagMemoryStream GenerateStream(ucEDGEPrintDocument doc, System.Drawing.Imaging.ImageFormat imageType, string fileName)
+        {
+            var s = new SyreRa.EDGE.Extra.Helpers.TagMemoryStream { FileName = fileName };
+            using (var img = ReturnImage(doc.Control)) img.Save(s, imageType);
+            s.Position = 0;
+            return s;
         }
 
         protected override void OnBeginPrint(PrintEventArgs e)

@@ -1,0 +1,9 @@
+// Stand-in for the Infragistics grid event data of a row event.
+namespace Infragistics.Win.UltraWinGrid
+{
+    public class RowEventArgs : System.EventArgs
+    {
+        public RowEventArgs(UltraGridRow row) { Row = row; }
+        public UltraGridRow Row { get; private set; }
+    }
+}

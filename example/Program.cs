@@ -1,5 +1,5 @@
 // The start: creates the host window and opens it on the format folder (the first argument, else
-// 003_Forms/format found upward from the working folder).
+// 003_Forms/format found upward from the working folder), in the host's "EDGE" AppDomain.
 using System;
 using System.IO;
 using System.Windows.Forms;
@@ -11,9 +11,15 @@ static class Program
     static void Main(string[] args)
     {
         string folder = args.Length > 0 ? args[0] : FindFormat(Directory.GetCurrentDirectory());
+        SyreRa.EDGE.EdgeDomain.Run(Start, folder);
+    }
+
+    static string Start(string folder)
+    {
         var main = new SyreRa.EDGE.Forms.Main();
         main.OpenFormat(folder);
         Application.Run(main);
+        return null;
     }
 
     static string FindFormat(string dir)

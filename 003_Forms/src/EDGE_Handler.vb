@@ -228,7 +228,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' List that holds the action levels
     ''' </summary>
-    Private actionLevelsList As List(Of ActionLevel)
+    Private actionLevelsList As New List(Of ActionLevel)
 
     ''' <summary>
     ''' SuStore EDGE User Settings
@@ -384,7 +384,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' Sample Type codes triggering check for Equipment and Blanking
     ''' </summary>
-    Private equipmentBlankingSampleTypes As List(Of String)
+    Private equipmentBlankingSampleTypes As New List(Of String)
 
     ''' <summary>
     ''' Document which field Schema value is for FieldWell processing
@@ -404,7 +404,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' Document the locationtypes that EDGE handles
     ''' </summary>
-    Private edgeLocTypes As List(Of String)
+    Private edgeLocTypes As New List(Of String)
 
     ''' <summary>
     ''' Drill Parameter
@@ -505,7 +505,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' User Facility code 
     ''' </summary>
-    Private UseFacilityCode As String
+    Private UseFacilityCode As String = String.Empty
 
     ''' <summary>
     ''' create a sample code for processing
@@ -597,22 +597,22 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' Display what has changed with the sample duration if we should change it. 
     ''' </summary>
-    Private sampleDurationWarning As String
+    Private sampleDurationWarning As String = String.Empty
 
     ''' <summary>
     ''' Display what has changed with the sample type code if we should change it
     ''' </summary>
-    Private sampleTypeCodeWarning As String
+    Private sampleTypeCodeWarning As String = String.Empty
 
     ''' <summary>
     ''' Display what has changed with the sample matrix code if we should change it
     ''' </summary>
-    Private sampleMatrixCodeWarning As String
+    Private sampleMatrixCodeWarning As String = String.Empty
 
     ''' <summary>
     ''' Display what has changed with the syslocCode if we should change it. 
     ''' </summary>
-    Private sysLocCodeWarning As String
+    Private sysLocCodeWarning As String = String.Empty
 
     ''' <summary>
     ''' Datum update

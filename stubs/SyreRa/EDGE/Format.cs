@@ -7,5 +7,6 @@ namespace SyreRa.EDGE
     {
         public string Folder { get; set; }
         public EddFormatDefinition Edd { get; set; }
+        public EddPackage Rvf { get { return Edd == null ? null : Edd.package; } }
     }
 }

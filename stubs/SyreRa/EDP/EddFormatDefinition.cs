@@ -1,5 +1,6 @@
 // Stand-in for the host's EDD format definition: a DataSet whose tables and columns come from the
-// format's schema (.xsd), with the schema and its includes (the -enum settings) kept in Schema.
+// format's schema (.xsd), with the schema and its includes (the -enum settings) kept in Schema, and
+// the package of reference values read from the .rvf file beside the schema.
 using System.Collections;
 using System.Data;
 using System.Linq;
@@ -30,6 +31,7 @@ namespace SyreRa.EDP
             set.Compile();
             ReadTables(FileName);
             DataSetName = Schema.Id ?? Path.GetFileNameWithoutExtension(FileName);
+            package = EddPackage.Read(Path.ChangeExtension(FileName, ".rvf"));
         }
     
         /// <summary>The format's tables, as EddTables.</summary>

@@ -9,7 +9,7 @@ using SyreRa.EDP;
 
 namespace SyreRa.EDGE.Forms
 {
-    public class Main : Form
+    public partial class Main : Form
     {
         private static Main _instance;
         public static Main GetInstance() { return _instance; }
@@ -29,6 +29,7 @@ namespace SyreRa.EDGE.Forms
             var menu = new MenuStrip();
             menu.Items.Add(FileMenu);
             menu.Items.Add(ToolsMenu);
+            AddEddCommands();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             Controls.Add(Tabs);
             Controls.Add(menu);
@@ -41,7 +42,7 @@ namespace SyreRa.EDGE.Forms
             FormatFolder = Path.GetFullPath(folder);
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
-            Edd = new EddFormatDefinition(xsd);
+            Edd = NewEdd(xsd);
             Text = "EDGE - " + Edd.Name;
             ShowTables();
         }

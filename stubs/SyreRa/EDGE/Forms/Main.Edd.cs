@@ -1,0 +1,67 @@
+// Stand-in for the host main window's EDD commands: File New/Open/Save of an EDD (DataSet XML). Every
+// EDD is a new EddFormatDefinition of the format, with the format's custom handler attached.
+using System;
+using System.Data;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using SyreRa.EDP;
+
+namespace SyreRa.EDGE.Forms
+{
+    public partial class Main
+    {
+        /// <summary>The format package's assembly, which holds the format's one custom handler.</summary>
+        public const string PackageAssembly = "App";
+
+        private void AddEddCommands()
+        {
+            FileMenu.DropDownItems.Add("&New EDD", null, (s, e) => NewEdd());
+            FileMenu.DropDownItems.Add("&Open EDD...", null, (s, e) => Ask(new OpenFileDialog(), OpenEdd));
+            FileMenu.DropDownItems.Add("&Save EDD...", null, (s, e) => Ask(new SaveFileDialog(), SaveEdd));
+        }
+
+        private static void Ask(FileDialog dialog, Action<string> action)
+        {
+            dialog.Filter = "EDD (*.xml)|*.xml";
+            if (dialog.ShowDialog() == DialogResult.OK) action(dialog.FileName);
+        }
+
+        /// <summary>An empty EDD of the format: its definition, the format's custom handler and the
+        /// handler's AddDataHandlers.</summary>
+        private EddFormatDefinition NewEdd(string schemaFile)
+        {
+            var efd = new EddFormatDefinition(schemaFile);
+            Type type = Assembly.Load(PackageAssembly).GetTypes().Single(t => t.IsSubclassOf(typeof(EddCustomHandler)) && !t.IsAbstract);
+            efd.CustomHandler = (EddCustomHandler)Activator.CreateInstance(type);
+            efd.CustomHandler.AddDataHandlers(ref efd);
+            return efd;
+        }
+
+        public void NewEdd()
+        {
+            Edd = NewEdd(Edd.FileName);
+            EddModified = false;
+            ShowTables();
+        }
+
+        public void OpenEdd(string file)
+        {
+            EddFormatDefinition efd = NewEdd(Edd.FileName);
+            var tables = efd.Tables.Cast<EddTable>().ToList();
+            tables.ForEach(t => { t.Filename = file; t.InitializeLoad(); });
+            efd.ReadXml(file, XmlReadMode.IgnoreSchema);
+            tables.ForEach(t => t.FinalizeLoad());
+            Edd = efd;
+            EddModified = false;
+            ShowTables();
+        }
+
+        public void SaveEdd(string file)
+        {
+            Validate();
+            Edd.WriteXml(file);
+            EddModified = false;
+        }
+    }
+}

@@ -1,0 +1,75 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports SyreRa.EDGE
+Imports SyreRa.EDGE.Forms
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' H3: sys_sample_code built by the handler as the host joins it: the host window opens the format
+' folder (a copy whose -enum include sets sampleid_schema), makes a new EDD with the format's handler,
+' and the sample columns are typed into new FieldSample_v1 rows. Runs in the host's "EDGE" AppDomain.
+Public Class SampleCodeGenerationTests
+
+    Private Shared Function FormatWith(schema As String) As String
+        Dim source As String = Nothing
+        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
+        While source Is Nothing AndAlso d IsNot Nothing
+            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
+            d = d.Parent
+        End While
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "h3-" & schema)
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
+        Next
+        Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
+        Dim doc As XDocument = XDocument.Load(enumFile)
+        Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = "sampleid_schema")
+        setting.Descendants().Single(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", schema)
+        doc.Save(enumFile)
+        Return folder
+    End Function
+
+    Private Shared Function NewEdd(folder As String) As DataTable
+        Dim main As New Main()
+        main.OpenFormat(folder)
+        main.NewEdd()
+        Return main.Edd.Tables("FieldSample_v1")
+    End Function
+
+    ' A new row, its columns typed in the order given (column, value, column, value ...).
+    Private Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
+        Dim row As DataRow = table.NewRow()
+        table.Rows.Add(row)
+        For i As Integer = 0 To values.Length - 1 Step 2
+            row(CStr(values(i))) = values(i + 1)
+        Next
+        Return row
+    End Function
+
+    ' The codes of the rows (sys_sample_code, then parent_sample_code after ">" when set), one a line.
+    Private Shared Function Codes(table As DataTable) As String
+        Return String.Join(vbLf, table.Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code").ToString & If(r.IsNull("parent_sample_code"), "", ">" & r("parent_sample_code").ToString)))
+    End Function
+
+    <Fact>
+    Public Sub LocationDateTypeCodeFilledAsTheSampleIsTyped()
+        Assert.Equal({"MW-1_20240315_N", "MW-1_20240315_FD>MW-1_20240315_N", "20240315_TB", "MW-1_20240315_N_2", "MW-2_20240315_N"},
+                     EdgeDomain.Run(AddressOf LocationDateType, FormatWith("edge_locdatetype")).Split(vbLf(0)))
+    End Sub
+
+    Private Shared Function LocationDateType(folder As String) As String
+        Dim samples As DataTable = NewEdd(folder)
+        Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/15/2024 10:30#, "sample_type_code", "N")
+        ' a duplicate takes the normal sample at its location as parent; a trip blank leaves out the location
+        Typed(samples, "sample_type_code", "FD", "sys_loc_code", "MW-1", "sample_date", #3/15/2024 11:00#)
+        Typed(samples, "sample_date", #3/15/2024#, "sys_loc_code", "MW-1", "sample_type_code", "TB")
+        ' a normal sample moved onto a day that has one is counted; a changed location rebuilds the code
+        Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/16/2024#, "sample_type_code", "N")("sample_date") = #3/15/2024 14:00#
+        Dim moved As DataRow = Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/15/2024 15:00#, "sample_type_code", "N")
+        moved("sys_loc_code") = "MW-2"
+        Return Codes(samples)
+    End Function
+
+End Class

@@ -48,15 +48,15 @@ Public Class SampleCodeGenerationTests
         Return row
     End Function
 
-    ' The codes of the rows (sys_sample_code, then parent_sample_code after ">" when set), one a line.
+    ' The codes of the rows (sys_sample_code, then parent_sample_code after ">" when set), split by spaces.
     Private Shared Function Codes(table As DataTable) As String
-        Return String.Join(vbLf, table.Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code").ToString & If(r.IsNull("parent_sample_code"), "", ">" & r("parent_sample_code").ToString)))
+        Return String.Join(" ", table.Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code").ToString & If(r.IsNull("parent_sample_code"), "", ">" & r("parent_sample_code").ToString)))
     End Function
 
     <Fact>
     Public Sub LocationDateTypeCodeFilledAsTheSampleIsTyped()
         Assert.Equal({"MW-1_20240315_N", "MW-1_20240315_FD>MW-1_20240315_N", "20240315_TB", "MW-1_20240315_N_2", "MW-2_20240315_N"},
-                     EdgeDomain.Run(AddressOf LocationDateType, FormatWith("edge_locdatetype")).Split(vbLf(0)))
+                     EdgeDomain.Run(AddressOf LocationDateType, FormatWith("edge_locdatetype")).Split(" "c))
     End Sub
 
     Private Shared Function LocationDateType(folder As String) As String
@@ -69,6 +69,31 @@ Public Class SampleCodeGenerationTests
         Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/16/2024#, "sample_type_code", "N")("sample_date") = #3/15/2024 14:00#
         Dim moved As DataRow = Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/15/2024 15:00#, "sample_type_code", "N")
         moved("sys_loc_code") = "MW-2"
+        Return Codes(samples)
+    End Function
+
+    ' Rows typed under each schema ("col=value" pairs, rows split by "/") and the codes they get: depth
+    ' with a parent at the same depth and the "-n" suffix once a code is held twice; matrix with the
+    ' counter of the type and QC duplicates without location; facility code of the format's reference
+    ' values with the filtered suffix; task code with and without depth.
+    <Theory>
+    <InlineData("edge_locdatedepth", "sys_loc_code=SB-1,sample_date=2024-03-15,sample_type_code=N,start_depth=5/sample_type_code=FD,sys_loc_code=SB-1,sample_date=2024-03-15,start_depth=5/sys_loc_code=SB-1,sample_date=2024-03-15,start_depth=10/sys_loc_code=SB-1,start_depth=5,sample_date=2024-03-15",
+                "SB-1_20240315_5 SB-1_20240315_5>SB-1_20240315_5 SB-1_20240315_10 SB-1_20240315_5-5")>
+    <InlineData("edge_locmatrixdatetype", "sys_loc_code=MW-1,sample_date=2024-03-15,sample_type_code=N,sample_matrix_code=WG/sample_matrix_code=SO,sys_loc_code=MW-2,sample_date=2024-03-16,sample_type_code=N/sys_loc_code=MW-3,sample_date=2024-03-16,sample_type_code=N,sample_matrix_code=SO/sample_type_code=FD,sys_loc_code=MW-3,sample_date=2024-03-16,sample_matrix_code=SO",
+                "MW-1_WG_20240315_N_1 MW-2_SO_20240316_N_1 MW-3_SO_20240316_N_3 SO_20240316_FD_1>MW-3_SO_20240316_N_3")>
+    <InlineData("edge_faclocdate", "filtered_screened=Filtered,sample_type_code=N,sys_loc_code=MW-1,sample_date=2024-03-15/sample_type_code=FD,sys_loc_code=MW-1,sample_date=2024-03-15",
+                "FAC1_MW-1_20240315_F FAC1_MW-1_20240315>FAC1_MW-1_20240315_F")>
+    <InlineData("edge_taskdatedepth", "sample_type_code=N,task_code=T1,sample_date=2024-03-15,start_depth=5/task_code=T1,sample_date=2024-03-15/sample_type_code=FD,task_code=T1,start_depth=5,sample_date=2024-03-15",
+                "T1_20240315_5 T1_20240315 T1_20240315_5>T1_20240315_5")>
+    Public Sub SchemaBuildsTheCodeFromItsColumns(schema As String, rows As String, expected As String)
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, FormatWith(schema) & "|" & rows))
+    End Sub
+
+    Private Shared Function TypedRows(arg As String) As String
+        Dim samples As DataTable = NewEdd(arg.Split("|"c)(0))
+        For Each spec As String In arg.Split("|"c)(1).Split("/"c)
+            Typed(samples, spec.Split(","c).SelectMany(Function(cell) cell.Split("="c)).ToArray())
+        Next
         Return Codes(samples)
     End Function
 

@@ -38,6 +38,22 @@ namespace SyreRa.EDGE.Forms
             return efd;
         }
 
+        /// <summary>Shows the bound rows' errors (the handler's AddError/RemoveError) as the grid's
+        /// cell and row errors.</summary>
+        private static DataGridView ErrorCells(DataGridView grid)
+        {
+            grid.CellFormatting += (s, e) =>
+            {
+                var view = e.RowIndex < 0 || e.ColumnIndex < 0 ? null : grid.Rows[e.RowIndex].DataBoundItem as DataRowView;
+                if (view == null) return;
+                DataGridViewCell cell = grid.Rows[e.RowIndex].Cells[e.ColumnIndex];
+                string text = view.Row.GetColumnError(grid.Columns[e.ColumnIndex].DataPropertyName);
+                if (cell.ErrorText != text) cell.ErrorText = text;
+                if (grid.Rows[e.RowIndex].ErrorText != view.Row.RowError) grid.Rows[e.RowIndex].ErrorText = view.Row.RowError;
+            };
+            return grid;
+        }
+
         public void NewEdd()
         {
             Edd = NewEdd(Edd.FileName);

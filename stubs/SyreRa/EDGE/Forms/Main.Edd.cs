@@ -58,6 +58,7 @@ namespace SyreRa.EDGE.Forms
         {
             Edd = NewEdd(Edd.FileName);
             EddModified = false;
+            Tabs.Focus(); // a focused grid in a page being removed fails the tab control under Mono
             ShowTables();
         }
 
@@ -70,6 +71,7 @@ namespace SyreRa.EDGE.Forms
             tables.ForEach(t => t.FinalizeLoad());
             Edd = efd;
             EddModified = false;
+            Tabs.Focus(); // a focused grid in a page being removed fails the tab control under Mono
             ShowTables();
         }
 

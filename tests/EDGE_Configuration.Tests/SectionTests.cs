@@ -50,7 +50,9 @@ public class SectionTests
             Assert.Equal(new[] { R.msg_KeyFieldsUpperCannotBeEdited }, host.Messages);
             string enums = File.ReadAllText(host.File("EDGE-enum.xml"));
             Assert.Contains("\"SVOC\"", enums);
-            Assert.Equal(2, enums.Split(new[] { "value=\"Y\"", "value=\"N\"" }, System.StringSplitOptions.None).Length - 1);
+            string upper = enums.Substring(enums.IndexOf("\"ConvertKeyFieldsToUpper\""));
+            upper = upper.Substring(0, upper.IndexOf("</xs:simpleType>"));
+            Assert.Equal(2, upper.Split(new[] { "<xs:enumeration " }, System.StringSplitOptions.None).Length - 1);
         }
     }
 

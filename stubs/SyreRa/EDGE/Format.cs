@@ -22,31 +22,28 @@ namespace SyreRa.EDGE
             FormatFileNameActual = Path.GetFileName(xsd);
             Edd = new EddFormatDefinition(xsd);
             FormatName = Edd.Name;
-            string rvf = Path.Combine(FormatFolder, FormatName + ".rvf");
-            Rvf = new EddPackage();
-            if (File.Exists(rvf)) Rvf.ReadXml(rvf);
             Config = new Config(Path.Combine(FormatFolder, FormatName + "_Config.xml")) { Edd = Edd };
-            Type type = FindFormatInfoType();
+            Type type = FindType(typeof(FormatInfoEQEDD));
             FormatInfo = type == null ? new FormatInfoEQEDD() : (FormatInfoEQEDD)Activator.CreateInstance(type);
             FormatInfo.Format = this;
-            Edd.package = Rvf;
         }
 
-        /// <summary>The format's info class: a FormatInfoEQEDD subclass in the program's assemblies.</summary>
-        private static Type FindFormatInfoType()
+        /// <summary>The format package's class of a kind (its FormatInfo, its custom handler): the one subclass
+        /// of the base type in the program's assemblies, null if there is none.</summary>
+        internal static Type FindType(Type baseType)
         {
             foreach (string dll in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll"))
                 try { System.Reflection.Assembly.LoadFrom(dll); } catch (BadImageFormatException) { }
             return AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
                 .SelectMany(a => { try { return a.GetTypes(); } catch (System.Reflection.ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-                .FirstOrDefault(t => typeof(FormatInfoEQEDD).IsAssignableFrom(t) && t != typeof(FormatInfoEQEDD) && !t.IsAbstract);
+                .FirstOrDefault(t => baseType.IsAssignableFrom(t) && t != baseType && !t.IsAbstract);
         }
 
         public string FormatFolder { get; private set; }
         public string FormatName { get; private set; }
         public string FormatFileNameActual { get; private set; }
         public EddFormatDefinition Edd { get; set; }
-        public EddPackage Rvf { get; private set; }
+        public EddPackage Rvf { get { return Edd == null ? null : Edd.package; } }
         public Config Config { get; private set; }
         public FormatInfoEQEDD FormatInfo { get; set; }
         /// <summary>Set when the format was opened from a zipped package (read-only).</summary>

@@ -1,5 +1,5 @@
-// Stand-in for the host's EDD package of a format: reference values (.rvf, read from its XML file)
-// and database tables (a DataSet), the database connection and the current batch.
+// Stand-in for the host's EDD package of a format: reference values and database tables (a
+// DataSet), the database connection and the current batch.
 using System.IO;
 
 namespace SyreRa.EDP
@@ -9,11 +9,12 @@ namespace SyreRa.EDP
         public SyreRa.Common.Data.Connection Connection { get; set; }
         public object eBatch { get; set; }
 
-        public EddPackage() { }
-
-        public EddPackage(string file)
+        /// <summary>The package with the format's reference values (a DataSet XML file), if there is one.</summary>
+        public static EddPackage Read(string rvfFile)
         {
-            if (File.Exists(file)) ReadXml(file);
+            var package = new EddPackage();
+            if (File.Exists(rvfFile)) package.ReadXml(rvfFile);
+            return package;
         }
     }
 }

@@ -11,7 +11,7 @@ using System.Reflection;
 
 namespace SyreRa.EDGE.Forms
 {
-    public class Main : Form
+    public partial class Main : Form
     {
         private static Main _instance;
         public static Main GetInstance() { return _instance; }
@@ -31,6 +31,7 @@ namespace SyreRa.EDGE.Forms
             var menu = new MenuStrip();
             menu.Items.Add(FileMenu);
             menu.Items.Add(ToolsMenu);
+            AddEddCommands();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             Controls.Add(Tabs);
             Controls.Add(menu);
@@ -44,7 +45,7 @@ namespace SyreRa.EDGE.Forms
             string xsd = Directory.GetFiles(FormatFolder, "*.xsd").OrderBy(f => f).FirstOrDefault();
             if (xsd == null) { Text = "EDGE - no format in " + FormatFolder; return; }
             Format = new Format(FormatFolder);
-            Edd = Format.Edd;
+            Format.Edd = Edd = NewEdd(xsd);
             SyreRa.EDGE.Extra.Constants.FORMAT_INFO.Format = Format;
             Text = "EDGE - " + Edd.Name;
             ShowTables();
@@ -66,13 +67,14 @@ namespace SyreRa.EDGE.Forms
             if (tool is IDisposable) ((IDisposable)tool).Dispose();
         }
 
+        /// <summary>One tab per EDD table (after the tab forms), each an editable grid.</summary>
         private void ShowTables()
         {
-            Tabs.TabPages.Clear();
+            foreach (var page in Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm)).ToList()) Tabs.TabPages.Remove(page);
             foreach (DataTable table in Edd.Tables)
             {
                 var page = new TabPage(table.TableName) { Name = table.TableName };
-                page.Controls.Add(new DataGridView { Dock = DockStyle.Fill, DataSource = table });
+                page.Controls.Add(ErrorCells(new DataGridView { Dock = DockStyle.Fill, DataSource = table }));
                 Tabs.TabPages.Add(page);
             }
         }
@@ -88,34 +90,6 @@ namespace SyreRa.EDGE.Forms
         public static string GetNormalizedTaskCode() { var c = _instance == null ? null : _instance.TaskChooser.GetTaskCode(); return (c ?? "").Trim().ToUpperInvariant(); }
 
         public void MaximizeRestore() { WindowState = WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized; }
-
-        /// <summary>Writes the EDD (the format's data set) to its file, asking for one the first time.</summary>
-        public void SaveExistingEdd()
-        {
-            if (EddFile == null)
-                using (var dialog = new SaveFileDialog { Filter = "EDD (*.xml)|*.xml" })
-                    if (dialog.ShowDialog(this) == DialogResult.OK) EddFile = dialog.FileName; else return;
-            var args = new EventArgsEdd(Edd, Format.Rvf);
-            foreach (var tab in TabForms) tab.Handler_BeforeEddSave(this, args);
-            Edd.WriteXml(EddFile, XmlWriteMode.IgnoreSchema);
-        }
-
-        public void SaveEdd() { SaveExistingEdd(); }
-
-        /// <summary>Asks for an EDD file and reads it into the EDD.</summary>
-        public void OpenEddDialog()
-        {
-            using (var dialog = new OpenFileDialog { Filter = "EDD (*.xml)|*.xml" })
-            {
-                if (dialog.ShowDialog(this) != DialogResult.OK) return;
-                var args = new EventArgsEdd(Edd, Format.Rvf);
-                foreach (var tab in TabForms) Call(tab, "BeforeEddOpen", () => tab.Handler_BeforeEddOpen(this, args));
-                Edd.Clear();
-                Edd.ReadXml(dialog.FileName, XmlReadMode.IgnoreSchema);
-                EddFile = dialog.FileName;
-                foreach (var tab in TabForms) Call(tab, "AfterEddOpen", () => tab.Handler_AfterEddOpen(this, args));
-            }
-        }
 
         /// <summary>A value of one tab for the open format, kept in the user options.</summary>
         public void SetValueForFormatTab(ref ITabForm form, string name, string value)
@@ -168,12 +142,9 @@ namespace SyreRa.EDGE.Forms
                 LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterLocationSelected", () => tab.Handler_AfterLocationSelected(this, LocationChooser)); };
                 TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterTaskFilterChanged", () => tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter())); };
             }
-            var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
-            LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
-            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); else LocationChooser.UpdateDataStatus(e.Row); };
-            TaskChooser.Fill(Edd);
+            FillChoosers();
             TabForms.Clear();
-            var tablePages = Tabs.TabPages.Cast<TabPage>().ToArray();
+            var tablePages = Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm)).ToArray();
             Tabs.TabPages.Clear();
             var provider = Format.FormatInfo as IFormatInfoTabProvider;
             var names = Format.FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Distinct();
@@ -214,6 +185,15 @@ namespace SyreRa.EDGE.Forms
         }
 
         private bool _opening;
+
+        /// <summary>The location chooser lists the EDD's locations (following its table), the task chooser its tasks.</summary>
+        private void FillChoosers()
+        {
+            var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
+            LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
+            if (locations != null) locations.RowChanged += (s, e) => { if (e.Action == DataRowAction.Add) LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey()); else LocationChooser.UpdateDataStatus(e.Row); };
+            TaskChooser.Fill(Edd);
+        }
 
         /// <summary>Runs a tab's handler; a failing tab writes its error to the message bar.</summary>
         private void Call(ITabForm tab, string what, Action action)

@@ -66,7 +66,7 @@ namespace SyreRa.EDGE.BaseForms.Forms
         public string GetFormKey() { return GetType().Name; }
 
         public static void loadEdd() { Main.GetInstance().OpenEddDialog(); }
-        public static void saveEdd() { Main.GetInstance().SaveEdd(); }
+        public static void saveEdd() { Main.GetInstance().SaveExistingEdd(); }
         public static void MaxRestore() { var m = Main.GetInstance(); m.WindowState = m.WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized; }
         public static void SelectLocation(Form form) { }
         public static void PrintConfig(Form form) { new PageSetupDialog { PageSettings = new System.Drawing.Printing.PageSettings() }.ShowDialog(form); }

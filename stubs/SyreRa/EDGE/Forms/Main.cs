@@ -55,7 +55,7 @@ namespace SyreRa.EDGE.Forms
         /// <summary>Opens the format again from its folder (after its files changed).</summary>
         public bool ReopenFormat(bool backup, bool quiet) { OpenFormat(FormatFolder); return Format != null; }
 
-        public System.Collections.Generic.List<string> GetTabNames() { return Tabs.TabPages.Cast<TabPage>().Select(p => p.Name).ToList(); }
+        public System.Collections.Generic.List<string> GetTabNames() { return Tabs.TabPages.Cast<TabPage>().Select(p => p.Name).Distinct().ToList(); }
 
         public void RefreshCurrentUser() { SyreRa.EDGE.Format.RefreshCurrentUser(); }
 

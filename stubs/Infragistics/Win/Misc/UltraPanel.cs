@@ -1,11 +1,11 @@
-// Stand-in for the Infragistics panel: a WinForms Panel whose client area holds the controls.
+// Stand-in for the Infragistics panel: a WinForms Panel that is its own client area (controls added to
+// either show in it).
 using System.Windows.Forms;
 namespace Infragistics.Win.Misc
 {
     public class UltraPanel : Panel
     {
-        public UltraPanel() { ClientArea = new Panel { Dock = DockStyle.Fill }; Controls.Add(ClientArea); }
-        public Panel ClientArea { get; private set; }
+        public Panel ClientArea { get { return this; } }
         public Appearance Appearance { get; set; } = new Appearance();
     }
 }

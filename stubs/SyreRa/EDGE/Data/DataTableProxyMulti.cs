@@ -145,9 +145,11 @@ namespace SyreRa.EDGE.Data
             _master = e.Edd != null && TableNameMaster != null && e.Edd.Tables.Contains(TableNameMaster) ? e.Edd.Tables[TableNameMaster] : null;
             if (_master == null) return;
             if (_format != null && _format.Edd != e.Edd) _format.Edd = e.Edd;
+            int count = Columns.Count;
             foreach (DataColumn c in _master.Columns)
                 if ((_all || _shown.Contains(c.ColumnName)) && !Columns.Contains(Key(c.ColumnName)))
                     Columns.Add(Key(c.ColumnName), typeof(object)).Caption = _captions.ContainsKey(c.ColumnName) ? _captions[c.ColumnName] : c.ColumnName;
+            if (Columns.Count != count) Rebind();
             _master.RowChanged += Master_RowChanged;
             _master.RowDeleted += Master_RowChanged;
             RefreshTable(true);
@@ -264,7 +266,9 @@ namespace SyreRa.EDGE.Data
             _syncing = true;
             var detail = _edd.Tables[TableNameDetail];
             Rows.Clear();
+            int count = Columns.Count;
             foreach (DataColumn c in detail.Columns) if (!Columns.Contains(c.ColumnName)) Columns.Add(c.ColumnName, c.DataType);
+            if (Columns.Count != count) Rebind();
             string key = _filterColumn == null ? null : DetailKey(_filterColumn);
             foreach (DataRow row in detail.Rows)
             {
@@ -277,6 +281,15 @@ namespace SyreRa.EDGE.Data
             }
             DefaultView.Sort = string.Join(",", _sort.Select(DetailKey).Where(Columns.Contains).Distinct());
             _syncing = false;
+        }
+
+        /// <summary>Binds the grid again, so that it shows columns added after it was bound.</summary>
+        private void Rebind()
+        {
+            if (_grid == null) return;
+            object source = _grid.DataSource;
+            _grid.DataSource = null;
+            _grid.DataSource = source;
         }
 
         private static bool In(List<object> ids, object value)

@@ -2,11 +2,13 @@ using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using System.Xml.Schema;
+using Infragistics.Win.UltraWinEditors;
 using Infragistics.Win.UltraWinGrid;
+using SyreRa.EDGE.FormatConfig;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
 
-/// <summary>C3 and C6: column settings of an EDD table, and dynamic enumerations.</summary>
+/// <summary>C3, C4 and C6: column and document-file settings of an EDD table, and dynamic enumerations.</summary>
 public class FormatSectionTests
 {
     /// <summary>Types a value into a cell of the format grid, as the user does.</summary>
@@ -30,7 +32,6 @@ public class FormatSectionTests
             host.Run(tool =>
             {
                 Host.Select(tool, "FormatSections/Location_v1");
-                Host.Click(tool, "_saveUltraButton");
                 Assert.Equal("rt_location_type", Row(tool, "loc_type")["lookup(read-only)"]);
                 Assert.Equal("location_type_code", Row(tool, "loc_type")["lookupcolumn"]);
                 Assert.Equal("Y", Row(tool, "edge_update_yn")["default(read-only)"]);
@@ -46,6 +47,36 @@ public class FormatSectionTests
             DataRow saved = host.Main.GetFormat().Config.Tables["Location_v1"].Select("name = 'loc_type'")[0];
             Assert.Equal("rt_location_type", saved["lookup"]);
             Assert.Equal("location_type_desc", saved["lookupcolumn"]);
+        }
+    }
+
+    [Fact]
+    public void InheritedValuesShowAtOnceAndDocumentFileOptionsAreSaved()   // C4
+    {
+        using (var host = new Host())
+        {
+            host.Run(tool =>
+            {
+                Host.Select(tool, "FormatSections/Location_v1");
+                Assert.Equal("rt_location_type", Row(tool, "loc_type")["lookup(read-only)"]);
+                var enabled = Host.Find<UltraCheckEditor>(tool, "ultraCheckEditor1");
+                Assert.True(enabled.Enabled);
+                enabled.Checked = true;
+                var type = Host.Find<UltraComboEditor>(tool, "ultraComboEditor2");
+                Assert.Equal(new object[] { "FIELD_FORM", "PHOTO" }, type.ValueList.ValueListItems.Select(i => i.DataValue).OrderBy(v => v));
+                type.Text = "PHOTO";
+                Host.Find<UltraComboEditor>(tool, "ultraComboEditor4").Text = "sys_loc_code";
+                Host.Find<UltraComboEditor>(tool, "ultraComboEditor1").Text = "loc_type";
+                Host.Find<UltraTextEditor>(tool, "ultraTextEditor3").Text = "loc_type = 'MW'";
+                var monitor = Host.Find<UltraOptionSet>(tool, "ultraOptionSet3");
+                monitor.CheckedItem = monitor.Items[0];
+                Host.Click(tool, "_saveUltraButton");
+            });
+            var config = new Config(host.File("EDGE_Config.xml"));
+            Assert.True(config.GetFormatFileEnabled("Location_v1"));
+            Assert.Equal(new[] { "PHOTO", "sys_loc_code", "loc_type", "loc_type = 'MW'" }, new[] { config.GetFormatFilePlaceType("Location_v1"),
+                config.GetFormatFilePlaceCode("Location_v1"), config.GetFormatFilePlaceSubCode("Location_v1"), config.GetFormatFilePlaceFilter("Location_v1") });
+            Assert.True(config.GetFormatFileMonitor("Location_v1"));
         }
     }
 

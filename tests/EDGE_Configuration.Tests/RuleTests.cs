@@ -75,7 +75,6 @@ public class RuleTests
             host.Run(tool =>
             {
                 Host.Select(tool, "FormatSections/Location_v1");
-                Host.Click(tool, "_saveUltraButton");
                 var grid = (DataGridView)Host.Find<UltraGrid>(tool, "_formatUltraGrid");
                 var row = grid.Rows.Cast<DataGridViewRow>().First(r => r.Cells["name"].Value.Equals("loc_type"));
                 DataRow data = ((DataRowView)row.DataBoundItem).Row;

@@ -104,8 +104,8 @@ class Host : IDisposable
             else if (f.GetType().Name == "DialogForm" && f.Controls.OfType<TreeView>().Any())
             {
                 var tree = f.Controls.OfType<TreeView>().First();
-                tree.GetType().GetProperty("SelectedPath").SetValue(tree, Typed.Dequeue());
-                f.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
+                ((FolderBrowserDialog)tree.GetType().GetField("parentDialog", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(tree)).SelectedPath = Typed.Dequeue();
+                f.DialogResult = DialogResult.OK;
             }
             else if (f.Modal && Find<CheckedListBox>(f, "errors") != null)
             {

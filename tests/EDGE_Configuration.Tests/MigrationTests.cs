@@ -1,10 +1,13 @@
+using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Reflection.Emit;
 using System.Xml;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
 
-/// <summary>C11-C12: files of an older installation brought into the format.</summary>
+/// <summary>C11-C13: files of an older installation brought into the format.</summary>
 public class MigrationTests
 {
     const string OldEnum = @"<?xml version=""1.0"" encoding=""utf-8""?>
@@ -66,5 +69,54 @@ public class MigrationTests
             Assert.Equal("Samples", host.Main.GetFormat().Config.GetTabCaption("TabFieldSamples"));
         }
     }
-}
 
+    /// <summary>C13 writes settings.xml beside the entry program: the tool runs in an "EDGE" domain whose
+    /// entry program is an empty one in a temp folder.</summary>
+    [Fact]
+    public void AnOlderInstallationIsMigrated()   // C13
+    {
+        string home = Path.Combine(Path.GetTempPath(), "edge-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(home);
+        var start = AppDomain.CurrentDomain.DefineDynamicAssembly(new AssemblyName("start"), AssemblyBuilderAccess.Save, home);
+        var program = start.DefineDynamicModule("start", "start.exe").DefineType("Program");
+        var main = program.DefineMethod("Main", MethodAttributes.Public | MethodAttributes.Static, typeof(void), Type.EmptyTypes);
+        main.GetILGenerator().Emit(OpCodes.Ret);
+        program.CreateType();
+        start.SetEntryPoint(main);
+        start.Save("start.exe");
+        AppDomain domain = AppDomain.CreateDomain("EDGE", null, AppDomain.CurrentDomain.SetupInformation);
+        var settings = new XmlDocument();
+        try
+        {
+            domain.ExecuteAssembly(Path.Combine(home, "start.exe"));
+            domain.DoCallBack(MigrateInstallation);
+            settings.Load(Path.Combine(home, "settings.xml"));
+        }
+        finally { AppDomain.Unload(domain); Directory.Delete(home, true); }
+        Assert.Equal("6.5", settings.DocumentElement.GetAttribute("version"));
+        Assert.Null(settings.SelectSingleNode("//Node[@id='EDGEFormatFile']"));
+        Assert.Equal("TabFieldSamples|Location_v1", settings.SelectSingleNode("//Node[@id='EDGE|FormatTabOrder']/@value").Value);
+        Assert.Equal("SyreRa.EDGE.BaseForms.ActivityForm", settings.SelectSingleNode("//Node[@id='EDGE|Form']/@value").Value);
+    }
+
+    static void MigrateInstallation()
+    {
+        using (var host = new Host())
+        {
+            string old = Path.GetDirectoryName(host.Old("settings.xml", "<Settings><SyreRa.EDGE.Format><Node id=\"OLD|MRURVF\" value=\"OLD.rvf\"/></SyreRa.EDGE.Format>"
+                + "<SyreRa.EDGE.Forms.Main><Node id=\"EDGEFormatFile\" value=\"OLD.xsd\"/><Node id=\"OLD|FormatTabOrder\" value=\"Field Samples|Location_v1\"/>"
+                + "<Node id=\"OLD|Form\" value=\"EDGE.CustomForms.ActivityForm\"/></SyreRa.EDGE.Forms.Main></Settings>"));
+            host.Old("Formats/EDGE/EDGE-enum.xml", OldEnum);
+            host.Old("Formats/EDGE/EDGE_Config.xml", "<Config><ITab><name>Field Samples</name><caption>Samples</caption></ITab></Config>");
+            File.Copy(host.File("EDGE.rvf"), Path.Combine(old, "Formats/EDGE/EDGE.rvf"));
+            host.Typed.Enqueue(old);
+            Assert.True(host.Run(tool => Host.Click(tool, "migrateAll")));
+            Assert.Equal(new[] { R.msg_SettingsMigrateSuccess, R.msg_ConfirmMigrate, R.msg_ConfirmMigrateSameDirectory, R.msg_EnumMergeSuccess, R.msg_ConfigMergeSuccess }, host.Messages);
+            var doc = new XmlDocument();
+            doc.Load(host.File("EDGE-enum.xml"));
+            Assert.Equal(new[] { "A", "B" }, Values(doc, "well_types"));
+            Assert.Equal("Samples", host.Main.GetFormat().Config.GetTabCaption("TabFieldSamples"));
+            Assert.True(File.Exists(host.File("EDGE.rvf.bak")));
+        }
+    }
+}

@@ -1,5 +1,6 @@
 // Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows,
-// cells and events mapped onto its own.
+// cells and events mapped onto its own; a cell with a value list (its own, else its column's) is edited
+// in a drop-down of the list.
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
@@ -88,6 +89,48 @@ namespace Infragistics.Win.UltraWinGrid
         {
             base.OnCellClick(e);
             if (e.RowIndex >= 0 && e.ColumnIndex >= 0) ClickCell?.Invoke(this, new ClickCellEventArgs(Cell(e.RowIndex, e.ColumnIndex)));
+            if (e.RowIndex >= 0 && e.ColumnIndex >= 0 && List(base.Rows[e.RowIndex].Cells[e.ColumnIndex]) != null) BeginEdit(false);
+        }
+
+        private ComboBox _dropDown;
+        private ValueList List(DataGridViewCell cell) { return cell.Tag as ValueList ?? Wrap(cell.OwningColumn).ValueList; }
+
+        /// <summary>Shows the drop-down of the cell's value list over the cell; true if it has one.</summary>
+        private bool DropDown(DataGridViewCell cell)
+        {
+            ValueList list = List(cell);
+            if (list == null) return false;
+            if (_dropDown == null)
+            {
+                _dropDown = new ComboBox { Visible = false };
+                _dropDown.SelectionChangeCommitted += (s, e) => Focus();
+                _dropDown.Leave += (s, e) => CloseDropDown(true);
+                _dropDown.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) Focus(); else if (e.KeyCode == Keys.Escape) CloseDropDown(false); };
+                Controls.Add(_dropDown);
+            }
+            _dropDown.Tag = cell;
+            _dropDown.DropDownStyle = Wrap(cell.OwningColumn).Style == ColumnStyle.DropDownList ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown;
+            _dropDown.Items.Clear();
+            _dropDown.Items.AddRange(list.Sorted().ToArray());
+            _dropDown.SelectedItem = list.ValueListItems.Find(i => Equals(System.Convert.ToString(i.DataValue), System.Convert.ToString(cell.Value)));
+            if (_dropDown.SelectedItem == null && _dropDown.DropDownStyle == ComboBoxStyle.DropDown) _dropDown.Text = System.Convert.ToString(cell.Value);
+            _dropDown.Bounds = GetCellDisplayRectangle(cell.ColumnIndex, cell.RowIndex, false);
+            _dropDown.Visible = true;
+            _dropDown.Focus();
+            _dropDown.DroppedDown = true;
+            return true;
+        }
+
+        /// <summary>Hides the drop-down; the chosen item's value (or the typed text) goes to the cell.</summary>
+        private void CloseDropDown(bool commit)
+        {
+            var cell = _dropDown.Tag as DataGridViewCell;
+            if (cell == null) return;
+            _dropDown.Tag = null;
+            _dropDown.Visible = false;
+            var item = _dropDown.SelectedItem as ValueListItem;
+            object value = item != null ? item.DataValue : _dropDown.DropDownStyle == ComboBoxStyle.DropDown ? _dropDown.Text : null;
+            if (commit && value != null && cell.DataGridView == this && System.Convert.ToString(value) != System.Convert.ToString(cell.Value)) cell.Value = value;
         }
 
         protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
@@ -96,7 +139,7 @@ namespace Infragistics.Win.UltraWinGrid
             if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
             var args = new CancelableCellEventArgs(Cell(e.RowIndex, e.ColumnIndex));
             BeforeCellActivate?.Invoke(this, args);
-            e.Cancel = args.Cancel;
+            e.Cancel = args.Cancel || DropDown(base.Rows[e.RowIndex].Cells[e.ColumnIndex]);
         }
     }
 }

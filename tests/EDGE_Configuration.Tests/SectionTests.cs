@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinGrid;
+using Infragistics.Win.UltraWinListView;
 using SyreRa.EDGE.FormatConfig;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
@@ -53,6 +54,64 @@ public class SectionTests
             string upper = enums.Substring(enums.IndexOf("\"ConvertKeyFieldsToUpper\""));
             upper = upper.Substring(0, upper.IndexOf("</xs:simpleType>"));
             Assert.Equal(2, upper.Split(new[] { "<xs:enumeration " }, System.StringSplitOptions.None).Length - 1);
+        }
+    }
+
+    static void Pick(Control tool, string value)
+    {
+        var list = Host.Find<UltraListView>(tool, "_enumUltraListView");
+        list.SelectedItems.Clear();
+        list.SelectedItems.Add(list.Items.First(i => i.Value.Equals(value)));
+    }
+
+    [Fact]
+    public void EnumerationValuesAreEditedMovedDeletedAndSeparated()   // C5
+    {
+        using (var host = new Host())
+        {
+            foreach (string typed in new[] { "SVOC", "VOC", "PCB" }) host.Typed.Enqueue(typed);
+            host.Run(tool =>
+            {
+                Host.Select(tool, "Enum/coc_groups");
+                Host.Click(tool, "_addEnumUltraButton");
+                Pick(tool, "SVOC");
+                Host.Click(tool, "_editEnumUltraButton");
+                Host.Click(tool, "_editEnumUltraButton");
+                Host.Click(tool, "ultraButton2");
+                Pick(tool, "METALS");
+                Host.Click(tool, "ultraButton1");
+                Pick(tool, "VOC");
+                Host.Click(tool, "_deleteEnumUltraButton");
+                Host.Find<CheckBox>(tool, "_separatorUltraCheckEditor").Checked = true;
+                Host.Find<TextBox>(tool, "_separatorUltraTextEditor").Text = ";";
+                Host.Click(tool, "_saveUltraButton");
+            });
+            Assert.Equal(new[] { R.msg_EnumValueExist, R.msg_AreYouSure }, host.Messages);
+            string enums = File.ReadAllText(host.File("EDGE-enum.xml"));
+            string groups = enums.Substring(enums.IndexOf("\"coc_groups\""));
+            groups = groups.Substring(0, groups.IndexOf("</xs:simpleType>"));
+            Assert.Matches("<xs:enumeration [^>]*value=\"PCB\"[^>]*separator=\";\"|<xs:enumeration [^>]*separator=\";\"[^>]*value=\"PCB\"", groups);
+            Assert.Equal(new[] { "PCB", "METALS" }, System.Text.RegularExpressions.Regex.Matches(groups, "value=\"([^\"]*)\"").Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value));
+        }
+    }
+
+    [Fact]
+    public void NewEnumerationTypesAreAddedAndBadOrDuplicateNamesRefused()   // C5
+    {
+        using (var host = new Host())
+        {
+            foreach (string typed in new[] { "xml_types", "", "well_types", "", "well_types", "10" }) host.Typed.Enqueue(typed);
+            host.Run(tool =>
+            {
+                Host.Select(tool, "Enum/coc_groups");
+                for (int i = 0; i < 3; i++) Host.Click(tool, "newButton");
+                Host.Click(tool, "_saveUltraButton");
+            });
+            Assert.Equal(new[] { R.msg_EnumCannotStartWithXml, R.msg_EnumExist }, host.Messages);
+            string enums = File.ReadAllText(host.File("EDGE-enum.xml"));
+            Assert.DoesNotContain("xml_types", enums);
+            Assert.Single(System.Text.RegularExpressions.Regex.Matches(enums, "name=\"well_types\"").Cast<object>());
+            Assert.Matches("name=\"well_types\">\\s*<xs:restriction base=\"xs:string\">\\s*<xs:maxLength value=\"64\" />", enums);
         }
     }
 

@@ -79,26 +79,43 @@ namespace SyreRa.EDP
         public EddCustomHandler CustomHandler { get; set; }
         public string[] CommentIndicator { get; set; } = { "#" };
 
-        /// <summary>Saves the EDD with its schema, signed: the user, password hash and time in its properties.</summary>
+        /// <summary>Saves the signed EDD: a .zip file holds the EDD (with its schema) and its signature,
+        /// another file the EDD alone, the signature in its properties.</summary>
         public bool SignAndSave(string fileName, string user, string hashedPassword, string dateFormat, string timeFormat)
         {
             Sign(user, hashedPassword, dateFormat, timeFormat);
-            WriteXml(fileName, XmlWriteMode.WriteSchema);
+            if (!fileName.EndsWith(".zip", System.StringComparison.OrdinalIgnoreCase)) WriteXml(fileName, XmlWriteMode.WriteSchema);
+            else using (var file = File.Create(fileName)) WriteZip(file, Path.GetFileNameWithoutExtension(fileName));
             return true;
         }
 
+        /// <summary>Writes the zip of the signed EDD and its signature to the stream.</summary>
         public bool SignAndSave(MemoryStream stream, string user, string hashedPassword, string dateFormat, string timeFormat)
         {
             Sign(user, hashedPassword, dateFormat, timeFormat);
-            WriteXml(stream, XmlWriteMode.WriteSchema);
+            WriteZip(stream, Name);
             return true;
+        }
+
+        /// <summary>name.edd (the EDD with its schema) and name.sig: signer, time, the EDD's SHA-256, the password hash.</summary>
+        private void WriteZip(Stream stream, string name)
+        {
+            var edd = new MemoryStream();
+            WriteXml(edd, XmlWriteMode.WriteSchema);
+            using (var zip = new System.IO.Compression.ZipArchive(stream, System.IO.Compression.ZipArchiveMode.Create, true))
+            {
+                using (Stream s = zip.CreateEntry(name + ".edd").Open()) s.Write(edd.ToArray(), 0, (int)edd.Length);
+                using (var w = new StreamWriter(zip.CreateEntry(name + ".sig").Open()))
+                    w.Write(string.Join("\n", ExtendedProperties["signed_by"], ExtendedProperties["signed_at"],
+                        System.BitConverter.ToString(System.Security.Cryptography.SHA256.Create().ComputeHash(edd.ToArray())).Replace("-", ""), ExtendedProperties["signature"]));
+            }
         }
 
         private void Sign(string user, string hashedPassword, string dateFormat, string timeFormat)
         {
             ExtendedProperties["signed_by"] = user;
             ExtendedProperties["signature"] = hashedPassword;
-            ExtendedProperties["signed_at"] = System.DateTime.Now.ToString(dateFormat + " " + timeFormat);
+            ExtendedProperties["signed_at"] = System.DateTime.Now.ToString((dateFormat + " " + timeFormat).Trim());
         }
 
         public EddTable GetTable(string name) { return Tables[name] as EddTable; }

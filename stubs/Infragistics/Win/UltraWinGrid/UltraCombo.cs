@@ -8,8 +8,10 @@ using System.Linq;
 
 namespace Infragistics.Win.UltraWinGrid
 {
-    public class UltraCombo : System.Windows.Forms.ComboBox
+    public class UltraCombo : System.Windows.Forms.ComboBox, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         private readonly UltraGridBand _band = new UltraGridBand(null);
         private List<UltraGridRow> _rows = new List<UltraGridRow>();
 

@@ -4,15 +4,15 @@ namespace SyreRa.Common.Helpers
 {
     public static class SaveDialogHelper
     {
-        /// <summary>The file name with the extension of the chosen filter (1-based index) when it has none of its own.</summary>
+        /// <summary>The file name ending in the extension of the chosen filter (1-based index, else the default
+        /// extension), which is added when the name does not end in it (names may hold dots, "a.b.c").</summary>
         public static string AppendExtension(string filter, int filterIndex, string fileName, string defaultExt)
         {
-            if (Path.HasExtension(fileName)) return fileName;
             string[] parts = (filter ?? "").Split('|');
             int i = 2 * (filterIndex - 1) + 1;
             string ext = i > 0 && i < parts.Length ? Path.GetExtension(parts[i].Split(';')[0]) : null;
             if (string.IsNullOrEmpty(ext) || ext.Contains("*")) ext = string.IsNullOrEmpty(defaultExt) ? "" : "." + defaultExt.TrimStart('.');
-            return fileName + ext;
+            return fileName.EndsWith(ext, System.StringComparison.OrdinalIgnoreCase) ? fileName : fileName + ext;
         }
     }
 }

@@ -9,7 +9,8 @@ namespace SyreRa.EDGE
     public class Task : IComparable<Task>
     {
         public Task(string taskCode) { TaskCode = taskCode; }
-        public Task(DataRow row, FormatInfoEQEDD fi) { Row = row; TaskCode = Convert.ToString(row[fi.GetTaskCodeKey()]); }
+        /// <summary>The task of a task row (its task code) or of a scheduled SPM task row (its scheduled task code).</summary>
+        public Task(DataRow row, FormatInfoEQEDD fi) { Row = row; TaskCode = Convert.ToString(row[row.Table.Columns.Contains(fi.GetTaskCodeKey()) ? fi.GetTaskCodeKey() : fi.GetSPMTaskColKey()]); }
         public DataRow Row { get; private set; }
         public string TaskCode { get; private set; }
         /// <summary>Deletes the rows of every table keyed by this task's code.</summary>

@@ -23,7 +23,8 @@ namespace SyreRa.EDGE.GenericForms.Forms
         public Form Form { get { return this; } }
         public ToolTip GetToolTip() { return new ToolTip(); }
         public void Print() { _proxy.Print(); }
-        public virtual void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { _proxy.Handler_AfterFormatOpened(sender, e); }
+        /// <summary>A tab whose format chose no columns (a generic table tab) shows all the table's columns.</summary>
+        public virtual void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { if (!_proxy.IsVisibleResultColumns()) _proxy.ShowColumnMaster_All(); _proxy.Handler_AfterFormatOpened(sender, e); }
         public void Handler_BeforeEddOpen(object sender, EventArgsEdd e) { _proxy.Handler_BeforeEddOpened(sender, e); }
         public virtual void Handler_AfterEddOpen(object sender, EventArgsEdd e) { _proxy.Handler_AfterEddOpened(sender, e); }
         public void Handler_BeforeEddSave(object sender, EventArgsEdd e) { Grid.EndEdit(); }

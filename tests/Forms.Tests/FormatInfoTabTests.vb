@@ -1,0 +1,204 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports System.Xml.Linq
+Imports SyreRa.EDGE
+Imports SyreRa.EDGE.Forms
+Imports Xunit
+
+' V1-V5, V12: the format's FormatInfo as the host window joins it (a copy of the format folder opened
+' in the host's "EDGE" AppDomain, a new EDD with rows typed in).
+Public Class FormatInfoTabTests
+
+    Friend Shared Function CopyFormat(name As String, Optional setting As String = Nothing, Optional value As String = Nothing) As String
+        Dim source As String = Nothing
+        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
+        While source Is Nothing AndAlso d IsNot Nothing
+            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
+            d = d.Parent
+        End While
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "v10-" & name)
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
+        Next
+        If setting IsNot Nothing Then
+            Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
+            Dim doc As XDocument = XDocument.Load(enumFile)
+            doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = setting).Descendants().Single(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", value)
+            doc.Save(enumFile)
+        End If
+        Return folder
+    End Function
+
+    Friend Shared Function Open(folder As String) As Main
+        Dim main As New Main()
+        main.OpenFormat(folder)
+        main.NewEdd()
+        Return main
+    End Function
+
+    ' Adds a row to the table (column, value, column, value ...).
+    Friend Shared Function Add(main As Main, table As String, ParamArray values() As Object) As DataRow
+        Dim row As DataRow = main.Edd.Tables(table).NewRow()
+        For i As Integer = 0 To values.Length - 1 Step 2
+            row(CStr(values(i))) = values(i + 1)
+        Next
+        main.Edd.Tables(table).Rows.Add(row)
+        Return row
+    End Function
+
+    Private Shared Function Codes(table As DataTable, column As String) As String
+        Return String.Join(",", table.Select().Select(Function(r) r(column).ToString()))
+    End Function
+
+    <Fact>
+    Public Sub TabsOfTheFormatMadeByName()
+        Assert.Equal("Location|Forms.TabFieldSamples|Forms.TabInspection|Forms.TabWellConstruction|Sample matrix code|param_value|Injection depth|master|Location_v1|sys_loc_code|<none>",
+                     EdgeDomain.Run(AddressOf Tabs, CopyFormat("tabs")))
+    End Sub
+
+    Private Shared Function Tabs(folder As String) As String
+        Dim main As Main = Open(folder)
+        Dim fi As FormatInfo = DirectCast(main.Format.FormatInfo, FormatInfo)
+        Dim tab As Func(Of String, ITabForm) = Function(n) main.TabForms.Single(Function(t) t.Name = n)
+        Dim proxy As Func(Of String, SyreRa.EDGE.Data.DataTableProxyMulti) = Function(n) DirectCast(tab(n), GenericForms.Forms.TabGenericProxyMulti).GetProxy
+        ' the generic tab of the "field" table Location_v1 shows the table's columns
+        Dim location As DataTable = proxy("Location")
+        Return String.Join("|", {main.Tabs.TabPages(0).Name, tab("TabFieldSamples").GetType().FullName, tab("TabInspection").GetType().FullName, tab("TabWellConstruction").GetType().FullName,
+                                  proxy("Species Sample").Columns("master|SpeciesSample|sample_matrix_code").Caption, proxy("Drill Parameter").Columns("master|DrillParameter|param_value").Caption,
+                                  proxy("Injection Process Data").Columns("master|Injection_Pumping|injection_depth").Caption, location.Columns(1).ColumnName,
+                                  If(fi.CanCreateITabForm("Unknown"), "made", If(fi.CreateITabForm("Unknown"), "<none>"))})
+    End Function
+
+    <Fact>
+    Public Sub TasksOfTheEddSortedOnceEach()
+        Assert.Equal("T-1,T-2|T-1,T-2,T-3", EdgeDomain.Run(AddressOf TaskCodes, CopyFormat("tasks")))
+    End Sub
+
+    Private Shared Function TaskCodes(folder As String) As String
+        Dim main As Main = Open(folder)
+        Add(main, "Task_v1", "task_code", "#comment")
+        Add(main, "Task_v1", "task_code", "T-2")
+        Add(main, "Task_v1", "task_code", "T-1")
+        Add(main, "Task_v1", "task_code", "T-2")
+        Add(main, "Task_v1", "contact", "no code")
+        Add(main, "TaskSPM_v1", "scheduled_task_code", "T-3")
+        Add(main, "TaskSPM_v1", "scheduled_task_code", "T-1")
+        Dim fi As FormatInfoEQEDD = main.Format.FormatInfo
+        Return String.Join(",", fi.GetTasks(False)) & "|" & String.Join(",", fi.GetTasks(True))
+    End Function
+
+    <Fact>
+    Public Sub FilesAttachedToARowAndSpecimensOfASample()
+        Assert.Equal("Location_v1:MW-1:photo.jpg|S-1a", EdgeDomain.Run(AddressOf FilesAndSpecimens, CopyFormat("files")))
+    End Sub
+
+    Private Shared Function FilesAndSpecimens(folder As String) As String
+        Dim main As Main = Open(folder)
+        Dim fi As FormatInfo = DirectCast(main.Format.FormatInfo, FormatInfo)
+        Dim loc As DataRow = Add(main, "Location_v1", "sys_loc_code", "MW-1")
+        Dim other As DataRow = Add(main, "Location_v1", "sys_loc_code", "MW-2")
+        fi.AddFileRow(loc, Nothing)(fi.GetColumnFileName()) = "photo.jpg"
+        fi.AddFileRow(other, Nothing)(fi.GetColumnFileName()) = "other.jpg"
+        Dim files As String = String.Join(",", fi.GetFileRows(loc, Nothing).Select(Function(r) r("place_type") & ":" & r("place_code") & ":" & r("file_name")))
+        Dim sample As DataRow = Add(main, fi.GetTableGeoSample(), "Smpl_No", "S-1", "Parent_Smpl_No", "S-1", "depth", 2.5)
+        Add(main, fi.GetTableGeoSampleSpecimen(), "Smpl_No", "S-1a", "Parent_Smpl_No", "S-1", "depth", 2.5)
+        Add(main, fi.GetTableGeoSampleSpecimen(), "Smpl_No", "S-1b", "Parent_Smpl_No", "S-1", "depth", 4.0)
+        Return files & "|" & String.Join(",", fi.GetSampleSpecimens(sample).Select(Function(r) r("Smpl_No")))
+    End Function
+
+    <Fact>
+    Public Sub CocIdFromTheFormatsTemplate()
+        Assert.Equal("MW-1-LABX", EdgeDomain.Run(AddressOf CocId, CopyFormat("cocid", "cocid_generation", "{LOC}-{LAB}")))
+    End Sub
+
+    Private Shared Function CocId(folder As String) As String
+        Dim main As Main = Open(folder)
+        Return DirectCast(main.Format.FormatInfo, IFormatInfoCOCGeneration).GenerateCOCId("mw-1", "LABX", "")
+    End Function
+
+    ' V5: the sign-and-submit dialog answered as a user would (choice, ticked entries, OK).
+    <Theory>
+    <InlineData("Tasks", "T-1", "FieldSample_v1=S1|Location_v1=MW-1,MW-2|COC_v1=C-1,C-2")>
+    <InlineData("COCs", "C-2", "FieldSample_v1=S2|Location_v1=MW-2|COC_v1=C-2|SpeciesSample=")>
+    <InlineData("Locations", "MW-1", "FieldSample_v1=S1|Location_v1=MW-1|Task_v1=|TaskSPM_v1=")>
+    Public Sub SignAndSubmitKeepsTheChosenData(choice As String, ticked As String, expected As String)
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf Prepare, CopyFormat("sign") & "|" & choice & "|" & ticked))
+    End Sub
+
+    Private Shared Function Prepare(arg As String) As String
+        Dim a() As String = arg.Split("|"c)
+        Dim main As Main = Open(a(0))
+        ' the first row of each table is the EDD's comment line
+        For Each t As String In {"FieldSample_v1", "Location_v1", "COC_v1", "SampleCOCSPM_v1", "Task_v1", "FieldResults_v1", "Files_v1", "ContractMagSPM_Bottles"}
+            Dim c As DataRow = main.Edd.Tables(t).NewRow()
+            c(0) = "#"
+            main.Edd.Tables(t).Rows.Add(c)
+        Next
+        Add(main, "Task_v1", "task_code", "T-1")
+        Add(main, "Task_v1", "task_code", "T-2")
+        Add(main, "Location_v1", "sys_loc_code", "MW-1")
+        Add(main, "Location_v1", "sys_loc_code", "MW-2")
+        Add(main, "FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1", "task_code", "T-1")
+        Add(main, "FieldSample_v1", "sys_sample_code", "S2", "sys_loc_code", "MW-2", "task_code", "T-2")
+        Add(main, "COC_v1", "chain_of_custody", "C-1")
+        Add(main, "COC_v1", "chain_of_custody", "C-2")
+        Add(main, "SampleCOCSPM_v1", "chain_of_custody", "C-1", "sys_sample_code", "S1")
+        Add(main, "SampleCOCSPM_v1", "chain_of_custody", "C-2", "sys_sample_code", "S2")
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick, Sub()
+                                    Dim dialog As Form = Application.OpenForms.OfType(Of SignSubmitPrepare)().FirstOrDefault()
+                                    If dialog Is Nothing Then Return
+                                    answer.Stop()
+                                    Dim all As List(Of Control) = Controls(dialog)
+                                    all.OfType(Of RadioButton)().Single(Function(r) r.Text = a(1)).Checked = True
+                                    Dim list As CheckedListBox = all.OfType(Of CheckedListBox)().Single()
+                                    list.SetItemChecked(list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = a(2)), True)
+                                    dialog.DialogResult = DialogResult.OK
+                                End Sub
+        answer.Start()
+        Dim edd As SyreRa.EDP.EddFormatDefinition = main.Edd
+        Dim loadEdp As Boolean
+        If Not main.Format.FormatInfo.PrepareForSignAndSubmit(edd, loadEdp) Then Return "cancelled"
+        Return String.Join("|", {"FieldSample_v1", "Location_v1", If(a(1) = "Locations", "Task_v1", "COC_v1"), If(a(1) = "COCs", "SpeciesSample", If(a(1) = "Locations", "TaskSPM_v1", Nothing))}.Where(Function(t) t IsNot Nothing).Select(Function(t) t & "=" & If(edd.Tables.Contains(t), Live(edd, t), "")))
+    End Function
+
+    ' The kept codes (first column that holds them) of a table, without its comment line.
+    Private Shared Function Live(edd As SyreRa.EDP.EddFormatDefinition, table As String) As String
+        Dim col As String = {"sys_sample_code", "chain_of_custody", "sys_loc_code", "task_code"}.First(Function(c) edd.Tables(table).Columns.Contains(c))
+        Return String.Join(",", edd.Tables(table).Select().Where(Function(r) Not edd.IsCommentRow(r)).Select(Function(r) r(col).ToString()))
+    End Function
+
+    Private Shared Function Controls(parent As Control) As List(Of Control)
+        Dim all As New List(Of Control)
+        For Each c As Control In parent.Controls
+            all.Add(c)
+            all.AddRange(Controls(c))
+        Next
+        Return all
+    End Function
+
+    ' V12: the drill event cell of the Drill Parameter tab lists the drill events of its row's location.
+    <Fact>
+    Public Sub DrillEventCellListsTheEventsOfTheLocation()
+        Assert.Equal("E1,E2", EdgeDomain.Run(AddressOf DrillEvents, CopyFormat("drill")))
+    End Sub
+
+    Private Shared Function DrillEvents(folder As String) As String
+        Dim main As Main = Open(folder)
+        main.Show()
+        Add(main, "DrillActivity_v1", "sys_loc_code", "B-1", "drill_event", "E1")
+        Add(main, "DrillActivity_v1", "sys_loc_code", "B-2", "drill_event", "X")
+        Add(main, "DrillActivity_v1", "sys_loc_code", "B-1", "drill_event", "E2")
+        Add(main, "DrillParameter", "sys_loc_code", "B-1")
+        Dim page As TabPage = main.Tabs.TabPages("Drill Parameter")
+        main.Tabs.SelectedTab = page
+        Application.DoEvents()
+        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
+        grid.CurrentCell = DirectCast(grid, DataGridView).Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Last().Index)
+        grid.BeginEdit(False)
+        Dim list As Infragistics.Win.ValueList = grid.CurrentCell.Tag
+        Return String.Join(",", list.ValueListItems.Select(Function(i) i.DataValue))
+    End Function
+
+End Class

@@ -218,7 +218,7 @@ namespace SyreRa.EDGE.Data
             if (m != null && m.RowState != DataRowState.Deleted) { _syncing = true; try { m.Delete(); } finally { _syncing = false; } }
         }
 
-        /// <summary>Adds one master row per given row (location or sample), copying its location (and sample) key and the task code.</summary>
+        /// <summary>Adds one master row per given row (location or sample), copying its location (and sample) key, the task code and its row id as parent row id; each new row gets its own row id.</summary>
         public List<DataRow> AddRows(List<DataRow> rows, string taskCode, string source, bool flag, object extra, int count)
         {
             var added = new List<DataRow>();
@@ -230,6 +230,8 @@ namespace SyreRa.EDGE.Data
                     foreach (string c in new[] { "sys_loc_code", "sys_sample_code" })
                         if (_master.Columns.Contains(c) && r.Table.Columns.Contains(c)) m[c] = r[c];
                     if (taskCode != null && _master.Columns.Contains("task_code")) m["task_code"] = taskCode;
+                    if (_master.Columns.Contains("EDGE_parent_rowID") && r.Table.Columns.Contains("EDGE_rowID")) m["EDGE_parent_rowID"] = r["EDGE_rowID"];
+                    if (_master.Columns.Contains("EDGE_rowID")) m["EDGE_rowID"] = Guid.NewGuid().ToString();
                     _master.Rows.Add(m);
                     added.Add(m);
                 }
@@ -303,7 +305,8 @@ namespace SyreRa.EDGE.Data
             if (activityType != null && _master != null && _master.Columns.Contains("activity_type")) foreach (DataRow m in added) m["activity_type"] = activityType;
             return added;
         }
-        public void RemoveRows() { foreach (DataRow m in GetSelectedRowsEdd()) m.Delete(); }
+        /// <summary>Deletes the selected proxy rows (each takes its EDD row with it).</summary>
+        public void RemoveRows() { foreach (DataRow p in GetSelectedRowsEdd().SelectMany(m => Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && r[LinkColumn] == m)).ToList()) p.Delete(); }
         public void FilterMasterTable_Master(string col, ref List<object> values, bool flag) { _filterColumn = col; _filterValues = values; if (Detail) Rebuild(); else RefreshTable(true); }
         public void FilterMasterTable_SPM(string col, object value) { var values = value == null ? null : new List<object> { value }; FilterMasterTable_Master(col, ref values, true); }
 

@@ -30,8 +30,10 @@ namespace SyreRa.EDGE.Forms
             Width = 1100; Height = 750;
             var menu = new MenuStrip();
             menu.Items.Add(FileMenu);
+            menu.Items.Add(EditMenu);
             menu.Items.Add(ToolsMenu);
             AddEddCommands();
+            AddRecordCommands();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             Controls.Add(Tabs);
             Controls.Add(menu);
@@ -74,7 +76,10 @@ namespace SyreRa.EDGE.Forms
             foreach (DataTable table in Edd.Tables)
             {
                 var page = new TabPage(table.TableName) { Name = table.TableName };
-                page.Controls.Add(ErrorCells(new DataGridView { Dock = DockStyle.Fill, DataSource = table }));
+                var grid = new DataGridView { Dock = DockStyle.Fill, DataSource = table, AllowUserToAddRows = false };
+                // a new-row line only while shown: Mono adds a blank row to a grid whose last row is removed
+                grid.VisibleChanged += (s, e) => grid.AllowUserToAddRows = grid.Visible;
+                page.Controls.Add(ErrorCells(grid));
                 Tabs.TabPages.Add(page);
             }
         }

@@ -1,4 +1,5 @@
-// Stand-in for the host's chain-of-custody containers control: a grid of the EDD's sample containers (bottles) of the chosen samples.
+// Stand-in for the host's chain-of-custody containers control: a grid of the EDD's sample containers (bottles) of the chosen samples
+// (given by sample code or by sample row id).
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -29,7 +30,8 @@ namespace SyreRa.EDGE.Extra.COC
         {
             if (_edd == null || !_edd.Tables.Contains(TABLE_Containers)) { _grid.DataSource = null; return; }
             var view = new DataView(_edd.Tables[TABLE_Containers]);
-            view.RowFilter = _samples.Count == 0 ? "1 = 0" : "sys_sample_code IN (" + string.Join(",", _samples.Select(s => "'" + s.Replace("'", "''") + "'")) + ")";
+            string list = string.Join(",", _samples.Select(s => "'" + s.Replace("'", "''") + "'"));
+            view.RowFilter = _samples.Count == 0 ? "1 = 0" : "sys_sample_code IN (" + list + ") OR EDGE_parent_rowID IN (" + list + ")";
             _grid.DataSource = view;
             if (_grid.Columns.Contains("sys_sample_code")) _grid.Columns["sys_sample_code"].Visible = DisplaySysSampleId;
             if (AutoExpandControlHeightToGrid) Height = Math.Max(MinimumSize.Height, _grid.ColumnHeadersHeight + _grid.Rows.Cast<DataGridViewRow>().Sum(r => r.Height) + 4);

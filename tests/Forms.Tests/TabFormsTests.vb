@@ -1,0 +1,129 @@
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinGrid
+Imports SyreRa.EDGE
+Imports SyreRa.EDGE.Forms
+Imports Xunit
+
+' V9-V11: the 003 tab forms in the host window, driven as a user does: a location chosen, the tab
+' selected, the host's Edit commands, the tabs' own buttons, cells and boxes typed into.
+Public Class TabFormsTests
+
+    Private Shared Function Shown(folder As String, tab As String, ParamArray locations() As String) As Main
+        Dim main As Main = FormatInfoTabTests.Open(folder)
+        main.Show()
+        For Each l As String In locations
+            FormatInfoTabTests.Add(main, "Location_v1", "sys_loc_code", l)
+        Next
+        main.LocationChooser.SelectedIndex = 0
+        main.Tabs.SelectedTab = main.Tabs.TabPages(tab)
+        Application.DoEvents()
+        Return main
+    End Function
+
+    Private Shared Function All(parent As Control) As List(Of Control)
+        Dim found As New List(Of Control)
+        For Each c As Control In parent.Controls
+            found.Add(c)
+            found.AddRange(All(c))
+        Next
+        Return found
+    End Function
+
+    Private Shared Sub Command(main As Main, text As String)
+        main.EditMenu.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = text).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ' Makes the grid's cell of the EDD column current (selecting its row), optionally typing a value.
+    Private Shared Sub Cell(grid As UltraGrid, row As Integer, column As String, Optional typed As Object = Nothing)
+        Dim view As DataGridView = grid
+        grid.CurrentCell = view.Rows(row).Cells(view.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.Name.EndsWith("|" & column)).Index)
+        If typed Is Nothing Then Return
+        grid.BeginEdit(False)
+        grid.EditingControl.Text = typed
+        grid.EndEdit()
+    End Sub
+
+    Private Shared Function Rows(main As Main, table As String, column As String) As String
+        Return String.Join(",", main.Edd.Tables(table).Select().Select(Function(r) r(column).ToString()))
+    End Function
+
+    <Fact>
+    Public Sub FieldSampleRowsFollowTheirSample()
+        Assert.Equal("MW-1|MW-1:S-1|S-2||", EdgeDomain.Run(AddressOf FieldSamples, FormatInfoTabTests.CopyFormat("samples")))
+    End Sub
+
+    Private Shared Function FieldSamples(folder As String) As String
+        Dim main As Main = Shown(folder, "TabFieldSamples", "MW-1")
+        Dim form As Control = main.Tabs.SelectedTab
+        Command(main, "&Add record")
+        Dim result As String = Rows(main, "FieldSample_v1", "sys_loc_code")
+        main.Edd.Tables("FieldSample_v1").Rows(0)("sys_sample_code") = "S-1"
+        main.Edd.Tables("FieldSample_v1").Rows(0)("task_code") = "T-1"
+        Dim grid As UltraGrid = All(form).OfType(Of UltraGrid)().Single(Function(g) g.Name = "gridSamples")
+        Cell(grid, 0, "sys_sample_code")
+        All(form).OfType(Of ToolStrip)().Single(Function(t) t.Name = "UcGridMenu2").Items("GridMenuAction_addRow").PerformClick()
+        Dim purge As DataRow = main.Edd.Tables("WaterLevel_Purge").Rows(0)
+        result &= "|" & purge("sys_loc_code") & ":" & purge("sys_sample_code")
+        ' a code typed into the sample is carried to its water level/purge row
+        Cell(grid, 0, "sys_sample_code", "S-2")
+        result &= "|" & purge("sys_sample_code")
+        ' deleting the sample removes its bottle rows
+        FormatInfoTabTests.Add(main, "ContractMagSPM_Bottles", "sys_sample_code", "S-2", "chain_of_custody", "C-1")
+        Cell(grid, 0, "sys_loc_code")
+        Command(main, "&Delete record")
+        Return result & "|" & Rows(main, "FieldSample_v1", "sys_sample_code") & "|" & Rows(main, "ContractMagSPM_Bottles", "sys_sample_code")
+    End Function
+
+    <Fact>
+    Public Sub InspectionActivitiesOfTheChosenType()
+        Assert.Equal("MW-1:GAUGING|1|MW-2|1", EdgeDomain.Run(AddressOf Inspection, FormatInfoTabTests.CopyFormat("inspection")))
+    End Sub
+
+    Private Shared Function Inspection(folder As String) As String
+        Dim main As Main = Shown(folder, "TabInspection", "MW-1")
+        Dim form As Control = main.Tabs.SelectedTab
+        All(form).OfType(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)().Single(Function(c) c.Name = "ddlActivityType").Value = "GAUGING"
+        Command(main, "&Add record")
+        Dim added As DataRow = main.Edd.Tables("LocationParameter_v1").Rows(0)
+        Dim result As String = added("sys_loc_code") & ":" & added("activity_type")
+        FormatInfoTabTests.Add(main, "LocationParameter_v1", "sys_loc_code", "MW-2", "activity_type", "GAUGING")
+        FormatInfoTabTests.Add(main, "LocationParameter_v1", "sys_loc_code", "MW-3", "activity_type", "WELL_INSPECTION")
+        Dim grid As UltraGrid = All(form).OfType(Of UltraGrid)().Single()
+        ' the grid lists the gauging activities only; the first is deleted
+        Dim listed As Integer = DirectCast(grid, DataGridView).Rows.Count
+        Cell(grid, 0, "sys_loc_code")
+        Command(main, "&Delete record")
+        ' lite export takes the tab's activities
+        Dim lite As New LiteManager()
+        Dim tab As ITabExporterLite = main.Tabs.SelectedTab.Tag
+        tab.EnableExportToLite(lite, True)
+        tab.Handler_LiteToolbar_AddItemsToExport(main)
+        Return result & "|" & (listed - 2) & "|" & String.Join(",", main.Edd.Tables("LocationParameter_v1").Select("activity_type = 'GAUGING'").Select(Function(r) r("sys_loc_code"))) & "|" & lite.Export.Count
+    End Function
+
+    <Fact>
+    Public Sub WellDiagramWritesARowPerSegment()
+        Assert.Equal("MW-1|PROTECTIVE_COVER:2,SCREEN:10||10", EdgeDomain.Run(AddressOf Well, FormatInfoTabTests.CopyFormat("well")))
+    End Sub
+
+    Private Shared Function Well(folder As String) As String
+        Dim main As Main = Shown(folder, "TabWellConstruction", "MW-1", "MW-2")
+        Dim form As Control = main.Tabs.SelectedTab
+        Application.DoEvents()
+        All(form).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Text = "Add").PerformClick()
+        Dim diagram As Global.Forms.ucWellConstruction = All(form).OfType(Of Global.Forms.ucWellConstruction)().Single()
+        diagram.txtTopOfCover.Text = "2"
+        diagram.txtTopOfScreen.Text = "10"
+        Dim segments As Func(Of String) = Function() String.Join(",", main.Edd.Tables("WellConstruction_v1").Select("", "segment_type").Select(Function(r) r("segment_type") & ":" & r("start_depth")))
+        Dim result As String = Rows(main, "Well_v1", "sys_loc_code") & "|" & segments()
+        ' the diagram shows the chosen location's segments
+        main.LocationChooser.SelectedIndices.Clear()
+        main.LocationChooser.SelectedIndex = 1
+        result &= "|" & diagram.txtTopOfScreen.Text
+        main.LocationChooser.SelectedIndices.Clear()
+        main.LocationChooser.SelectedIndex = 0
+        Return result & "|" & diagram.txtTopOfScreen.Text
+    End Function
+
+End Class

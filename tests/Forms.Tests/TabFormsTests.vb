@@ -77,7 +77,7 @@ Public Class TabFormsTests
 
     <Fact>
     Public Sub InspectionActivitiesOfTheChosenType()
-        Assert.Equal("MW-1:GAUGING|1|MW-2|1", EdgeDomain.Run(AddressOf Inspection, FormatInfoTabTests.CopyFormat("inspection")))
+        Assert.Equal("MW-1:GAUGING|2|MW-2|1", EdgeDomain.Run(AddressOf Inspection, FormatInfoTabTests.CopyFormat("inspection")))
     End Sub
 
     Private Shared Function Inspection(folder As String) As String
@@ -99,7 +99,7 @@ Public Class TabFormsTests
         Dim tab As ITabExporterLite = main.Tabs.SelectedTab.Tag
         tab.EnableExportToLite(lite, True)
         tab.Handler_LiteToolbar_AddItemsToExport(main)
-        Return result & "|" & (listed - 2) & "|" & String.Join(",", main.Edd.Tables("LocationParameter_v1").Select("activity_type = 'GAUGING'").Select(Function(r) r("sys_loc_code"))) & "|" & lite.Export.Count
+        Return result & "|" & listed & "|" & String.Join(",", main.Edd.Tables("LocationParameter_v1").Select("activity_type = 'GAUGING'").Select(Function(r) r("sys_loc_code"))) & "|" & lite.Export.Count
     End Function
 
     <Fact>

@@ -28,7 +28,9 @@ namespace Infragistics.Win.UltraWinEditors
         public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
 
         protected override void OnDropDown(EventArgs e) { Fill(); base.OnDropDown(e); }
-        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); if (base.DropDownStyle != ComboBoxStyle.DropDownList) ValueChanged?.Invoke(this, e); }
+        /// <summary>A chosen item changes the value (Mono raises no TextChanged for a list choice).</summary>
+        protected override void OnSelectedIndexChanged(EventArgs e) { base.OnSelectedIndexChanged(e); if (base.DropDownStyle == ComboBoxStyle.DropDownList) ValueChanged?.Invoke(this, e); }
 
         private void Fill()
         {

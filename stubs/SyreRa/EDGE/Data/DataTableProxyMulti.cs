@@ -306,7 +306,7 @@ namespace SyreRa.EDGE.Data
             return added;
         }
         /// <summary>Deletes the selected proxy rows (each takes its EDD row with it).</summary>
-        public void RemoveRows() { foreach (DataRow p in GetSelectedRowsEdd().SelectMany(m => Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && r[LinkColumn] == m)).ToList()) p.Delete(); }
+        public void RemoveRows() { foreach (DataRow p in GetSelectedRowsEdd().SelectMany(m => Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && r[LinkColumn] == m)).ToList()) p.Delete(); RefreshTable(true); }
         public void FilterMasterTable_Master(string col, ref List<object> values, bool flag) { _filterColumn = col; _filterValues = values; if (Detail) Rebuild(); else RefreshTable(true); }
         public void FilterMasterTable_SPM(string col, object value) { var values = value == null ? null : new List<object> { value }; FilterMasterTable_Master(col, ref values, true); }
 

@@ -117,11 +117,14 @@ Public Class FormatInfoTabTests
         Return DirectCast(main.Format.FormatInfo, IFormatInfoCOCGeneration).GenerateCOCId("mw-1", "LABX", "")
     End Function
 
-    ' V5: the sign-and-submit dialog answered as a user would (choice, ticked entries, OK).
+    ' V5: the sign-and-submit dialog answered as a user would (choice, ticked entry, OK); the kept
+    ' samples, locations, COCs, tasks, SPM tasks and species samples: a task keeps its samples and all
+    ' COCs; a COC keeps its samples with their locations and tasks and drops the other tables; a
+    ' location keeps its rows, empties tables without a location and drops the SPM/COC tables.
     <Theory>
-    <InlineData("Tasks", "T-1", "FieldSample_v1=S1|Location_v1=MW-1,MW-2|COC_v1=C-1,C-2")>
-    <InlineData("COCs", "C-2", "FieldSample_v1=S2|Location_v1=MW-2|COC_v1=C-2|SpeciesSample=")>
-    <InlineData("Locations", "MW-1", "FieldSample_v1=S1|Location_v1=MW-1|Task_v1=|TaskSPM_v1=")>
+    <InlineData("Tasks", "T-1", "S1|MW-1,MW-2|C-1,C-2|T-1|-|")>
+    <InlineData("COCs", "C-2", "S2|MW-2|C-2|T-2|-|-")>
+    <InlineData("Locations", "MW-1", "S1|MW-1|-||-|")>
     Public Sub SignAndSubmitKeepsTheChosenData(choice As String, ticked As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Prepare, CopyFormat("sign") & "|" & choice & "|" & ticked))
     End Sub
@@ -160,10 +163,10 @@ Public Class FormatInfoTabTests
         Dim edd As SyreRa.EDP.EddFormatDefinition = main.Edd
         Dim loadEdp As Boolean
         If Not main.Format.FormatInfo.PrepareForSignAndSubmit(edd, loadEdp) Then Return "cancelled"
-        Return String.Join("|", {"FieldSample_v1", "Location_v1", If(a(1) = "Locations", "Task_v1", "COC_v1"), If(a(1) = "COCs", "SpeciesSample", If(a(1) = "Locations", "TaskSPM_v1", Nothing))}.Where(Function(t) t IsNot Nothing).Select(Function(t) t & "=" & If(edd.Tables.Contains(t), Live(edd, t), "")))
+        Return String.Join("|", {"FieldSample_v1", "Location_v1", "COC_v1", "Task_v1", "TaskSPM_v1", "SpeciesSample"}.Select(Function(t) If(edd.Tables.Contains(t), Live(edd, t), "-")))
     End Function
 
-    ' The kept codes (first column that holds them) of a table, without its comment line.
+    ' The kept codes (first column that holds them) of a table, without its comment line ("-": table removed).
     Private Shared Function Live(edd As SyreRa.EDP.EddFormatDefinition, table As String) As String
         Dim col As String = {"sys_sample_code", "chain_of_custody", "sys_loc_code", "task_code"}.First(Function(c) edd.Tables(table).Columns.Contains(c))
         Return String.Join(",", edd.Tables(table).Select().Where(Function(r) Not edd.IsCommentRow(r)).Select(Function(r) r(col).ToString()))

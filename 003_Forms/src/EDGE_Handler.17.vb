@@ -14,13 +14,13 @@ Partial Public Class EDGE_Handler
             Dim row As System.Data.DataRow = e.Row
             Try
                 Dim result_value As Double
-                ' The check is skipped, and ERR13 cleared from result_value, when the action-level
+                ' The check is skipped, and ERR16 cleared from result_value, when the action-level
                 ' table is missing or empty, cas_rn or result_value is null, or result_value does
                 ' not parse as a number.
                 If Not Efd.package.Tables.Contains("dt_action_level_parameter") OrElse Efd.package.Tables("dt_action_level_parameter").Rows.Count = 0 OrElse row.IsNull("cas_rn") OrElse
                     row.IsNull("result_value") OrElse
                     Not Double.TryParse(row("result_value").ToString(), result_value) Then
-                    RemoveError(e.Row, e.Row.Table.Columns("result_value"), EddErrors.ERR13)
+                    RemoveError(e.Row, e.Row.Table.Columns("result_value"), EddErrors.ERR16)
                 Else
                     Dim cas_rn As String = row("cas_rn").ToString().Trim()
                     Dim result_unit As String = row("result_unit").ToString.Trim

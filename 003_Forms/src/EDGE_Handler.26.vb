@@ -21,7 +21,7 @@ Partial Public Class EDGE_Handler
         strFeature = sender.ToString
 
         Dim bInsertSampler As Boolean = False
-        Dim row_count As Integer = Efd.Tables("General_Info").Rows.Count
+        Dim row_count As Integer = If(Efd.Tables.Contains("General_Info"), Efd.Tables("General_Info").Rows.Count, 0)
 
         Dim sampler_field As String = String.Empty
         ' Only these tables get a sampler column name. Any other table leaves sampler_field empty.

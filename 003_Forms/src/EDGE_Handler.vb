@@ -217,7 +217,7 @@ Partial Public Class EDGE_Handler
     ''' MyDateFormat
     ''' </summary>
     ''' <remarks></remarks>
-    Private MyDateformat As String
+    Private MyDateformat As String = "yyyy-MM-dd"
 
     ''' <summary>
     ''' Row represnets which sample row current

@@ -156,7 +156,7 @@ Partial Public Class EDGE_Handler
                         End Select
 
                         If Not .IsNull("vol_unit") Then
-                            Select Case .Item("purge_vol_unit").ToString.Trim.ToLower
+                            Select Case .Item("vol_unit").ToString.Trim.ToLower
                                 Case "gallon", "gal", "gal.", "g", "gallons"
                                     tub_vol_ft *= 264 / metric_div ^ 3
                                 Case "liter", "lit", "lit.", "l"

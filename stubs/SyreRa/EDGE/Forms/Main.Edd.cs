@@ -34,6 +34,7 @@ namespace SyreRa.EDGE.Forms
             var efd = new EddFormatDefinition(schemaFile);
             Type type = Assembly.Load(PackageAssembly).GetTypes().Single(t => t.IsSubclassOf(typeof(EddCustomHandler)) && !t.IsAbstract);
             efd.CustomHandler = (EddCustomHandler)Activator.CreateInstance(type);
+            efd.CustomHandler.Err = new EddError(); // the load's error statuses, set by the handler
             efd.CustomHandler.AddDataHandlers(ref efd);
             return efd;
         }

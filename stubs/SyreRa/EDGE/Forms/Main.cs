@@ -29,6 +29,9 @@ namespace SyreRa.EDGE.Forms
             var menu = new MenuStrip();
             menu.Items.Add(FileMenu);
             menu.Items.Add(ToolsMenu);
+            var taskCodes = new ToolStripMenuItem("Trigger task code generator") { CheckOnClick = true }; // an EDGE option
+            taskCodes.CheckedChanged += (s, e) => OptionsEdge.GetInstance().Trigger_Task_Code_Generator = taskCodes.Checked;
+            ToolsMenu.DropDownItems.Add(taskCodes);
             AddEddCommands();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             Controls.Add(Tabs);

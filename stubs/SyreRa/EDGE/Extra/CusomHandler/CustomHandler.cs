@@ -16,7 +16,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
         private static IEnumerable<DataRow> Series(DataTable results, string sysLocCode, object casRn)
         {
             return results.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted &&
-                r["sys_loc_code"].ToString() == sysLocCode && r["cas_rn"].Equals(casRn)).OrderBy(r => r["result_date"].ToString());
+                r["sys_loc_code"].ToString() == sysLocCode && r["cas_rn"].Equals(casRn)).OrderBy(r => r["result_date"] as IComparable ?? DateTime.MinValue);
         }
 
         /// <summary>Marks the latest reading of the row's parameter at its location as not stabilized

@@ -21,10 +21,11 @@ namespace SyreRa.EDGE.Extra.Helpers
                 .OrderByDescending(r => When(r, dateColumn)).FirstOrDefault();
         }
 
-        /// <summary>The n-th latest of the rows by date (1 = latest; null if fewer rows).</summary>
+        /// <summary>The row at index n of the rows by date, latest first (0 = latest, 1 = the one
+        /// before it; null if fewer rows).</summary>
         public static DataRow ReturnLatestRecord(DataRow[] rows, string dateColumn, int n)
         {
-            return rows.Where(r => !r.IsNull(dateColumn)).OrderByDescending(r => When(r, dateColumn)).Skip(n - 1).FirstOrDefault();
+            return rows.Where(r => !r.IsNull(dateColumn)).OrderByDescending(r => When(r, dateColumn)).Skip(n).FirstOrDefault();
         }
     }
 }

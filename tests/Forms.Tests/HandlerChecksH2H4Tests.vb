@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports SyreRa.EDGE
+Imports SyreRa.EDGE.Forms
+Imports SyreRa.EDP
+Imports Xunit
+
+' The EDD as the host joins it, for the handler-job tests: a copy of the format folder with some
+' -enum settings changed, a new EDD of it made by the host window (the format's handler attached,
+' its error statuses set) and rows typed column by column. Run in the host's "EDGE" AppDomain.
+Friend Module HandlerEdd
+
+    ' A copy of 003_Forms/format whose settings are given as "name=value".
+    Function Format(name As String, ParamArray settings() As String) As String
+        Dim source As String = Nothing
+        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
+        While source Is Nothing AndAlso d IsNot Nothing
+            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
+            d = d.Parent
+        End While
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "hjobs-" & name)
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
+        Next
+        Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
+        Dim doc As XDocument = XDocument.Load(enumFile)
+        For Each s As String In settings
+            Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = s.Split("="c)(0))
+            setting.Descendants().First(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", s.Split("="c)(1))
+        Next
+        doc.Save(enumFile)
+        Return folder
+    End Function
+
+    Function NewEdd(folder As String) As EddFormatDefinition
+        Dim main As New Main()
+        main.OpenFormat(folder)
+        main.NewEdd()
+        Return main.Edd
+    End Function
+
+    ' A new row of the table, its cells typed in the order given as "column=value" ("" = empty).
+    Function Typed(table As DataTable, ParamArray cells() As String) As DataRow
+        Dim row As DataRow = table.NewRow()
+        table.Rows.Add(row)
+        For Each c As String In cells
+            Dim value As String = c.Substring(c.IndexOf("="c) + 1)
+            row(c.Substring(0, c.IndexOf("="c))) = If(value = "", CObj(DBNull.Value), value)
+        Next
+        Return row
+    End Function
+
+    ' A cell as the grid shows it: the value, then "!" and the cell's error when it has one.
+    Function Cell(row As DataRow, column As String) As String
+        Return row(column).ToString & If(row.GetColumnError(column) = "", "", "!" & row.GetColumnError(column))
+    End Function
+
+End Module
+
+Public Class HandlerChecksH2H4Tests
+
+    ' H2: the host gives each EDD's handler its error statuses; codes the handler disables never
+    ' show, warning codes show as warnings, and the handler's codes read its own messages.
+    <Fact>
+    Public Sub ErrorStatusesAndMessagesShowOnTheEddCells()
+        Assert.Equal("Warning: The default sample type code is missing.|This entry is a duplicate.||ERR137",
+                     EdgeDomain.Run(AddressOf ErrorsShown, Format("h2")))
+    End Sub
+
+    Private Shared Function ErrorsShown(folder As String) As String
+        Dim edd As EddFormatDefinition = NewEdd(folder)
+        Dim row As DataRow = Typed(edd.Tables("FieldSample_v1"), "sys_loc_code=MW-1")
+        Dim shown As New List(Of String)
+        For Each code As EddErrors In {EddErrors.MissingDefaultSampleTypeCode, EddErrors.DuplicateEntryError, EddErrors.SampleIDNotFound, EddErrors.ERR137}
+            row.SetColumnError("sample_type_code", "")
+            edd.CustomHandler.AddError(row, row.Table.Columns("sample_type_code"), code)
+            shown.Add(row.GetColumnError("sample_type_code"))
+        Next
+        Return String.Join("|", shown)
+    End Function
+
+    ' H4: with the host's task code option on, a typed start date gives the task the facility code
+    ' and start time; a task holding a scheduled task code keeps it; an opened EDD whose task uses a
+    ' scheduled code gets ERR137 on it; with the option off nothing is generated.
+    <Fact>
+    Public Sub TaskCodeFromFacilityAndStartDateAndScheduledCodeChecked()
+        Assert.Equal("FAC1_20240315_1405|T-SCHED|!ERR137|",
+                     EdgeDomain.Run(AddressOf TaskCodes, Format("h4")))
+    End Sub
+
+    Private Shared Function TaskCodes(folder As String) As String
+        Dim edd As EddFormatDefinition = NewEdd(folder)
+        OptionsEdge.GetInstance().Trigger_Task_Code_Generator = True
+        Typed(edd.Tables("TaskSPM_v1"), "scheduled_task_code=T-SCHED")
+        Dim generated As DataRow = Typed(edd.Tables("Task_v1"), "start_date=2024-03-15 14:05")
+        Dim scheduled As DataRow = Typed(edd.Tables("Task_v1"), "task_code=T-SCHED", "start_date=2024-03-16 09:00")
+        Dim file As String = Path.Combine(folder, "tasks.xml")
+        Main.GetInstance().SaveEdd(file)
+        Main.GetInstance().OpenEdd(file)
+        Dim opened As DataRow = Main.GetInstance().Edd.Tables("Task_v1").Rows(1)
+        OptionsEdge.GetInstance().Trigger_Task_Code_Generator = False
+        Dim off As DataRow = Typed(Main.GetInstance().Edd.Tables("Task_v1"), "start_date=2024-03-17 08:00")
+        Return String.Join("|", Cell(generated, "task_code"), Cell(scheduled, "task_code"), "!" & opened.GetColumnError("task_code"), Cell(off, "task_code"))
+    End Function
+
+End Class

@@ -245,8 +245,8 @@ Partial Public Class EDGE_Handler
                             Dim loc As String = .Item("sys_loc_code").ToString.Trim
 
                             Dim fraction As String = .Item("fraction").ToString.Trim
-                            Dim sample_matrix_code As String = .Item("sample_matrix_code")
-                            Dim remark As String = .Item("remark")
+                            Dim sample_matrix_code As String = .Item("sample_matrix_code").ToString
+                            Dim remark As String = .Item("remark").ToString
                             Dim task_code As String = .Item("task_code").ToString
                             Dim analytic_method As String = .Item("analytic_method").ToString
 

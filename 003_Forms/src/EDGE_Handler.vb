@@ -532,7 +532,7 @@ Partial Public Class EDGE_Handler
     ''' String settings like this one are Nothing until assigned, and Nothing differs from an empty
     ''' string in reference comparisons.
     ''' </summary>
-    Private primaryorsecondary As String
+    Private primaryorsecondary As String = "primary"
 
     ''' <summary>
     ''' The equipment activity fields below are plain instance Strings. Each holds Nothing until

@@ -6,25 +6,6 @@ Imports Xunit
 ' by the format's handler against the format's reference values.
 Public Class FieldResultsTests
 
-    ' Rows typed one after another: "Table:col=value,col=value", rows split by "&"; "^" as the table
-    ' types into the row before. The result_value cell of the last row typed.
-    Friend Shared Function LastResult(arg As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(arg.Split("|"c)(0), arg.Split("|"c)(1).Split(";"c).Where(Function(s) s <> "").ToArray()))
-        Dim row As DataRow = Nothing
-        For Each spec As String In arg.Split("|"c)(2).Split("&"c)
-            Dim table As String = spec.Substring(0, spec.IndexOf(":"c))
-            Dim cells() As String = spec.Substring(spec.IndexOf(":"c) + 1).Split(","c)
-            If table = "^" Then
-                For Each c As String In cells
-                    row(c.Split("="c)(0)) = If(c.Split("="c)(1) = "", CObj(DBNull.Value), c.Split("="c)(1))
-                Next
-            Else
-                row = Typed(edd.Tables(table), cells)
-            End If
-        Next
-        Return Cell(row, "result_value")
-    End Function
-
     ' Purge volume readings of a sample at a well with a purge row: each gives the flow rate since
     ' the reading before and the elapsed seconds as new results, the overall rate since the purge
     ' start on the purge row (checked against the well's purge action level), the latest result
@@ -72,7 +53,7 @@ Public Class FieldResultsTests
     <InlineData("h5-hist", "", "EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=6.8&EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=7.2&FieldResults_v1:sys_loc_code=MW-1,cas_rn=PH,result_value=7.5", "7.5!ValueOutsideOfRange_13")>
     <InlineData("h5-hist", "", "EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=6.8&EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=7.2&FieldResults_v1:sys_loc_code=MW-1,cas_rn=PH,result_value=7.0", "7.0")>
     Public Sub ResultValueChecked(name As String, settings As String, rows As String, expected As String)
-        Assert.Equal(expected, EdgeDomain.Run(AddressOf LastResult, name & "|" & settings & "|" & rows))
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, name & "|" & settings & "|" & rows & "|result_value"))
     End Sub
 
     ' Alkalinity from the titration volume and titrator readings of a sample (a new {ALK} result

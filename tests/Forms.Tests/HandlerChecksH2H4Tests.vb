@@ -56,6 +56,26 @@ Friend Module HandlerEdd
         Return row(column).ToString & If(row.GetColumnError(column) = "", "", "!" & row.GetColumnError(column))
     End Function
 
+    ' Rows typed one after another into a new EDD of a format copy: "name|settings|rows|column", the
+    ' settings split by ";", rows "Table:col=value,col=value" split by "&" ("^" as the table types
+    ' into the row before). The given cell of the last row typed.
+    Function TypedRows(arg As String) As String
+        Dim edd As EddFormatDefinition = NewEdd(Format(arg.Split("|"c)(0), arg.Split("|"c)(1).Split(";"c).Where(Function(s) s <> "").ToArray()))
+        Dim row As DataRow = Nothing
+        For Each spec As String In arg.Split("|"c)(2).Split("&"c)
+            Dim table As String = spec.Substring(0, spec.IndexOf(":"c))
+            Dim cells() As String = spec.Substring(spec.IndexOf(":"c) + 1).Split(","c)
+            If table = "^" Then
+                For Each c As String In cells
+                    row(c.Split("="c)(0)) = If(c.Split("="c)(1) = "", CObj(DBNull.Value), c.Split("="c)(1))
+                Next
+            Else
+                row = Typed(edd.Tables(table), cells)
+            End If
+        Next
+        Return Cell(row, arg.Split("|"c)(3))
+    End Function
+
 End Module
 
 Public Class HandlerChecksH2H4Tests

@@ -1,7 +1,4 @@
-Imports System.IO
-Imports System.Xml.Linq
 Imports SyreRa.EDGE
-Imports SyreRa.EDGE.Forms
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -11,43 +8,6 @@ Imports Xunit
 ' and the sample columns are typed into new FieldSample_v1 rows. Runs in the host's "EDGE" AppDomain.
 Public Class SampleCodeGenerationTests
 
-    Private Shared Function FormatWith(schema As String) As String
-        Dim source As String = Nothing
-        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
-        While source Is Nothing AndAlso d IsNot Nothing
-            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
-            d = d.Parent
-        End While
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "h3-" & schema)
-        Directory.CreateDirectory(folder)
-        For Each f As String In Directory.GetFiles(source)
-            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
-        Next
-        Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
-        Dim doc As XDocument = XDocument.Load(enumFile)
-        Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = "sampleid_schema")
-        setting.Descendants().Single(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", schema)
-        doc.Save(enumFile)
-        Return folder
-    End Function
-
-    Private Shared Function NewEdd(folder As String) As DataTable
-        Dim main As New Main()
-        main.OpenFormat(folder)
-        main.NewEdd()
-        Return main.Edd.Tables("FieldSample_v1")
-    End Function
-
-    ' A new row, its columns typed in the order given (column, value, column, value ...).
-    Private Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
-        Dim row As DataRow = table.NewRow()
-        table.Rows.Add(row)
-        For i As Integer = 0 To values.Length - 1 Step 2
-            row(CStr(values(i))) = values(i + 1)
-        Next
-        Return row
-    End Function
-
     ' The codes of the rows (sys_sample_code, then parent_sample_code after ">" when set), split by spaces.
     Private Shared Function Codes(table As DataTable) As String
         Return String.Join(" ", table.Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code").ToString & If(r.IsNull("parent_sample_code"), "", ">" & r("parent_sample_code").ToString)))
@@ -56,18 +16,18 @@ Public Class SampleCodeGenerationTests
     <Fact>
     Public Sub LocationDateTypeCodeFilledAsTheSampleIsTyped()
         Assert.Equal({"MW-1_20240315_N", "MW-1_20240315_FD>MW-1_20240315_N", "20240315_TB", "MW-1_20240315_N_2", "MW-2_20240315_N"},
-                     EdgeDomain.Run(AddressOf LocationDateType, FormatWith("edge_locdatetype")).Split(" "c))
+                     EdgeDomain.Run(AddressOf LocationDateType, Format("h3-edge_locdatetype", "sampleid_schema=edge_locdatetype")).Split(" "c))
     End Sub
 
     Private Shared Function LocationDateType(folder As String) As String
-        Dim samples As DataTable = NewEdd(folder)
-        Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/15/2024 10:30#, "sample_type_code", "N")
+        Dim samples As DataTable = NewEdd(folder).Tables("FieldSample_v1")
+        Typed(samples, "sys_loc_code=MW-1", "sample_date=2024-03-15 10:30", "sample_type_code=N")
         ' a duplicate takes the normal sample at its location as parent; a trip blank leaves out the location
-        Typed(samples, "sample_type_code", "FD", "sys_loc_code", "MW-1", "sample_date", #3/15/2024 11:00#)
-        Typed(samples, "sample_date", #3/15/2024#, "sys_loc_code", "MW-1", "sample_type_code", "TB")
+        Typed(samples, "sample_type_code=FD", "sys_loc_code=MW-1", "sample_date=2024-03-15 11:00")
+        Typed(samples, "sample_date=2024-03-15", "sys_loc_code=MW-1", "sample_type_code=TB")
         ' a normal sample moved onto a day that has one is counted; a changed location rebuilds the code
-        Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/16/2024#, "sample_type_code", "N")("sample_date") = #3/15/2024 14:00#
-        Dim moved As DataRow = Typed(samples, "sys_loc_code", "MW-1", "sample_date", #3/15/2024 15:00#, "sample_type_code", "N")
+        Typed(samples, "sys_loc_code=MW-1", "sample_date=2024-03-16", "sample_type_code=N")("sample_date") = #3/15/2024 14:00#
+        Dim moved As DataRow = Typed(samples, "sys_loc_code=MW-1", "sample_date=2024-03-15 15:00", "sample_type_code=N")
         moved("sys_loc_code") = "MW-2"
         Return Codes(samples)
     End Function
@@ -86,13 +46,13 @@ Public Class SampleCodeGenerationTests
     <InlineData("edge_taskdatedepth", "sample_type_code=N,task_code=T1,sample_date=2024-03-15,start_depth=5/task_code=T1,sample_date=2024-03-15/sample_type_code=FD,task_code=T1,start_depth=5,sample_date=2024-03-15",
                 "T1_20240315_5 T1_20240315 T1_20240315_5>T1_20240315_5")>
     Public Sub SchemaBuildsTheCodeFromItsColumns(schema As String, rows As String, expected As String)
-        Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, FormatWith(schema) & "|" & rows))
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, Format("h3-" & schema, "sampleid_schema=" & schema) & "|" & rows))
     End Sub
 
     Private Shared Function TypedRows(arg As String) As String
-        Dim samples As DataTable = NewEdd(arg.Split("|"c)(0))
+        Dim samples As DataTable = NewEdd(arg.Split("|"c)(0)).Tables("FieldSample_v1")
         For Each spec As String In arg.Split("|"c)(1).Split("/"c)
-            Typed(samples, spec.Split(","c).SelectMany(Function(cell) cell.Split("="c)).ToArray())
+            Typed(samples, spec.Split(","c))
         Next
         Return Codes(samples)
     End Function

@@ -32,6 +32,7 @@ namespace SyreRa.EDGE.Forms
             Type type = Format.FindType(typeof(EddCustomHandler));
             if (type == null) return efd;
             efd.CustomHandler = (EddCustomHandler)Activator.CreateInstance(type);
+            efd.CustomHandler.Err = new EddError(); // the load's error statuses, set by the handler
             efd.CustomHandler.AddDataHandlers(ref efd);
             return efd;
         }

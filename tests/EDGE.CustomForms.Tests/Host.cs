@@ -1,0 +1,81 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Forms;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+/// <summary>The host window as example/Program.cs starts it, on the format folder, with the 002 tab forms.</summary>
+public sealed class Host : IDisposable
+{
+    public readonly Main Main = new Main();
+
+    public Host(params string[] options)
+    {
+        for (int i = 0; i + 1 < options.Length; i += 2)
+        {
+            var key = options[i].Split(new[] { '|' }, 2);
+            new UserOptions(key[0], SyreRa.Common.CurrentUser.GetCurrentUser()).SetValue(key[0] + "|EDGE|" + key[1], options[i + 1]);
+        }
+        Main.RegisterTabForms(typeof(EDGE.CustomForms.Forms.ActivityForm).Assembly);
+        Main.Show();
+        Main.OpenFormat(Path.GetDirectoryName(EnumSettingsHelperTests.FormatFile()));
+    }
+
+    public DataTable Table(string name) { return Main.Edd.Tables[name]; }
+
+    public DataRow Add(string table, params object[] pairs)
+    {
+        var row = Table(table).NewRow();
+        for (int i = 0; i < pairs.Length; i += 2) row[(string)pairs[i]] = pairs[i + 1];
+        Table(table).Rows.Add(row);
+        return row;
+    }
+
+    /// <summary>Shows the tab form of that Name, with the location of that code selected.</summary>
+    public T Show<T>(string name, string location = null) where T : Form
+    {
+        Main.Tabs.SelectedTab = Main.Tabs.TabPages[name];
+        if (location != null)
+        {
+            Main.LocationChooser.ClearSelected();
+            Main.LocationChooser.SelectedIndex = Main.Edd.Tables["Location_v1"].Rows.IndexOf(Main.Edd.Tables["Location_v1"].Select("sys_loc_code = '" + location + "'")[0]);
+        }
+        Application.DoEvents();
+        return (T)Main.TabForms.First(t => t.Name == name).Form;
+    }
+
+    /// <summary>Clicks the toolbar button or menu item of that caption (path of captions for menus).</summary>
+    public static void Click(Control form, params string[] path)
+    {
+        Application.DoEvents();
+        var button = All<Button>(form).FirstOrDefault(b => b.Text == path[0] && b.Visible);
+        if (button != null) { button.PerformClick(); return; }
+        ToolStripItemCollection items = null;
+        foreach (var strip in All<ToolStrip>(form))
+            if (strip.Items.Cast<ToolStripItem>().Any(i => i.Text == path[0])) items = strip.Items;
+        ToolStripItem item = null;
+        foreach (var caption in path)
+        {
+            item = items.Cast<ToolStripItem>().First(i => i.Text == caption);
+            if (item is ToolStripDropDownItem) items = ((ToolStripDropDownItem)item).DropDownItems;
+        }
+        item.PerformClick();
+        Application.DoEvents();
+    }
+
+    public static System.Collections.Generic.IEnumerable<T> All<T>(Control parent) where T : Control
+    {
+        foreach (Control c in parent.Controls)
+        {
+            if (c is T) yield return (T)c;
+            foreach (var d in All<T>(c)) yield return d;
+        }
+    }
+
+    public void Dispose() { Main.Dispose(); }
+}

@@ -35,4 +35,32 @@ public class FormJobTests
             Assert.Equal("JS", rows[0]["measured_by"]);
         }
     }
+
+    [Fact]
+    public void DepthFormDrawsIntervalsAddsEditsDeletesThemAndMakesSectionRecords()
+    {
+        using (var host = new Host("DepthForm|DATA_SECTION", "WaterLevel_Purge", "DepthForm|DATA_SECTION_WaterLevel_Purge", "Water level|water_level_depth",
+            "DepthForm|DEPTH_SECTION", "Lithology_v1", "DepthForm|DEPTH_SECTION_Lithology_v1", "100|Lithology_v1|start_depth|end_depth|Lithology|-3355444|material_type"))
+        {
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            host.Add("Lithology_v1", "sys_loc_code", "MW-1", "start_depth", 0m, "end_depth", 2m, "material_type", "sand");
+            var form = host.Show<DepthForm>("DepthForm", "MW-1");
+            var label = Host.All<DepthGridControl.SectionLabel>(form).Single();
+            Assert.Contains("material_type: sand", label.Text);
+
+            Host.OnDialog<DataInput>(d => { ProxyControl.GetProxyControls(d)[0].ProxyFormControl.Text = "2"; ProxyControl.GetProxyControls(d)[1].ProxyFormControl.Text = "6"; }, DialogResult.OK);
+            Host.All<Infragistics.Win.Misc.UltraButton>(form).First(b => b.Text == "New").PerformClick();
+            Assert.Equal(6m, host.Table("Lithology_v1").Select("end_depth = 6").Single()["end_depth"]);
+            Assert.Equal(2, Host.All<DepthGridControl.SectionLabel>(form).Count());
+
+            Host.OnDialog<DataInput>(d => { }, DialogResult.Cancel);
+            typeof(Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(Host.All<DepthGridControl.SectionLabel>(form).First(l => l.Text.Contains("sand")), new object[] { EventArgs.Empty });
+            Assert.Empty(host.Table("Lithology_v1").Select("material_type = 'sand'"));
+
+            Host.Click(form, "New");
+            Assert.Equal("MW-1", host.Table("WaterLevel_Purge").Rows.Cast<DataRow>().Single()["sys_loc_code"]);
+            Assert.Equal("MW-1.jpg", ((DepthForm)form).GetImagesToPrint(host.Table("Location_v1").Rows[0]).Single().Tag);
+        }
+    }
 }

@@ -53,11 +53,10 @@ public sealed class Host : IDisposable
     public static void Click(Control form, params string[] path)
     {
         Application.DoEvents();
-        var button = All<Button>(form).FirstOrDefault(b => b.Text == path[0] && b.Visible);
-        if (button != null) { button.PerformClick(); return; }
         ToolStripItemCollection items = null;
         foreach (var strip in All<ToolStrip>(form))
             if (strip.Items.Cast<ToolStripItem>().Any(i => i.Text == path[0])) items = strip.Items;
+        if (items == null) { All<Button>(form).First(b => b.Text == path[0] && b.Visible).PerformClick(); return; }
         ToolStripItem item = null;
         foreach (var caption in path)
         {
@@ -66,6 +65,21 @@ public sealed class Host : IDisposable
         }
         item.PerformClick();
         Application.DoEvents();
+    }
+
+    /// <summary>Answers the next dialog of type T as a user would: act on it, then close it with the result.</summary>
+    public static void OnDialog<T>(Action<T> act, DialogResult result) where T : Form
+    {
+        var timer = new Timer { Interval = 50 };
+        timer.Tick += (s, e) =>
+        {
+            var dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+            if (dialog == null) return;
+            timer.Dispose();
+            act(dialog);
+            dialog.DialogResult = result;
+        };
+        timer.Start();
     }
 
     public static System.Collections.Generic.IEnumerable<T> All<T>(Control parent) where T : Control

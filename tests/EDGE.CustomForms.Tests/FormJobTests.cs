@@ -63,4 +63,24 @@ public class FormJobTests
             Assert.Equal("MW-1.jpg", ((DepthForm)form).GetImagesToPrint(host.Table("Location_v1").Rows[0]).Single().Tag);
         }
     }
+
+    [Fact]
+    public void FieldResultsSummaryShowsAllResultsAndItsHeaderFollowsTheSelection()
+    {
+        using (var host = new Host())
+        {
+            host.Add("FieldSample_v1", "sys_sample_code", "S1", "sample_name", "first");
+            host.Add("FieldSample_v1", "sys_sample_code", "S2", "sample_name", "second");
+            host.Add("FieldResults_v1", "sys_sample_code", "S1", "cas_rn", "PH", "result_value", "7");
+            host.Add("FieldResults_v1", "sys_sample_code", "S2", "cas_rn", "PH", "result_value", "8");
+            var form = host.Show<FieldResultsSummary>("FieldResultsSummary");
+            var grid = Host.All<DataGridView>(form).Single();
+            var header = Host.All<DefaultHeader>(form).Single();
+            Assert.Equal(2, grid.RowCount);
+            Assert.Contains("second", header.Controls[0].Text);
+
+            grid.Rows[0].Selected = true;
+            Assert.Contains("first", header.Controls[0].Text);
+        }
+    }
 }

@@ -49,7 +49,8 @@ namespace SyreRa.EDGE.Data
         public void AddMappingMaster(string masterColumn, string detailColumn) { _mappings.Add(new KeyValuePair<string, string>(masterColumn, detailColumn)); }
         public void CopyMasterToDetail(string column) { _copyToDetail.Add(column); }
         public void SortByColumnMaster(string column) { _sort.Add(column); Rebuild(); }
-        public void AssignUltraGrid(ref UltraGrid grid, ref Form form) { grid.DataSource = DefaultView; }
+        private UltraGrid _grid;
+        public void AssignUltraGrid(ref UltraGrid grid, ref Form form) { _grid = grid; grid.DataSource = DefaultView; }
 
         public void FilterMasterTable_Master(string column, ref List<object> ids, bool show) { _masterColumn = column; _masterIds = ids; Rebuild(); }
         public void FilterDetailTable_Result(ref List<object> ids) { _detailIds = ids; Rebuild(); }
@@ -122,7 +123,11 @@ namespace SyreRa.EDGE.Data
             _rebuilding = true;
             var detail = _edd.Tables[TableNameDetail];
             Rows.Clear(); _source.Clear();
-            if (Columns.Count == 0) foreach (DataColumn c in detail.Columns) Columns.Add(c.ColumnName, c.DataType);
+            if (Columns.Count == 0)
+            {
+                foreach (DataColumn c in detail.Columns) Columns.Add(c.ColumnName, c.DataType);
+                if (_grid != null) { _grid.DataSource = null; _grid.DataSource = DefaultView; }
+            }
             string key = _masterColumn == null ? null : DetailKey(_masterColumn);
             foreach (DataRow row in detail.Rows)
             {

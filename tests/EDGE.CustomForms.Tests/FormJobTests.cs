@@ -83,4 +83,29 @@ public class FormJobTests
             Assert.Contains("first", header.Controls[0].Text);
         }
     }
+
+    [Fact]
+    public void FieldSampleFormShowsTheLocationSampleMakesANewOneAndKeepsChosenColumns()
+    {
+        using (var host = new Host("FieldSampleForm|SAMPLE", "00:sample_name", "FieldSampleForm|CLIMATE_CONDITIONS", "00:air_temp", "FieldSampleForm2|SAMPLE", ""))
+        {
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            host.Add("FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1", "sample_name", "first", "air_temp", 12m);
+            var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            Assert.Equal("first", ProxyControl.GetProxyControls(form).Single(p => p.ProxySectionField == "sample_name").ProxyFormControl.Text);
+            Assert.Empty(ProxyControl.GetProxyControls(host.Show<FieldSampleForm>("FieldSampleForm2", "MW-1")).Where(p => p.ProxySectionField == "sample_name"));
+            form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+
+            Host.OnDialog<Form>(d => { }, DialogResult.Yes, "New Sample?");
+            Host.Click(form, "New");
+            var added = host.Table("FieldSample_v1").Rows[1];
+            Assert.Equal("MW-1", added["sys_loc_code"]);
+            Assert.Equal(12m, added["air_temp"]);
+
+            Host.OnDialog<Form>(d => Host.All<CheckedListBox>(d).Single().SetItemChecked(1, true), DialogResult.OK, "Columns");
+            Host.Click(form, "Climate Conditions");
+            Assert.Contains(ProxyControl.GetProxyControls(form), p => p.ProxySectionField == "air_temp");
+            Assert.Equal(2, ProxyControl.GetProxyControls(form).Count(p => p.ProxySectionName == "FieldSample_v1" && p.Parent.Parent.Text.StartsWith("Climate")));
+        }
+    }
 }

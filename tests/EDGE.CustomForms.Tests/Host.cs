@@ -49,31 +49,31 @@ public sealed class Host : IDisposable
         return (T)Main.TabForms.First(t => t.Name == name).Form;
     }
 
-    /// <summary>Clicks the toolbar button or menu item of that caption (path of captions for menus).</summary>
-    public static void Click(Control form, params string[] path)
+    /// <summary>Clicks the nth toolbar button or menu item of that caption, else the button of that text.</summary>
+    public static void Click(Control form, string caption, int nth = 0)
     {
         Application.DoEvents();
-        ToolStripItemCollection items = null;
-        foreach (var strip in All<ToolStrip>(form))
-            if (strip.Items.Cast<ToolStripItem>().Any(i => i.Text == path[0])) items = strip.Items;
-        if (items == null) { All<Button>(form).First(b => b.Text == path[0] && b.Visible).PerformClick(); return; }
-        ToolStripItem item = null;
-        foreach (var caption in path)
-        {
-            item = items.Cast<ToolStripItem>().First(i => i.Text == caption);
-            if (item is ToolStripDropDownItem) items = ((ToolStripDropDownItem)item).DropDownItems;
-        }
-        item.PerformClick();
+        var item = All<ToolStrip>(form).SelectMany(s => Items(s.Items)).Where(i => i.Text == caption).ElementAtOrDefault(nth);
+        if (item != null) item.PerformClick(); else All<Button>(form).First(b => b.Text == caption && b.Visible).PerformClick();
         Application.DoEvents();
     }
 
+    private static System.Collections.Generic.IEnumerable<ToolStripItem> Items(ToolStripItemCollection items)
+    {
+        foreach (ToolStripItem i in items)
+        {
+            yield return i;
+            if (i is ToolStripDropDownItem) foreach (var d in Items(((ToolStripDropDownItem)i).DropDownItems)) yield return d;
+        }
+    }
+
     /// <summary>Answers the next dialog of type T as a user would: act on it, then close it with the result.</summary>
-    public static void OnDialog<T>(Action<T> act, DialogResult result) where T : Form
+    public static void OnDialog<T>(Action<T> act, DialogResult result, string title = null) where T : Form
     {
         var timer = new Timer { Interval = 50 };
         timer.Tick += (s, e) =>
         {
-            var dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+            var dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible && f.Modal && (title == null || f.Text == title));
             if (dialog == null) return;
             timer.Dispose();
             act(dialog);

@@ -108,4 +108,33 @@ public class FormJobTests
             Assert.Equal(2, ProxyControl.GetProxyControls(form).Count(p => p.ProxySectionName == "FieldSample_v1" && p.Parent.Parent.Text.StartsWith("Climate")));
         }
     }
+
+    [Fact]
+    public void FieldSampleFormEntersResultsShowsAnalyteMenusAndLocksTheChoice()
+    {
+        using (var host = new Host())
+        {
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            host.Add("FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1", "matrix_code", "WG");
+            host.Add("FieldResults_v1", "sys_sample_code", "S2", "cas_rn", "PH");
+            var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            var grid = Host.All<Infragistics.Win.UltraWinGrid.UltraGrid>(form).First(g => g.Name == "_resultUltraGrid");
+            Assert.Equal(0, grid.Rows.Count);
+
+            Host.Click(form, "New Reading");
+            Assert.Equal("WG", host.Table("FieldResults_v1").Select("sys_sample_code = 'S1'").Single()["sample_matrix_code"]);
+            Assert.Equal(1, grid.Rows.Count);
+
+            Func<string, ToolStripMenuItem> analyte = name => Host.All<ToolStrip>(form).SelectMany(t => t.Items.OfType<ToolStripDropDownItem>()).First(i => i.Text == "Individual")
+                .DropDownItems.OfType<ToolStripMenuItem>().Single().DropDownItems.OfType<ToolStripMenuItem>().First(i => i.Text == name);
+            Host.Click(form, "Hide All Members");
+            Assert.False(analyte("pH").Checked);
+            Host.Click(form, "pH");
+            Assert.True(analyte("pH").Checked);
+            Assert.False(analyte("Temperature").Checked);
+            Host.Click(form, "Lock");
+            SyreRa.EDGE.Forms.ITabForm tab = form;
+            Assert.Equal("FIELD,PH", host.Main.GetValueForFormatTab(ref tab, "lock.list", null));
+        }
+    }
 }

@@ -45,17 +45,17 @@ public sealed class Host : IDisposable
             Main.LocationChooser.ClearSelected();
             Main.LocationChooser.SelectedIndex = Main.Edd.Tables["Location_v1"].Rows.IndexOf(Main.Edd.Tables["Location_v1"].Select("sys_loc_code = '" + location + "'")[0]);
         }
-        Application.DoEvents();
+        Application.DoEvents(); Application.RaiseIdle(EventArgs.Empty);
         return (T)Main.TabForms.First(t => t.Name == name).Form;
     }
 
     /// <summary>Clicks the nth toolbar button or menu item of that caption, else the button of that text.</summary>
     public static void Click(Control form, string caption, int nth = 0)
     {
-        Application.DoEvents();
+        Application.DoEvents(); Application.RaiseIdle(EventArgs.Empty);
         var item = All<ToolStrip>(form).SelectMany(s => Items(s.Items)).Where(i => i.Text == caption).ElementAtOrDefault(nth);
         if (item != null) item.PerformClick(); else All<Button>(form).First(b => b.Text == caption && b.Visible).PerformClick();
-        Application.DoEvents();
+        Application.DoEvents(); Application.RaiseIdle(EventArgs.Empty);
     }
 
     private static System.Collections.Generic.IEnumerable<ToolStripItem> Items(ToolStripItemCollection items)

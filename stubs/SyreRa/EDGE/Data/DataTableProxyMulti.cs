@@ -50,7 +50,7 @@ namespace SyreRa.EDGE.Data
         public void CopyMasterToDetail(string column) { _copyToDetail.Add(column); }
         public void SortByColumnMaster(string column) { _sort.Add(column); Rebuild(); }
         private UltraGrid _grid;
-        public void AssignUltraGrid(ref UltraGrid grid, ref Form form) { _grid = grid; grid.DataSource = DefaultView; }
+        public void AssignUltraGrid(ref UltraGrid grid, ref Form form) { _grid = grid; grid.AllowUserToAddRows = false; grid.DataSource = DefaultView; }
 
         public void FilterMasterTable_Master(string column, ref List<object> ids, bool show) { _masterColumn = column; _masterIds = ids; Rebuild(); }
         public void FilterDetailTable_Result(ref List<object> ids) { _detailIds = ids; Rebuild(); }

@@ -137,4 +137,31 @@ public class FormJobTests
             Assert.Equal("FIELD,PH", host.Main.GetValueForFormatTab(ref tab, "lock.list", null));
         }
     }
+
+    [Fact]
+    public void FieldSampleFormMakesACocTicksItsGroupsAndMakesWaterLevelRowsOnTyping()
+    {
+        using (var host = new Host("FieldSampleForm|WATER_LEVEL", "00:water_level_depth"))
+        {
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            host.Add("FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1");
+            var bottle = host.Add("ContractMagSPM_Bottles", "sys_sample_code", "S1", "method_analyte_group_code", "METALS", "container_type", "1L poly");
+            var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+
+            Host.OnDialog<SyreRa.EDGE.Extra.COC.FormCocNewId>(d => { var boxes = d.Controls.OfType<TextBox>().ToList(); boxes[0].Text = "LAB1"; boxes[1].Text = "C-1"; }, DialogResult.OK);
+            Host.Click(form, "New", 1);
+
+            Assert.Equal("LAB1", host.Table("COC_v1").Select("chain_of_custody = 'C-1'").Single()["lab_code"]);
+            Assert.Equal("LAB1", Host.All<Infragistics.Win.UltraWinEditors.UltraTextEditor>(form).First(t => t.Name == "_labUltraTextEditor").Text);
+
+            Host.All<CheckBox>(Host.All<COCSelector>(form).Single()).First(c => c.Text == "METALS").Checked = true;
+            Assert.Single(host.Table("SampleCOCSPM_v1").Select("chain_of_custody = 'C-1' and sys_sample_code = 'S1' and method_analyte_group_code = 'METALS'"));
+            Assert.Equal("C-1", bottle["chain_of_custody"]);
+            Assert.Equal(1, Host.All<DataGridView>(Host.All<SyreRa.EDGE.Extra.COC.COCContainerControl>(form).Single()).Single().RowCount);
+
+            ProxyControl.GetProxyControls(form).Single(p => p.ProxySectionField == "water_level_depth").ProxyFormControl.Text = "3.2";
+            var level = host.Table("WaterLevel_Purge").Rows.Cast<DataRow>().Single();
+            Assert.Equal(new object[] { "MW-1", "S1", 3.2m }, new[] { level["sys_loc_code"], level["sys_sample_code"], level["water_level_depth"] });
+        }
+    }
 }

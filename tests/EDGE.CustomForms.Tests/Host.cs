@@ -76,8 +76,7 @@ public sealed class Host : IDisposable
             var dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible && f.Modal && (title == null || f.Text == title));
             if (dialog == null) return;
             timer.Dispose();
-            act(dialog);
-            dialog.DialogResult = result;
+            try { act(dialog); } finally { dialog.DialogResult = result; }
         };
         timer.Start();
     }

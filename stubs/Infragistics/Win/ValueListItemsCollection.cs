@@ -7,7 +7,7 @@ namespace Infragistics.Win
         public ValueListItem Add(object dataValue)
         {
             var item = new ValueListItem(dataValue, dataValue == null ? "" : dataValue.ToString());
-            Add(item);
+            base.Add(item);
             return item;
         }
     }

@@ -164,4 +164,26 @@ public class FormJobTests
             Assert.Equal(new object[] { "MW-1", "S1", 3.2m }, new[] { level["sys_loc_code"], level["sys_sample_code"], level["water_level_depth"] });
         }
     }
+
+    [Fact]
+    public void FieldSampleFormCountsRowsShowsAlertsAndTakesASnapshotPerSample()
+    {
+        using (var host = new Host())
+        {
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            host.Add("FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1");
+            host.Add("FieldSample_v1", "sys_sample_code", "S2", "sys_loc_code", "MW-1").SetColumnError("sample_name", "required");
+            var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            Assert.Equal("SPM 0  SPM in EDD 0  ad hoc 3  errors 1", host.Main.DataStatus.Text);
+
+            var alerts = new ListBox();
+            Host.OnDialog<SyreRa.Common.Forms.AlertErrorManager>(d => alerts = Host.All<ListBox>(d).Single(), DialogResult.OK);
+            Host.Click(form, "Alerts: 1");
+            Assert.Equal("FieldSample_v1.sample_name: required", alerts.Items[0]);
+
+            var files = host.Main.SaveSnapshots(System.IO.Path.GetTempPath());
+            Assert.Equal(new[] { "MW-1-S1.jpg", "MW-1-S2.jpg" }, files.Select(System.IO.Path.GetFileName));
+            Assert.True(files.All(System.IO.File.Exists));
+        }
+    }
 }

@@ -32,6 +32,7 @@ namespace SyreRa.EDGE.Forms
             menu.Items.Add(FileMenu);
             menu.Items.Add(ToolsMenu);
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
+            ToolsMenu.DropDownItems.Add("&Snapshot", null, (s, e) => MessageBox.Show(this, string.Join("\n", SaveSnapshots(Path.GetTempPath())), "Snapshot"));
             Controls.Add(Tabs);
             Controls.Add(menu);
             MainMenuStrip = menu;
@@ -132,6 +133,7 @@ namespace SyreRa.EDGE.Forms
                 Tabs.SelectedIndexChanged += (s, e) => TabSelected();
                 LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterLocationSelected(this, LocationChooser); };
                 TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter()); };
+                bar.Items.Add(DataStatus); LocationChooser.SelectedIndexChanged += (s, e) => EvaluateDataStatus(); Tabs.SelectedIndexChanged += (s, e) => EvaluateDataStatus();
             }
             var locations = Edd.Tables.Contains(Format.FormatInfo.GetLocationTableKey()) ? Edd.Tables[Format.FormatInfo.GetLocationTableKey()] : null;
             LocationChooser.Fill(locations, Format.FormatInfo.GetLocationColKey());
@@ -199,6 +201,44 @@ namespace SyreRa.EDGE.Forms
         public ITabForm GetSelectedITabForm()
         {
             return TabForms.FirstOrDefault(t => Tabs.SelectedTab != null && t.Name == Tabs.SelectedTab.Name);
+        }
+
+        // Data status and snapshots of the selected tab for the selected location (by the tab's
+        // GetTabDataRows / EvaluateErrorCounter / EvaluateRowCounters / GetImagesToPrint).
+        public readonly ToolStripLabel DataStatus = new ToolStripLabel();
+
+        private object Call(ITabForm tab, string method, object[] args)
+        {
+            var m = tab == null ? null : tab.GetType().GetMethod(method);
+            return m == null ? null : m.Invoke(tab, args);
+        }
+
+        /// <summary>Shows the selected tab's row counts and errors for the one selected location.</summary>
+        public void EvaluateDataStatus()
+        {
+            var locations = LocationChooser.GetSelectedLocations();
+            var tab = GetSelectedITabForm();
+            var rows = locations.Count == 1 ? Call(tab, "GetTabDataRows", new object[] { TaskChooser.GetTasks(), locations[0] }) as List<DataRow> : null;
+            if (rows == null) { DataStatus.Text = ""; return; }
+            var errors = new object[] { rows, 0 };
+            var counts = new object[] { rows, 0, 0, 0 };
+            Call(tab, "EvaluateErrorCounter", errors);
+            Call(tab, "EvaluateRowCounters", counts);
+            DataStatus.Text = string.Format("SPM {0}  SPM in EDD {1}  ad hoc {2}  errors {3}", counts[1], counts[2], counts[3], errors[1]);
+        }
+
+        /// <summary>Saves the selected tab's snapshot images of the selected location into the folder.</summary>
+        public List<string> SaveSnapshots(string folder)
+        {
+            var files = new List<string>();
+            var locations = LocationChooser.GetSelectedLocations();
+            var images = locations.Count == 1 ? Call(GetSelectedITabForm(), "GetImagesToPrint", new object[] { locations[0] }) as List<System.Drawing.Image> : null;
+            foreach (var image in images ?? new List<System.Drawing.Image>())
+            {
+                files.Add(Path.Combine(folder, (string)image.Tag));
+                image.Save(files[files.Count - 1], System.Drawing.Imaging.ImageFormat.Jpeg);
+            }
+            return files;
         }
     }
 }

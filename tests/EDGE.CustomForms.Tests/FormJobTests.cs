@@ -186,4 +186,24 @@ public class FormJobTests
             Assert.True(files.All(System.IO.File.Exists));
         }
     }
+
+    [Fact]
+    public void ParametersControlShowsOneFieldPerParameterAndMakesParameterRowsOnTyping()
+    {
+        using (var host = new Host())
+        {
+            var sample = host.Add("FieldSample_v1", "sys_sample_code", "S1");
+            host.Add("SampleParameter_v1", "sys_sample_code", "S1", "param_code", "flow_rate", "param_value", "4");
+            var parameters = new ParametersControl(host.Main.Format, "SampleParameter_v1", "rt_location_param_type", "well", "sys_sample_code") { Dock = DockStyle.Fill };
+            host.Main.Tabs.SelectedTab.Controls.Add(parameters);
+            parameters.DisplayData(sample);
+            var fields = ProxyControl.GetProxyControls(parameters);
+            Assert.Equal(new object[] { "flow_rate", "depth_to_bottom" }, fields.Select(f => f.Tag));
+            Assert.Equal("4", fields[0].ProxyFormControl.Text);
+
+            fields[1].ProxyFormControl.Text = "12";
+            var added = host.Table("SampleParameter_v1").Select("param_code = 'depth_to_bottom'").Single();
+            Assert.Equal(new object[] { "S1", "12" }, new[] { added["sys_sample_code"], added["param_value"] });
+        }
+    }
 }

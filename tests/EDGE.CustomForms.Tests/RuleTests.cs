@@ -27,10 +27,12 @@ public class RuleTests
             var samples = host.Show<FieldSampleForm>("FieldSampleForm");
             Assert.Equal("matrix_code", ProxyControl.GetProxyControls(samples).Single(p => p.Name == "SAMPLE0").ProxySectionField);
 
-            var activities = host.Show<ActivityForm>("ActivityForm");
+            host.Add("Location_v1", "sys_loc_code", "MW-1");
+            var activities = host.Show<ActivityForm>("ActivityForm", "MW-1");
             Assert.Single(Host.All<ActivityControl>(activities));
             Host.Click(activities, "Flow");
             Assert.Empty(Host.All<ActivityControl>(activities));
+            Assert.True(Host.All<SyreRa.EDGE.ucSignature>(activities).Single().Enabled);
             Assert.Equal("", new SyreRa.EDGE.UserOptions("ActivityForm", SyreRa.Common.CurrentUser.GetCurrentUser()).GetValue("ActivityForm|EDGE|activity_form"));
         }
     }

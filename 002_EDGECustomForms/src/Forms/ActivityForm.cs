@@ -151,6 +151,7 @@ namespace EDGE.CustomForms.Forms
 
         private void UltraToolbarsManager1ToolClick(object sender, Infragistics.Win.UltraWinToolbars.ToolClickEventArgs e)
         {
+            DataRow shownLocation = _locationRow;
             switch (e.Tool.Key.ToLower())
             {
                 case "max_restore":
@@ -194,7 +195,7 @@ namespace EDGE.CustomForms.Forms
                         // section set.
                         UpdateForLocation(null, true);
                         SetupForm(_edgeFormat);
-                        UpdateForLocation(_locationRow, true);
+                        UpdateForLocation(shownLocation, true);
                     }
                     break;
                 default:
@@ -224,7 +225,7 @@ namespace EDGE.CustomForms.Forms
                                 editOptions.SetValue(GetFullValueName(ACTIVITY_FORM + "_" + editor.Activity), null);
                                 UpdateForLocation(null, true);
                                 SetupForm(_edgeFormat);
-                                UpdateForLocation( _locationRow, true);
+                                UpdateForLocation( shownLocation, true);
                             }
                             else if (DialogResult.OK == result)
                             {
@@ -242,7 +243,7 @@ namespace EDGE.CustomForms.Forms
                                 }
                                 UpdateForLocation(null, true);
                                 SetupForm(_edgeFormat);
-                                UpdateForLocation(_locationRow, true);
+                                UpdateForLocation(shownLocation, true);
                             }
                         }
                         else
@@ -255,7 +256,7 @@ namespace EDGE.CustomForms.Forms
                             deleteOptions.SetValue(GetFullValueName(ACTIVITY_FORM + "_" + editSectionName), null);
                             UpdateForLocation(null, true);
                             SetupForm(_edgeFormat);
-                            UpdateForLocation(_locationRow, true);
+                            UpdateForLocation(shownLocation, true);
                         }
                     }
                     break;

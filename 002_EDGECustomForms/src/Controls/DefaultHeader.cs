@@ -22,6 +22,8 @@ namespace EDGE.CustomForms.Controls
             Controls.Add(_rowLabel);
             Controls.Add(_titleLabel);
             Height = 60;
+            MinimumSize = new Size(0, 60);
+            Dock = DockStyle.Fill;
         }
 
         public string HeaderTitle

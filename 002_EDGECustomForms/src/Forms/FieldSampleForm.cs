@@ -841,8 +841,8 @@ namespace EDGE.CustomForms.Forms
 
         private void comboBoxTool_ToolValueChanged(object sender, ToolEventArgs e)
         {
-            UpdateCOCControl((((ComboBoxTool)e.Tool).SelectedItem).ToString());
-            cocContainerControl1.COC_Id = (((ComboBoxTool)e.Tool).SelectedItem).ToString();
+            UpdateCOCControl((((ComboBoxTool)e.Tool).SelectedItem)?.ToString());
+            cocContainerControl1.COC_Id = (((ComboBoxTool)e.Tool).SelectedItem)?.ToString();
         }
 
         private void UpdateCOCControl(DataRow cocRowToShow)

@@ -39,12 +39,19 @@ public class FormJobTests
     [Fact]
     public void DepthFormDrawsIntervalsAddsEditsDeletesThemAndMakesSectionRecords()
     {
-        using (var host = new Host("DepthForm|DATA_SECTION", "WaterLevel_Purge", "DepthForm|DATA_SECTION_WaterLevel_Purge", "Water level|water_level_depth",
-            "DepthForm|DEPTH_SECTION", "Lithology_v1", "DepthForm|DEPTH_SECTION_Lithology_v1", "100|Lithology_v1|start_depth|end_depth|Lithology|-3355444|material_type"))
+        using (var host = new Host("DepthForm|DATA_SECTION", "WaterLevel_Purge", "DepthForm|DATA_SECTION_WaterLevel_Purge", "Water level|water_level_depth", "DepthForm|DEPTH_SECTION", ""))
         {
             host.Add("Location_v1", "sys_loc_code", "MW-1");
             host.Add("Lithology_v1", "sys_loc_code", "MW-1", "start_depth", 0m, "end_depth", 2m, "material_type", "sand");
             var form = host.Show<DepthForm>("DepthForm", "MW-1");
+            Host.OnDialog<DepthSectionSelector>(d =>
+            {
+                var combos = Host.All<ComboBox>(d).ToList();
+                combos[0].SelectedItem = "Lithology_v1"; combos[1].SelectedItem = "start_depth"; combos[2].SelectedItem = "end_depth";
+                var fields = Host.All<CheckedListBox>(d).Single();
+                fields.SetItemChecked(fields.Items.IndexOf("material_type"), true);
+            }, DialogResult.OK);
+            Host.Click(form, "New Depth Column");
             var label = Host.All<DepthGridControl.SectionLabel>(form).Single();
             Assert.Contains("material_type: sand", label.Text);
 
@@ -152,7 +159,8 @@ public class FormJobTests
             Host.Click(form, "New", 1);
 
             Assert.Equal("LAB1", host.Table("COC_v1").Select("chain_of_custody = 'C-1'").Single()["lab_code"]);
-            Assert.Equal("LAB1", Host.All<Infragistics.Win.UltraWinEditors.UltraTextEditor>(form).First(t => t.Name == "_labUltraTextEditor").Text);
+            var lab = Host.All<Infragistics.Win.UltraWinEditors.UltraTextEditor>(form).First(t => t.Name == "_labUltraTextEditor");
+            Assert.Equal("LAB1", lab.Text);
 
             Host.All<CheckBox>(Host.All<COCSelector>(form).Single()).First(c => c.Text == "METALS").Checked = true;
             Assert.Single(host.Table("SampleCOCSPM_v1").Select("chain_of_custody = 'C-1' and sys_sample_code = 'S1' and method_analyte_group_code = 'METALS'"));
@@ -162,6 +170,8 @@ public class FormJobTests
             ProxyControl.GetProxyControls(form).Single(p => p.ProxySectionField == "water_level_depth").ProxyFormControl.Text = "3.2";
             var level = host.Table("WaterLevel_Purge").Rows.Cast<DataRow>().Single();
             Assert.Equal(new object[] { "MW-1", "S1", 3.2m }, new[] { level["sys_loc_code"], level["sys_sample_code"], level["water_level_depth"] });
+            host.Main.LocationChooser.ClearSelected();
+            Assert.Equal("", lab.Text);
         }
     }
 

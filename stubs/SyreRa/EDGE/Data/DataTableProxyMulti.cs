@@ -235,7 +235,7 @@ namespace SyreRa.EDGE.Data
                 }
             return added;
         }
-        /// <summary>Detail mode: adds a detail row for each master row, with the mapped and copied columns.</summary>
+        /// <summary>Detail mode: adds a detail row for each master row, with the copied and then the mapped columns.</summary>
         public List<DataRow> AddRows(ref List<DataRow> masterRows, object detailValues, string source, bool show)
         {
             var added = new List<DataRow>();
@@ -244,7 +244,7 @@ namespace SyreRa.EDGE.Data
             foreach (var master in masterRows)
             {
                 var row = detail.NewRow();
-                foreach (var map in _mappings.Concat(_copyToDetail.Select(c => new KeyValuePair<string, string>(c, c))))
+                foreach (var map in _copyToDetail.Select(c => new KeyValuePair<string, string>(c, c)).Concat(_mappings))
                     if (master.Table.Columns.Contains(map.Key) && detail.Columns.Contains(map.Value)) row[map.Value] = master[map.Key];
                 detail.Rows.Add(row);
                 added.Add(row);
@@ -311,6 +311,7 @@ namespace SyreRa.EDGE.Data
         {
             UltraGrid grid = _grid = assigned;
             grid.AutoGenerateColumns = true;
+            if (Detail) grid.AllowUserToAddRows = false;
             grid.ColumnAdded += (s, e) => { e.Column.Visible = e.Column.Name != LinkColumn; if (Columns.Contains(e.Column.Name)) e.Column.HeaderText = Columns[e.Column.Name].Caption; };
             grid.DataSource = Detail ? (object)DefaultView : this;
             grid.DataBindingComplete += (s, e) =>

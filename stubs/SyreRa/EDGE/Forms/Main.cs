@@ -36,6 +36,7 @@ namespace SyreRa.EDGE.Forms
             ToolsMenu.DropDownItems.Add(taskCodes);
             AddEddCommands();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
+            ToolsMenu.DropDownItems.Add("&Snapshot", null, (s, e) => MessageBox.Show(this, string.Join("\n", SaveSnapshots(Path.GetTempPath())), "Snapshot"));
             Controls.Add(Tabs);
             Controls.Add(menu);
             MainMenuStrip = menu;
@@ -106,7 +107,7 @@ namespace SyreRa.EDGE.Forms
             return value.Length > 0 ? value : defaultValue;
         }
 
-        // Tabs: one per name of the format info's GetTabOrder()/GetITabNames(), made by CreateITabForm, else
+        // Tabs: one per name of the format info's GetTabOrder()/GetITabNames() and of the format config's ITab list, made by CreateITabForm, else
         // the registered tab form (registered by assembly) of that Name; shown before the table grids.
         private readonly List<Type> _tabFormTypes = new List<Type>();
         public readonly List<ITabForm> TabForms = new List<ITabForm>();
@@ -144,13 +145,14 @@ namespace SyreRa.EDGE.Forms
                 Tabs.SelectedIndexChanged += (s, e) => TabSelected();
                 LocationChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterLocationSelected", () => tab.Handler_AfterLocationSelected(this, LocationChooser)); };
                 TaskChooser.SelectedIndexChanged += (s, e) => { foreach (var tab in TabForms) Call(tab, "AfterTaskFilterChanged", () => tab.Handler_AfterTaskFilterChanged(this, new EventArgsTaskFilter())); };
+                bar.Items.Add(DataStatus); LocationChooser.SelectedIndexChanged += (s, e) => EvaluateDataStatus(); Tabs.SelectedIndexChanged += (s, e) => EvaluateDataStatus();
             }
             FillChoosers();
             TabForms.Clear();
             var tablePages = Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm)).ToArray();
             Tabs.TabPages.Clear();
             var provider = Format.FormatInfo as IFormatInfoTabProvider;
-            var names = Format.FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Distinct();
+            var names = Format.FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Concat(Format.Config.Tables["ITab"].Rows.Cast<DataRow>().Select(r => r["name"] as string)).Distinct();
             foreach (string name in names)
             {
                 ITabForm tab = null;
@@ -232,6 +234,44 @@ namespace SyreRa.EDGE.Forms
         public ITabForm GetSelectedITabForm()
         {
             return Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Tag as ITabForm;
+        }
+
+        // Data status and snapshots of the selected tab for the selected location (by the tab's
+        // GetTabDataRows / EvaluateErrorCounter / EvaluateRowCounters / GetImagesToPrint).
+        public readonly ToolStripLabel DataStatus = new ToolStripLabel();
+
+        private object CallTab(ITabForm tab, string method, object[] args)
+        {
+            var m = tab == null ? null : tab.GetType().GetMethod(method);
+            return m == null ? null : m.Invoke(tab, args);
+        }
+
+        /// <summary>Shows the selected tab's row counts and errors for the one selected location.</summary>
+        public void EvaluateDataStatus()
+        {
+            var locations = LocationChooser.GetSelectedLocations();
+            var tab = GetSelectedITabForm();
+            var rows = locations.Count == 1 ? CallTab(tab, "GetTabDataRows", new object[] { TaskChooser.GetTasks(), locations[0] }) as List<DataRow> : null;
+            if (rows == null) { DataStatus.Text = ""; return; }
+            var errors = new object[] { rows, 0 };
+            var counts = new object[] { rows, 0, 0, 0 };
+            CallTab(tab, "EvaluateErrorCounter", errors);
+            CallTab(tab, "EvaluateRowCounters", counts);
+            DataStatus.Text = string.Format("SPM {0}  SPM in EDD {1}  ad hoc {2}  errors {3}", counts[1], counts[2], counts[3], errors[1]);
+        }
+
+        /// <summary>Saves the selected tab's snapshot images of the selected location into the folder.</summary>
+        public List<string> SaveSnapshots(string folder)
+        {
+            var files = new List<string>();
+            var locations = LocationChooser.GetSelectedLocations();
+            var images = locations.Count == 1 ? CallTab(GetSelectedITabForm(), "GetImagesToPrint", new object[] { locations[0] }) as List<System.Drawing.Image> : null;
+            foreach (var image in images ?? new List<System.Drawing.Image>())
+            {
+                files.Add(Path.Combine(folder, (string)image.Tag));
+                image.Save(files[files.Count - 1], System.Drawing.Imaging.ImageFormat.Jpeg);
+            }
+            return files;
         }
     }
 }

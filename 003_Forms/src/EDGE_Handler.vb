@@ -575,7 +575,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' ParentRowid
     ''' </summary>
-    Private edgeParentRowId As String
+    Private edgeParentRowId As String = "EDGE_parent_rowID"
 
     ''' <summary>
     ''' colSysSampleCod

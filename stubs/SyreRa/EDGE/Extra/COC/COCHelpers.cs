@@ -15,7 +15,7 @@ namespace SyreRa.EDGE.Extra.COC
             string code = sample["sys_sample_code"].ToString().Replace("'", "''");
             if (replace)
                 foreach (DataRow old in coc.Select("sys_sample_code = '" + code + "'")) old.Delete();
-            foreach (DataRow b in bottles.Select("spm_sample_id = '" + sample["spm_sample_id"].ToString().Replace("'", "''") + "'"))
+            foreach (DataRow b in bottles.Select("sample_id = '" + sample["spm_sample_id"].ToString().Replace("'", "''") + "'"))
             {
                 DataRow r = coc.NewRow();
                 foreach (DataColumn c in coc.Columns.Cast<DataColumn>().Where(c => bottles.Columns.Contains(c.ColumnName)))

@@ -53,7 +53,7 @@ namespace SyreRa.EDGE.Forms
             foreach (DataTable table in Edd.Tables)
             {
                 var page = new TabPage(table.TableName) { Name = table.TableName };
-                page.Controls.Add(ErrorCells(new DataGridView { Dock = DockStyle.Fill, DataSource = table }));
+                page.Controls.Add(GridHooks(ErrorCells(new DataGridView { Dock = DockStyle.Fill, DataSource = table })));
                 Tabs.TabPages.Add(page);
             }
         }

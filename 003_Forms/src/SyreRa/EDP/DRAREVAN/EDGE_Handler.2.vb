@@ -46,7 +46,7 @@ Public Overrides Sub Grid_ClickCellButton(ByVal sender As System.Object, ByVal e
         ' Only the file name, without its folder, goes into the cell. The full path is passed on
         ' for the other fields.
         e.Cell.Value = System.IO.Path.GetFileName(openFileDialog.FileName)
-        PopulatedFileFields(e, openFileDialog.FileName)
+        PopulatedFileFields(e.Cell.Row.ListObject.Row, openFileDialog.FileName)
     End If
 End Sub
 

@@ -63,6 +63,8 @@ Partial Public Class EDGE_Handler
         DrillParameter = Efd.Tables("DrillParameter")
         Flow = Efd.Tables("Flow")
         FlowMeasurement = Efd.Tables("Flow_Measurement")
+        LakeFieldObsrv = Efd.Tables("LakeFieldObsrv")
+        StreamFieldObsrv = Efd.Tables("StreamFieldObsrv")
         GeoSample_v1 = Efd.Tables("GeoSample_v1")
 
         Equip_Calibration = Efd.Tables("Equip_Calibration")
@@ -190,6 +192,35 @@ Partial Public Class EDGE_Handler
             AddHandler Flow.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler Flow.AfterDataLoad, AddressOf AfterDataLoad
         End If
+
+        If LakeFieldObsrv IsNot Nothing AndAlso StreamFieldObsrv IsNot Nothing Then
+            AddHandler LakeFieldObsrv.ColumnChanging, AddressOf ChangeLakeFieldObsrv
+            AddHandler LakeFieldObsrv.ColumnChanged, AddressOf CheckLakeFieldObsrv
+            AddHandler LakeFieldObsrv.ColumnChanged, AddressOf CheckLakeSampleFieldObsrv
+            AddHandler StreamFieldObsrv.ColumnChanging, AddressOf ChangeStreamFieldObsrv
+            AddHandler StreamFieldObsrv.ColumnChanged, AddressOf CheckStreamFieldObsrv
+            AddHandler StreamFieldObsrv.ColumnChanged, AddressOf CheckStreamSampleFieldObsrv
+            AddHandler FieldSample_v1.ColumnChanged, AddressOf CheckFieldSampleLakeStream_v1
+        End If
+        If Efd.Tables.Contains("Well_Redevelopment") Then
+            AddHandler Efd.Tables("Well_Redevelopment").ColumnChanged, AddressOf CheckWell_Redevelopment
+            AddHandler Efd.Tables("Well_Redevelopment").ColumnChanged, AddressOf WellRedevelopment_ColumnChanged
+            AddHandler Efd.Tables("Well_Redevelopment").RowDeleting, AddressOf WellRedevelopment_RowDeleting
+        End If
+        If Efd.Tables.Contains("FieldSample_MultiLocation") Then
+            AddHandler Efd.Tables("FieldSample_MultiLocation").ColumnChanged, AddressOf CheckFieldSampleMultiLocation
+            AddHandler Efd.Tables("FieldSample_MultiLocation").AfterDataLoad, AddressOf RefreshFieldSampleMultiLocationData
+        End If
+        If Efd.Tables.Contains("Equipment_Location") Then AddHandler Efd.Tables("Equipment_Location").ColumnChanging, AddressOf CheckEquipmentLocation
+        If Efd.Tables.Contains("measurement_equipment") Then AddHandler Efd.Tables("measurement_equipment").ColumnChanged, AddressOf CheckMeasurement_equipment
+        If Efd.Tables.Contains("YSIPreTripCalib_SpCond") Then AddHandler Efd.Tables("YSIPreTripCalib_SpCond").ColumnChanged, AddressOf CheckYSIPreTripCalib_SpCond
+        If Efd.Tables.Contains("YSIPreTripCalib_ORP") Then AddHandler Efd.Tables("YSIPreTripCalib_ORP").ColumnChanged, AddressOf CheckYSIPreTripCalib_ORP
+        If Efd.Tables.Contains("YSIPreTripCalib_PH") Then AddHandler Efd.Tables("YSIPreTripCalib_PH").ColumnChanged, AddressOf CheckYSIPreTripCalib_PH
+        If Efd.Tables.Contains("YSIPreTripCalib_DO") Then AddHandler Efd.Tables("YSIPreTripCalib_DO").ColumnChanged, AddressOf CheckYSIPreTripCalib_DO
+        If Efd.Tables.Contains("YSIPreTripCalib_Temp") Then AddHandler Efd.Tables("YSIPreTripCalib_Temp").ColumnChanged, AddressOf CheckYSIPreTripCalib_Temp
+        If Efd.Tables.Contains("Op_Check_PH_ORP_COND") Then AddHandler Efd.Tables("Op_Check_PH_ORP_COND").ColumnChanged, AddressOf CheckOp_Check_PH_ORP_COND
+        If Efd.Tables.Contains("Op_Check_DO") Then AddHandler Efd.Tables("Op_Check_DO").ColumnChanged, AddressOf CheckOp_Check_DO
+        If Efd.Tables.Contains("Op_Check_Turb") Then AddHandler Efd.Tables("Op_Check_Turb").ColumnChanged, AddressOf CheckOp_Check_Turb
 
         ' Optional tables get handlers only when the format defines them.
         If Efd.Tables.Contains(DNAPL_SAMPLING_NAME) Then

@@ -52,10 +52,10 @@ Public Class FieldSampleChecksTests
 
     ' Required fields (field_checks_yn) of a normal and of an NST sample, and the inspection checks
     ' (InspectionCheck) of the inspected locations: sampler and date of the sample, PH of its results,
-    ' the TDS sample parameter.
+    ' the TDS sample parameter, the comments row once an outfall parameter is answered Y.
     <Fact>
     Public Sub RequiredFieldsAndInspectionChecks()
-        Assert.Equal("sampling_method:/ custom_field_2:Need_All_items/ sampler:Required/ sample_date:/ fld_qualifier:/Need_All_items !Required !Required", EdgeDomain.Run(AddressOf Required, FormatWith("field_checks_yn=Y", "InspectionCheck=Y")))
+        Assert.Equal("sampling_method:/ custom_field_2:Need_All_items/ sampler:Required/ sample_date:/ fld_qualifier:/Need_All_items !Required !Required !Required", EdgeDomain.Run(AddressOf Required, FormatWith("field_checks_yn=Y", "InspectionCheck=Y")))
     End Sub
 
     Private Shared Function Required(folder As String) As String
@@ -66,7 +66,9 @@ Public Class FieldSampleChecksTests
         Dim ph As DataRow = Typed(edd.Tables("FieldResults_v1"), "sys_loc_code", "MP001A", "cas_rn", "PH")
         Dim p As DataTable = edd.Tables("SampleParameter_v1")
         Dim tds As DataRow = Typed(p, "EDGE_parent_rowID", "1", "param_code", "TDS_SAMPLETAKEN")
+        Dim comments As DataRow = Typed(p, "EDGE_parent_rowID", "1", "param_code", "OF_INSP_ADDCOMMENTS")
+        Typed(p, "EDGE_parent_rowID", "1", "param_code", "OF_INSP_COLOR", "param_value", "Y")
         Return String.Join(" ", {"sampling_method", "custom_field_2", "sampler", "sample_date", "fld_qualifier"}.Select(Function(c) c & ":" & normal.GetColumnError(c) & "/" & nst.GetColumnError(c))) &
-            " " & Cell(ph, "result_value") & " " & Cell(tds, "param_value")
+            " " & Cell(ph, "result_value") & " " & Cell(tds, "param_value") & " " & Cell(comments, "param_value")
     End Function
 End Class

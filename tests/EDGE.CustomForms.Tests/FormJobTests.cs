@@ -107,7 +107,7 @@ public class FormJobTests
             Host.Click(form, "New");
             var added = host.Table("FieldSample_v1").Rows[1];
             Assert.Equal("MW-1", added["sys_loc_code"]);
-            Assert.Equal(12m, added["air_temp"]);
+            Assert.Equal("12", added["air_temp"]);
 
             Host.OnDialog<Form>(d => Host.All<CheckedListBox>(d).Single().SetItemChecked(1, true), DialogResult.OK, "Columns");
             Host.Click(form, "Climate Conditions");

@@ -17,7 +17,7 @@ Public Class FieldResultsTests
     End Sub
 
     Private Shared Function PurgeReadings(name As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(name, "CopyResultTime=Y"))
+        Dim edd As EddFormatDefinition = Opened(Format(name, "CopyResultTime=Y")).Edd
         Typed(edd.Tables("Location_v1"), "sys_loc_code=MW-1", "alert_purge_criteria=P1")
         Dim sample As DataRow = Typed(edd.Tables("FieldSample_v1"), "sys_loc_code=MW-1", "sys_sample_code=S1")
         Dim purge As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-1", "sys_sample_code=S1", "vol_unit=L", "start_reading_date=2024-03-15 10:00")
@@ -64,7 +64,7 @@ Public Class FieldResultsTests
     End Sub
 
     Private Shared Function Calculated(name As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(name))
+        Dim edd As EddFormatDefinition = Opened(Format(name)).Edd
         Dim sample As DataRow = Typed(edd.Tables("FieldSample_v1"), "sys_loc_code=MW-1", "sys_sample_code=S1")
         Dim results As DataTable = edd.Tables("FieldResults_v1")
         For Each reading As String In {"ALK_VOL 50", "ALK_TITR 2.5"}

@@ -6,11 +6,12 @@ Imports SyreRa.EDP
 Imports Xunit
 
 ' The EDD as the host joins it, for the handler-job tests: a copy of the format folder with some
-' -enum settings changed, a new EDD of it made by the host window (the format's handler attached,
+' -enum settings set, a new EDD of it made by the host window (the format's handler attached,
 ' its error statuses set) and rows typed column by column. Run in the host's "EDGE" AppDomain.
 Friend Module HandlerEdd
 
-    ' A copy of 003_Forms/format whose settings are given as "name=value".
+    ' A copy of 003_Forms/format whose settings are given as "name=value" ("a|b" for several values;
+    ' a setting the format lacks is added).
     Function Format(name As String, ParamArray settings() As String) As String
         Dim source As String = Nothing
         Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
@@ -25,29 +26,40 @@ Friend Module HandlerEdd
         Next
         Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
         Dim doc As XDocument = XDocument.Load(enumFile)
+        Dim xs As XNamespace = "http://www.w3.org/2001/XMLSchema"
         For Each s As String In settings
-            Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = s.Split("="c)(0))
-            setting.Descendants().First(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", s.Split("="c)(1))
+            Dim setting As String = s.Split("="c)(0)
+            doc.Root.Elements().Where(Function(t) t.Attribute("name").Value = setting).Remove()
+            doc.Root.Add(New XElement(xs + "simpleType", New XAttribute("name", setting), New XElement(xs + "restriction", New XAttribute("base", "xs:string"),
+                s.Substring(setting.Length + 1).Split("|"c).Select(Function(v) New XElement(xs + "enumeration", New XAttribute("value", v))))))
         Next
         doc.Save(enumFile)
         Return folder
     End Function
 
-    Function NewEdd(folder As String) As EddFormatDefinition
+    ' The host window on the folder with a new EDD.
+    Function Opened(folder As String) As Main
         Dim main As New Main()
         main.OpenFormat(folder)
         main.NewEdd()
-        Return main.Edd
+        Return main
     End Function
 
-    ' A new row of the table, its cells typed in the order given as "column=value" ("" = empty).
-    Function Typed(table As DataTable, ParamArray cells() As String) As DataRow
+    ' A new row of the table, its cells typed in the order given: as "column=value" ("" = empty), or
+    ' as column, value, column, value ... when the first holds no "=".
+    Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
         Dim row As DataRow = table.NewRow()
         table.Rows.Add(row)
-        For Each c As String In cells
-            Dim value As String = c.Substring(c.IndexOf("="c) + 1)
-            row(c.Substring(0, c.IndexOf("="c))) = If(value = "", CObj(DBNull.Value), value)
-        Next
+        If values.Length > 0 AndAlso CStr(values(0)).Contains("=") Then
+            For Each c As String In values
+                Dim value As String = c.Substring(c.IndexOf("="c) + 1)
+                row(c.Substring(0, c.IndexOf("="c))) = If(value = "", CObj(DBNull.Value), value)
+            Next
+        Else
+            For i As Integer = 0 To values.Length - 1 Step 2
+                row(CStr(values(i))) = values(i + 1)
+            Next
+        End If
         Return row
     End Function
 
@@ -60,7 +72,7 @@ Friend Module HandlerEdd
     ' settings split by ";", rows "Table:col=value,col=value" split by "&" ("^" as the table types
     ' into the row before). The given cell of the last row typed.
     Function TypedRows(arg As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(arg.Split("|"c)(0), arg.Split("|"c)(1).Split(";"c).Where(Function(s) s <> "").ToArray()))
+        Dim edd As EddFormatDefinition = Opened(Format(arg.Split("|"c)(0), arg.Split("|"c)(1).Split(";"c).Where(Function(s) s <> "").ToArray())).Edd
         Dim row As DataRow = Nothing
         For Each spec As String In arg.Split("|"c)(2).Split("&"c)
             Dim table As String = spec.Substring(0, spec.IndexOf(":"c))
@@ -89,7 +101,7 @@ Public Class HandlerChecksH2H4Tests
     End Sub
 
     Private Shared Function ErrorsShown(folder As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(folder)
+        Dim edd As EddFormatDefinition = Opened(folder).Edd
         Dim row As DataRow = Typed(edd.Tables("FieldSample_v1"), "sys_loc_code=MW-1")
         Dim shown As New List(Of String)
         For Each code As EddErrors In {EddErrors.MissingDefaultSampleTypeCode, EddErrors.DuplicateEntryError, EddErrors.SampleIDNotFound, EddErrors.ERR137}
@@ -110,7 +122,7 @@ Public Class HandlerChecksH2H4Tests
     End Sub
 
     Private Shared Function TaskCodes(folder As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(folder)
+        Dim edd As EddFormatDefinition = Opened(folder).Edd
         OptionsEdge.GetInstance().Trigger_Task_Code_Generator = True
         Typed(edd.Tables("TaskSPM_v1"), "scheduled_task_code=T-SCHED")
         Dim generated As DataRow = Typed(edd.Tables("Task_v1"), "start_date=2024-03-15 14:05")
@@ -118,10 +130,10 @@ Public Class HandlerChecksH2H4Tests
         Dim file As String = Path.Combine(folder, "tasks.xml")
         Main.GetInstance().SaveEdd(file)
         Main.GetInstance().OpenEdd(file)
-        Dim opened As DataRow = Main.GetInstance().Edd.Tables("Task_v1").Rows(1)
+        Dim reopened As DataRow = Main.GetInstance().Edd.Tables("Task_v1").Rows(1)
         OptionsEdge.GetInstance().Trigger_Task_Code_Generator = False
         Dim off As DataRow = Typed(Main.GetInstance().Edd.Tables("Task_v1"), "start_date=2024-03-17 08:00")
-        Return String.Join("|", Cell(generated, "task_code"), Cell(scheduled, "task_code"), "!" & opened.GetColumnError("task_code"), Cell(off, "task_code"))
+        Return String.Join("|", Cell(generated, "task_code"), Cell(scheduled, "task_code"), "!" & reopened.GetColumnError("task_code"), Cell(off, "task_code"))
     End Function
 
 End Class

@@ -14,7 +14,7 @@ Public Class LocationWellTests
     End Sub
 
     Private Shared Function LoggerInstalled(name As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(name))
+        Dim edd As EddFormatDefinition = Opened(Format(name)).Edd
         Dim logger As DataRow = Typed(edd.Tables("Equipment_v1"), "equipment_code=LOGGER-1", "equipment_type=LOGGER")
         Dim activity As DataTable = edd.Tables("LocationParameter_v1")
         Typed(activity, "activity_type=LOGGER", "sys_loc_code=MW-2", "equipment_code=LOGGER-1", "parameter_code=INSTALL_DATE", "parameter_value=2024-03-15")

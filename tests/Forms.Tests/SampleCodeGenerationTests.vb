@@ -20,7 +20,7 @@ Public Class SampleCodeGenerationTests
     End Sub
 
     Private Shared Function LocationDateType(folder As String) As String
-        Dim samples As DataTable = NewEdd(folder).Tables("FieldSample_v1")
+        Dim samples As DataTable = Opened(folder).Edd.Tables("FieldSample_v1")
         Typed(samples, "sys_loc_code=MW-1", "sample_date=2024-03-15 10:30", "sample_type_code=N")
         ' a duplicate takes the normal sample at its location as parent; a trip blank leaves out the location
         Typed(samples, "sample_type_code=FD", "sys_loc_code=MW-1", "sample_date=2024-03-15 11:00")
@@ -50,7 +50,7 @@ Public Class SampleCodeGenerationTests
     End Sub
 
     Private Shared Function TypedRows(arg As String) As String
-        Dim samples As DataTable = NewEdd(arg.Split("|"c)(0)).Tables("FieldSample_v1")
+        Dim samples As DataTable = Opened(arg.Split("|"c)(0)).Edd.Tables("FieldSample_v1")
         For Each spec As String In arg.Split("|"c)(1).Split("/"c)
             Typed(samples, spec.Split(","c))
         Next

@@ -17,7 +17,7 @@ Public Class WaterLevelPurgeTests
     End Sub
 
     Private Shared Function WaterLevel(name As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(name))
+        Dim edd As EddFormatDefinition = Opened(Format(name)).Edd
         Typed(edd.Tables("Location_v1"), "sys_loc_code=MW-1", "RefElev=250", "depth_to_top_of_screen=30", "total_depth=45")
         Typed(edd.Tables("EDGE_Historical"), "sys_loc_code=MW-1", "value_group=WL_RANGE", "value=20", "value_min=10")
         Dim level As DataRow = Typed(edd.Tables("WaterLevel_v1"), "sys_loc_code=MW-1", "water_level_depth=12.5")
@@ -56,7 +56,7 @@ Public Class WaterLevelPurgeTests
     End Sub
 
     Private Shared Function Purge(name As String) As String
-        Dim edd As EddFormatDefinition = NewEdd(Format(name))
+        Dim edd As EddFormatDefinition = Opened(Format(name)).Edd
         Typed(edd.Tables("EDGE_Historical"), "sys_loc_code=MW-1", "value_parameter=MEASURED_DEPTH", "value=50", "unit=ft")
         Typed(edd.Tables("EDGE_Historical"), "sys_loc_code=MW-1", "value_parameter=inner_diameter", "value=2", "unit=in")
         Dim row As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-1", "calc_vol_purge_method=Casing Volume", "water_level_depth=10", "well_volumes_to_purge=3")

@@ -21,7 +21,7 @@ Partial Public Class EDGE_Handler
         strFeature = sender.ToString
 
         Dim bInsertSampler As Boolean = False
-        Dim row_count As Integer = Efd.Tables("General_Info").Rows.Count
+        Dim row_count As Integer = If(Efd.Tables.Contains("General_Info"), Efd.Tables("General_Info").Rows.Count, 0)
 
         Dim sampler_field As String = String.Empty
         ' Only these tables get a sampler column name. Any other table leaves sampler_field empty.
@@ -245,8 +245,8 @@ Partial Public Class EDGE_Handler
                             Dim loc As String = .Item("sys_loc_code").ToString.Trim
 
                             Dim fraction As String = .Item("fraction").ToString.Trim
-                            Dim sample_matrix_code As String = .Item("sample_matrix_code")
-                            Dim remark As String = .Item("remark")
+                            Dim sample_matrix_code As String = .Item("sample_matrix_code").ToString
+                            Dim remark As String = .Item("remark").ToString
                             Dim task_code As String = .Item("task_code").ToString
                             Dim analytic_method As String = .Item("analytic_method").ToString
 

@@ -127,7 +127,8 @@ namespace SyreRa.EDP
             return CommentIndicator.Any(i => i.Length > 0 && first.StartsWith(i));
         }
 
-        /// <summary>Reads the schema's tables as EddTables (columns as EddColumns), with their keys and relations.</summary>
+        /// <summary>Reads the schema's tables as EddTables (columns as EddColumns), with their keys and relations; a required
+        /// column (IsRequired) takes nulls while rows are typed.</summary>
         private void ReadTables(DataSet read)
         {
             var elements = new System.Collections.Generic.Dictionary<string, XmlSchemaElement>();
@@ -141,7 +142,7 @@ namespace SyreRa.EDP
                 var et = new EddTable(t.TableName) { Namespace = t.Namespace };
                 foreach (DataColumn c in t.Columns)
                 {
-                    var ec = new EddColumn(c.ColumnName, c.DataType) { AllowDBNull = c.AllowDBNull, MaxLength = c.MaxLength,
+                    var ec = new EddColumn(c.ColumnName, c.DataType) { AllowDBNull = true, MaxLength = c.MaxLength,
                         DefaultValue = c.DefaultValue, ColumnMapping = c.ColumnMapping, Caption = c.Caption,
                         AutoIncrement = c.AutoIncrement, Namespace = c.Namespace };
                     foreach (var k in c.ExtendedProperties.Keys) ec.ExtendedProperties[k] = c.ExtendedProperties[k];

@@ -1,0 +1,93 @@
+// Stand-in for the host main window's EDP commands (Tools menu): RunEDP checks and loads the open EDD
+// outside EDGE mode (the handler finds Main.RunEDP on the stack) with the package's database
+// Connection, and shows the errors; "Pre-sampling EDD" fills a new EDD for a task from the database
+// through the handler's PopulatePreSamplingEdd. The package holds the database's tables.
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using SyreRa.Common.Data;
+using SyreRa.EDP;
+
+namespace SyreRa.EDGE.Forms
+{
+    public partial class Main
+    {
+        private Connection _connection;
+        /// <summary>The host's database connection (user, facility, security mode).</summary>
+        public Connection Connection { get { return _connection ?? (_connection = new Connection()); } set { _connection = value; } }
+
+        protected override void OnLoad(EventArgs e)
+        {
+            base.OnLoad(e);
+            ToolsMenu.DropDownItems.Add("Check and load EDD (&EDP)", null, (s, a) => RunEDP());
+            ToolsMenu.DropDownItems.Add("&Pre-sampling EDD...", null, (s, a) =>
+            {
+                string task = Microsoft.VisualBasic.Interaction.InputBox("Task code", "Pre-sampling EDD");
+                if (task.Length > 0) PreSamplingEdd(task, Microsoft.VisualBasic.Interaction.InputBox("field or lab", "Pre-sampling EDD", "field"));
+            });
+        }
+
+        /// <summary>A definition of the format with its handler, the package connected to the database.</summary>
+        private EddFormatDefinition ConnectedEdd()
+        {
+            var efd = new EddFormatDefinition(Edd.FileName);
+            efd.package.Connection = Connection;
+            var names = new DataSet();
+            Connection.Fill(names, "t", "select table_name from information_schema.tables where table_schema = 'public'");
+            foreach (DataRow n in names.Tables["t"].Rows)
+                Connection.Fill(efd.package, n[0].ToString(), Connection.FillModes.SmartFill);
+            Type type = Assembly.Load(PackageAssembly).GetTypes().Single(t => t.IsSubclassOf(typeof(EddCustomHandler)) && !t.IsAbstract);
+            efd.CustomHandler = (EddCustomHandler)Activator.CreateInstance(type);
+            efd.CustomHandler.AddDataHandlers(ref efd);
+            return efd;
+        }
+
+        /// <summary>Loads the open EDD into a new definition whose handler runs outside EDGE mode, and
+        /// shows its tables and an "EDP errors" list.</summary>
+        public EddFormatDefinition RunEDP()
+        {
+            Validate();
+            EddFormatDefinition efd = ConnectedEdd();
+            var xml = new MemoryStream();
+            Edd.WriteXml(xml);
+            xml.Position = 0;
+            var tables = efd.Tables.Cast<EddTable>().ToList();
+            tables.ForEach(t => t.InitializeLoad());
+            efd.ReadXml(xml, XmlReadMode.IgnoreSchema);
+            tables.ForEach(t => t.FinalizeLoad());
+            var errors = new DataTable("EDP errors");
+            foreach (var c in new[] { "table", "row", "column", "error" }) errors.Columns.Add(c);
+            foreach (EddTable t in tables)
+                foreach (DataRow r in t.Rows.Cast<DataRow>().Where(r => r.HasErrors))
+                {
+                    if (r.RowError.Length > 0) errors.Rows.Add(t.TableName, t.Rows.IndexOf(r) + 1, "", r.RowError);
+                    foreach (DataColumn c in r.GetColumnsInError())
+                        errors.Rows.Add(t.TableName, t.Rows.IndexOf(r) + 1, c.ColumnName, r.GetColumnError(c));
+                }
+            Edd = efd;
+            Tabs.Focus();
+            ShowTables();
+            var page = new TabPage("EDP errors (" + errors.Rows.Count + ")");
+            page.Controls.Add(new DataGridView { Dock = DockStyle.Fill, DataSource = errors, ReadOnly = true });
+            Tabs.TabPages.Insert(0, page);
+            Tabs.SelectedIndex = 0;
+            return efd;
+        }
+
+        /// <summary>A new EDD filled for the task from the database ("field" or "lab"); returns its name.</summary>
+        public string PreSamplingEdd(string taskCode, string fieldOrLab)
+        {
+            EddFormatDefinition efd = ConnectedEdd();
+            string name = efd.CustomHandler.PopulatePreSamplingEdd(efd, efd.package, taskCode, fieldOrLab);
+            Edd = efd;
+            EddModified = true;
+            Tabs.Focus();
+            ShowTables();
+            Text = "EDGE - " + name;
+            return name;
+        }
+    }
+}

@@ -1,0 +1,267 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports SyreRa.Common.Data
+Imports SyreRa.EDGE
+Imports SyreRa.EDGE.Forms
+Imports SyreRa.EDP
+Imports Xunit
+
+' EDP mode: the host window runs the open EDD through Main.RunEDP (the handler outside EDGE mode) with
+' the stand-in database (PostgreSQL started by .ci/test from stubs/db); each test inserts its rows
+' for its own facility id. Runs in the host's "EDGE" AppDomain, as the host does.
+Public Class EdpModeTests
+
+    ' Runs SQL on the stand-in database, values as parameters @p0, @p1 ...
+    Private Shared Sub Db(sql As String, ParamArray values() As Object)
+        Dim c As New Connection()
+        c.Open()
+        Dim cmd As IDbCommand = c.CreateCommand()
+        cmd.CommandText = sql
+        For i As Integer = 0 To values.Length - 1
+            Dim p As IDbDataParameter = cmd.CreateParameter()
+            p.ParameterName = "p" & i
+            p.Value = values(i)
+            cmd.Parameters.Add(p)
+        Next
+        cmd.ExecuteNonQuery()
+        c.Close()
+    End Sub
+
+    ' A copy of the format folder with the settings given ("name=value" pairs) in its -enum include.
+    Private Shared Function FormatWith(ParamArray settings() As String) As String
+        Dim source As String = Nothing
+        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
+        While source Is Nothing AndAlso d IsNot Nothing
+            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
+            d = d.Parent
+        End While
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "h7-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
+        Next
+        Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
+        Dim doc As XDocument = XDocument.Load(enumFile)
+        For Each s As String In settings
+            Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = s.Split("="c)(0))
+            setting.Descendants().First(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", s.Split("="c)(1))
+        Next
+        doc.Save(enumFile)
+        Return folder
+    End Function
+
+    ' The host window on the format, a new EDD, and the connection to the facility in the security mode.
+    Private Shared Function Host(folder As String, facility As Integer, Optional mode As Connection.SecurityModes = Connection.SecurityModes.FacilitySecurity) As Main
+        Dim main As New Main()
+        main.OpenFormat(folder)
+        main.NewEdd()
+        main.Connection = New Connection() With {.FacilityId = facility, .SecurityMode = mode}
+        main.Connection.SelectedFacility = New Connection.Facility With {.Id = facility, .Code = "F" & facility}
+        Return main
+    End Function
+
+    Private Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
+        Dim row As DataRow = table.NewRow()
+        For i As Integer = 0 To values.Length - 1 Step 2
+            row(CStr(values(i))) = values(i + 1)
+        Next
+        table.Rows.Add(row)
+        Return row
+    End Function
+
+    Private Shared Function Column(table As DataTable, name As String) As String
+        Return String.Join(",", table.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString))
+    End Function
+
+    ' H1: outside EDGE the handler takes the format's st_config settings and the facility, equipment,
+    ' action-level and method-group lookups from the database.
+    <Fact>
+    Public Sub EdpStartUpReadsSettingsAndLookupsFromTheDatabase()
+        Db("delete from st_config; delete from dt_facility where facility_id in (71, 72); delete from dt_equipment where facility_id = 71")
+        Db("insert into st_config values ('SyreRa.EDP.Formats', 'EDGE', 'column', 'column_number', '3')")
+        Db("insert into dt_facility (facility_id, facility_code) values (71, 'F71'), (72, 'F72')")
+        Db("insert into dt_equipment (facility_id, equipment_code) values (71, 'PUMP-71')")
+        Assert.Equal("F71|PUMP-71|True|3", EdgeDomain.Run(AddressOf StartUp, FormatWith()))
+    End Sub
+
+    Private Shared Function StartUp(folder As String) As String
+        Dim main As Main = Host(folder, 71)
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Dim handler As Object = efd.CustomHandler
+        Return Column(efd.package.Tables("facility"), "facility_code") & "|" & Column(efd.package.Tables("dt_equipment"), "equipment_code") & "|" &
+            efd.package.Tables("dt_equipment").ExtendedProperties("Lookup").ToString & "|" & handler.GetColumnNumber(Nothing)
+    End Function
+
+    ' H15: the host's pre-sampling command fills a new EDD for a task from the planned samples, tests,
+    ' task, locations with wells and facility of the database.
+    <Fact>
+    Public Sub PreSamplingEddFilledForTheTaskFromTheDatabase()
+        Db("delete from dt_planned_sample where facility_id = 73; delete from dt_planned_test where facility_id = 73; delete from dt_task where facility_id = 73")
+        Db("delete from dt_facility where facility_id = 73; delete from dt_location where facility_id = 73; delete from dt_well where facility_id = 73")
+        Db("insert into dt_facility (facility_id, facility_code, facility_name) values (73, 'F73', 'Seventy-three')")
+        Db("insert into dt_planned_sample (facility_id, sample_id, sys_sample_code, sys_loc_code, task_code, matrix_code) values (73, 7301, 'S-73', 'MW-73', 'T73', 'WG'), (73, 7302, 'S-OTHER', 'MW-74', 'T74', 'WG')")
+        Db("insert into dt_planned_test values (73, 7301, null, 'FLD73')")
+        Db("delete from rt_mth_anl_group where method_analyte_group_code = 'FLD73'; insert into rt_mth_anl_group values ('FLD73', 'field', null)")
+        Db("delete from rt_mth_anl_group_member where method_analyte_group_code = 'FLD73'; insert into rt_mth_anl_group_member values ('FLD73', 'PH73', null)")
+        Db("delete from rt_analyte where cas_rn = 'PH73'; insert into rt_analyte values ('PH73', 'pH')")
+        Db("insert into dt_task (facility_id, task_code) values (73, 'T73'), (73, 'T74')")
+        Db("insert into dt_location (facility_id, sys_loc_code) values (73, 'MW-73'), (73, 'MW-74'); insert into dt_well values (73, 'MW-73', 101.5)")
+        Assert.Equal("T73_Field.F73.EDGE|S-73|PH73|T73|MW-73|101.5|Seventy-three", EdgeDomain.Run(AddressOf PreSampling, FormatWith()))
+    End Sub
+
+    Private Shared Function PreSampling(folder As String) As String
+        Dim main As Main = Host(folder, 73)
+        Dim name As String = main.PreSamplingEdd("T73", "Field")
+        Return name & "|" & Column(main.Edd.Tables("FieldSample_v1"), "sys_sample_code") & "|" & Column(main.Edd.Tables("FieldResults_v1"), "cas_rn") & "|" &
+            Column(main.Edd.Tables("Task_v1"), "task_code") & "|" & Column(main.Edd.Tables("Location_v1"), "sys_loc_code") & "|" &
+            Column(main.Edd.Tables("Well_v1"), "top_casing_elev") & "|" & Column(main.Edd.Tables("Facility_v1"), "facility_name")
+    End Function
+
+    ' H16: COC and sample ids of EDD rows: from the package's tables, from the database, -1 when
+    ' missing, and a new id from the database's sequence when asked to create.
+    <Fact>
+    Public Sub CocAndSampleIdsFoundInPackageOrDatabaseOrCreated()
+        Db("delete from dt_chain_of_custody where facility_id = 74; delete from dt_sample where facility_id = 74")
+        Db("insert into dt_chain_of_custody values (74, 7401, 'COC-A'); insert into dt_sample (facility_id, sample_id, sys_sample_code) values (74, 7402, 'S-74')")
+        Assert.Equal("7401|7403|-1|7402|True", EdgeDomain.Run(AddressOf CocIds, FormatWith()))
+    End Sub
+
+    Private Shared Function CocIds(folder As String) As String
+        Dim main As Main = Host(folder, 74)
+        Dim analysis As DataTable = main.Edd.Tables("COC_Analysis_v1")
+        Typed(analysis, "chain_of_custody", "COC-A")
+        Typed(analysis, "chain_of_custody", "COC-B")
+        Typed(analysis, "chain_of_custody", "COC-NONE")
+        Typed(main.Edd.Tables("FieldSample_v1"), "sys_sample_code", "S-74")
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Db("insert into dt_chain_of_custody values (74, 7403, 'COC-B')") ' only in the database, not in the package
+        Dim h As Object = efd.CustomHandler
+        Dim rows As DataRowCollection = efd.Tables("COC_Analysis_v1").Rows
+        Dim created As Integer = h.GetCreateCOCId(Typed(efd.Tables("COC_Analysis_v1"), "chain_of_custody", "COC-NEW"))
+        Return h.GetCOCId(rows(0)) & "|" & h.GetCOCId(rows(1)) & "|" & h.GetCOCId(rows(2)) & "|" & h.FindSampleId(efd.Tables("FieldSample_v1").Rows(0)) & "|" &
+            (created = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY) AndAlso created > 0)
+    End Function
+
+    ' H17: the format's remap code and the remaps of the database's rt_remap_detail: a value mapped
+    ' for a target row, and the segment types the well-construction load maps to.
+    <Fact>
+    Public Sub RemapsComeFromTheDatabase()
+        Db("delete from rt_remap_detail")
+        Db("insert into rt_remap_detail values ('WQX_MN', 'cas_rn', 'PH-X', 'PH'), ('edge_segment_type', 'segment_type', 'SCREEN', 'SCR')")
+        Assert.Equal("WQX_MN|PH|PH-Y|SCR,SEAL", EdgeDomain.Run(AddressOf Remaps, FormatWith()))
+    End Sub
+
+    Private Shared Function Remaps(folder As String) As String
+        Dim main As Main = Host(folder, 77)
+        Typed(main.Edd.Tables("WellConstruction_v1"), "sys_loc_code", "MW-1", "segment_type", "SCREEN", "start_depth", 10, "end_depth", 20, "inner_diameter", 2, "outer_diameter", 4)
+        Typed(main.Edd.Tables("WellConstruction_v1"), "sys_loc_code", "MW-1", "segment_type", "SEAL", "start_depth", 5, "end_depth", 10, "inner_diameter", 2, "outer_diameter", 4)
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Dim h As EddCustomHandler = efd.CustomHandler
+        Dim result As DataRow = Typed(efd.Tables("FieldResults_v1"), "cas_rn", "PH-X")
+        Dim target As DataRow = efd.package.Tables("dt_sample").NewRow()
+        Return h.RemapCode("cas_rn", result, "cas_rn", target) & "|" & h.Remap("PH-X", "cas_rn", result, "cas_rn", target).ToString & "|" &
+            h.Remap("PH-Y", "cas_rn", result, "cas_rn", target).ToString & "|" & Column(efd.Tables("WellConstruction_v1"), "segment_type")
+    End Function
+
+    ' H19: the load clean-ups outside EDGE: package files and signatures dropped, ".remove" files
+    ' back to ".xls", equipment not to update dropped, history emptied, dip the default, activity
+    ' header rows dropped.
+    <Fact>
+    Public Sub LoadCleansTheTables()
+        Assert.Equal("a.xls,b.xls|PUMP-2||DIP|PH", EdgeDomain.Run(AddressOf CleanUps, FormatWith()))
+    End Sub
+
+    Private Shared Function CleanUps(folder As String) As String
+        Dim main As Main = Host(folder, 78)
+        Dim files As DataTable = main.Edd.Tables("Files_v1")
+        Typed(files, "file_name", "SampleCOCSPM_v1.txt")
+        Typed(files, "file_name", "a.xls", "file_type", ".remove")
+        Typed(files, "file_name", "sig.xml", "remark", "EDGE_signature")
+        Typed(files, "file_name", "b.xls", "file_type", ".xls")
+        Typed(main.Edd.Tables("Equipment_v1"), "equipment_code", "PUMP-1", "edge_update_yn", "N")
+        Typed(main.Edd.Tables("Equipment_v1"), "equipment_code", "PUMP-2", "edge_update_yn", "Y")
+        Typed(main.Edd.Tables("EDGE_Historical"), "sys_loc_code", "MW-1", "value_group", "WL_RANGE")
+        Typed(main.Edd.Tables("WaterLevel_v1"), "sys_loc_code", "MW-1")
+        Typed(main.Edd.Tables("LocationParameter_v1"), "sys_loc_code", "MW-1", "parameter_code", "ACTIVITY_HEADER_ROW")
+        Typed(main.Edd.Tables("LocationParameter_v1"), "sys_loc_code", "MW-1", "parameter_code", "PH")
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Return Column(efd.Tables("Files_v1"), "file_name") & "|" & Column(efd.Tables("Equipment_v1"), "equipment_code") & "|" &
+            Column(efd.Tables("EDGE_Historical"), "sys_loc_code") & "|" & Column(efd.Tables("WaterLevel_v1"), "dip_or_elevation") & "|" &
+            Column(efd.Tables("LocationParameter_v1"), "parameter_code")
+    End Function
+
+    ' H19: the logger load checks: a Geokon reading whose logger has no constants in the database,
+    ' a field-logger row with no field sample of its location and day, and a live-logger value
+    ' whose header qualifier says WARN.
+    <Fact>
+    Public Sub LoggerLoadsAreChecked()
+        Db("delete from dt_logger where facility_id = 79; delete from dt_logger_series where logger_id = '7901'; delete from dt_measure_datum where sys_loc_code = 'MW-79'")
+        Db("insert into dt_logger values (79, 7901, 'GK-1', 'MW-79')")
+        Db("insert into dt_logger_series (logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values ('7901', 'TRANSDUCER_A', 12, 'MW-79', '1', '2', '3', '4', '')")
+        Db("insert into dt_measure_datum values (79, 'MW-79', '2024-01-01', 100)")
+        Assert.Equal("|DataLoggerMissingWaterConstantValues||DateSampleDateDumbFail|1,", EdgeDomain.Run(AddressOf LoggerChecks, FormatWith()))
+    End Sub
+
+    Private Shared Function LoggerChecks(folder As String) As String
+        Dim main As Main = Host(folder, 79)
+        Typed(main.Edd.Tables("Geokon_4500"), "datalogger_id", "GK-1", "pressure_transducer_a", 5.1)
+        Typed(main.Edd.Tables("Geokon_4500"), "datalogger_id", "GK-2", "pressure_transducer_a", 5.2)
+        Typed(main.Edd.Tables("FieldSample_v1"), "sys_loc_code", "MW-1", "sample_date", #3/15/2024 10:00#)
+        Typed(main.Edd.Tables("field_logger_data"), "sys_loc_code", "MW-1", "Date", "2024-03-15 12:00")
+        Typed(main.Edd.Tables("field_logger_data"), "sys_loc_code", "MW-1", "Date", "2024-03-16 12:00")
+        Typed(main.Edd.Tables("Live_Logger_Data_Header"), "header_id", "H1", "logger", "Diver", "datum_qualifier_1", "WARN")
+        Typed(main.Edd.Tables("Live_Logger_Data"), "header_id", "H0", "field1", "1")
+        Typed(main.Edd.Tables("Live_Logger_Data"), "header_id", "H1", "field1", "2")
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Dim geokon As DataTable = efd.Tables("Geokon_4500")
+        Dim logger As DataTable = efd.Tables("field_logger_data")
+        Return geokon.Rows(0).GetColumnError("pressure_transducer_a") & "|" & geokon.Rows(1).GetColumnError("pressure_transducer_a") & "|" &
+            logger.Rows(0).RowError & "|" & logger.Rows(1).RowError & "|" & Column(efd.Tables("Live_Logger_Data"), "field1")
+    End Function
+
+    ' The facility list and lookups by security mode: facility security and the admin with no facility
+    ' load the lookups; otherwise the list is what the user's grant allows, without lookups.
+    <Theory>
+    <InlineData(Connection.SecurityModes.FacilitySecurity, False, 75, "F75|True")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, True, -1, "F75,F76|True")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, True, 76, "F76|False")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, False, 75, "F75|False")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, False, 76, "|False")>
+    Public Sub FacilityListFollowsTheSecurityMode(mode As Connection.SecurityModes, admin As Boolean, facility As Integer, expected As String)
+        Db("delete from dt_facility where facility_id in (75, 76); delete from st_user_facility where user_id = 75; delete from dt_equipment where facility_id = 75")
+        Db("insert into dt_facility (facility_id, facility_code) values (75, 'F75'), (76, 'F76'); insert into st_user_facility values (75, 75, 4), (75, 76, 2)")
+        Db("insert into dt_equipment (facility_id, equipment_code) values (75, 'PUMP-75')")
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf Facilities, FormatWith() & "|" & mode & "|" & admin & "|" & facility))
+    End Sub
+
+    Private Shared Function Facilities(arg As String) As String
+        Dim a() As String = arg.Split("|"c)
+        Dim main As Main = Host(a(0), CInt(a(3)), CType(CInt(a(1)), Connection.SecurityModes))
+        main.Connection.User = New Connection.UserInfo With {.Id = 75, .IsAdmin = CBool(a(2))}
+        main.Connection.Fill(main.Edd.package, "dt_equipment", "select * from dt_equipment where false")
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Return String.Join(",", efd.package.Tables("facility").Rows.Cast(Of DataRow).Select(Function(r) r("facility_code").ToString).Where(Function(c) c = "F75" OrElse c = "F76")) & "|" &
+            efd.package.Tables("dt_equipment").ExtendedProperties.Contains("Lookup")
+    End Function
+
+    ' coc_export: "coc_analysis" keeps the COC tables as loaded, "coc_only" keeps only COC_v1, any
+    ' other value blanks all three (rows left in COC_v1, COC_Analysis_v1, ContractMagSPM_Bottles).
+    <Theory>
+    <InlineData("coc_analysis", "1,1,1")>
+    <InlineData("coc_only", "1,0,0")>
+    <InlineData("none", "0,0,0")>
+    Public Sub CocTablesBlankedByCocExport(setting As String, expected As String)
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf CocExport, FormatWith("coc_export=" & setting)))
+    End Sub
+
+    Private Shared Function CocExport(folder As String) As String
+        Dim main As Main = Host(folder, 80)
+        Dim names() As String = {"COC_v1", "COC_Analysis_v1", "ContractMagSPM_Bottles"}
+        For Each n As String In names
+            Typed(main.Edd.Tables(n), "chain_of_custody", "COC-1")
+        Next
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Return String.Join(",", names.Select(Function(n) efd.Tables(n).Rows.Count))
+    End Function
+
+End Class

@@ -17,17 +17,37 @@ namespace SyreRa.EDGE.Forms
     {
         private Connection _connection;
         /// <summary>The host's database connection (user, facility, security mode).</summary>
-        public Connection Connection { get { return _connection ?? (_connection = new Connection()); } set { _connection = value; } }
+        public Connection Connection
+        {
+            get { return _connection ?? (_connection = new Connection { SecurityMode = Connection.SecurityModes.FacilitySecurity }); }
+            set { _connection = value; }
+        }
 
         protected override void OnLoad(EventArgs e)
         {
             base.OnLoad(e);
+            ToolsMenu.DropDownItems.Add("&Facility...", null, (s, a) => ChooseFacility(Microsoft.VisualBasic.Interaction.InputBox("Facility code", "Facility")));
             ToolsMenu.DropDownItems.Add("Check and load EDD (&EDP)", null, (s, a) => RunEDP());
             ToolsMenu.DropDownItems.Add("&Pre-sampling EDD...", null, (s, a) =>
             {
                 string task = Microsoft.VisualBasic.Interaction.InputBox("Task code", "Pre-sampling EDD");
                 if (task.Length > 0) PreSamplingEdd(task, Microsoft.VisualBasic.Interaction.InputBox("field or lab", "Pre-sampling EDD", "field"));
             });
+        }
+
+        /// <summary>Works on the facility of that code (dt_facility).</summary>
+        public void ChooseFacility(string code)
+        {
+            IDbCommand cmd = Connection.CreateCommand();
+            cmd.CommandText = "select facility_id, facility_name from dt_facility where facility_code = @code";
+            IDbDataParameter p = cmd.CreateParameter();
+            p.ParameterName = "code"; p.Value = code;
+            cmd.Parameters.Add(p);
+            Connection.Open();
+            using (IDataReader r = cmd.ExecuteReader())
+                if (r.Read()) Connection.SelectedFacility = new Connection.Facility { Id = r.GetInt32(0), Code = code, Name = r[1].ToString() };
+            Connection.FacilityId = Connection.SelectedFacility.Id;
+            Text = "EDGE - " + Edd.Name + " - " + Connection.SelectedFacility.Name;
         }
 
         /// <summary>A definition of the format with its handler, the package connected to the database.</summary>
@@ -73,6 +93,7 @@ namespace SyreRa.EDGE.Forms
             var page = new TabPage("EDP errors (" + errors.Rows.Count + ")");
             page.Controls.Add(new DataGridView { Dock = DockStyle.Fill, DataSource = errors, ReadOnly = true });
             Tabs.TabPages.Insert(0, page);
+            Tabs.SelectedIndex = 1; // a change of index shows the new first page under Mono
             Tabs.SelectedIndex = 0;
             return efd;
         }

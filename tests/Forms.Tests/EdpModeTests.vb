@@ -121,9 +121,9 @@ Public Class EdpModeTests
     ' missing, and a new id from the database's sequence when asked to create.
     <Fact>
     Public Sub CocAndSampleIdsFoundInPackageOrDatabaseOrCreated()
-        Db("delete from dt_chain_of_custody where facility_id = 74; delete from dt_sample where facility_id = 74")
+        Db("delete from dt_chain_of_custody where facility_id = 74; delete from dt_sample where facility_id = 74; delete from dt_chain_of_custody_mag where facility_id = 74")
         Db("insert into dt_chain_of_custody values (74, 7401, 'COC-A'); insert into dt_sample (facility_id, sample_id, sys_sample_code) values (74, 7402, 'S-74')")
-        Assert.Equal("7401|7403|-1|7402|True", EdgeDomain.Run(AddressOf CocIds, FormatWith()))
+        Assert.Equal("7401|7403|-1|7402|True|7404|True", EdgeDomain.Run(AddressOf CocIds, FormatWith()))
     End Sub
 
     Private Shared Function CocIds(folder As String) As String
@@ -138,8 +138,14 @@ Public Class EdpModeTests
         Dim h As Object = efd.CustomHandler
         Dim rows As DataRowCollection = efd.Tables("COC_Analysis_v1").Rows
         Dim created As Integer = h.GetCreateCOCId(Typed(efd.Tables("COC_Analysis_v1"), "chain_of_custody", "COC-NEW"))
+        ' a bottle's COC-MAG id: a new one from the sequence, then one the database holds
+        Dim bottles As DataTable = efd.Tables("ContractMagSPM_Bottles")
+        Dim createdMag As Integer = h.GetCreateCOCMagId(Typed(bottles, "chain_of_custody", "COC-B", "sys_sample_code", "S-74", "method_analyte_group_code", "MAG2", "spm_contract_mag_id", "6"))
+        Db("insert into dt_chain_of_custody_mag values (74, 7404, 7401, 7402, 'MAG1', 5)")
         Return h.GetCOCId(rows(0)) & "|" & h.GetCOCId(rows(1)) & "|" & h.GetCOCId(rows(2)) & "|" & h.FindSampleId(efd.Tables("FieldSample_v1").Rows(0)) & "|" &
-            (created = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY) AndAlso created > 0)
+            (created = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY) AndAlso created > 0) & "|" &
+            h.GetCOCMagId(Typed(bottles, "chain_of_custody", "COC-A", "sys_sample_code", "S-74", "method_analyte_group_code", "MAG1", "spm_contract_mag_id", "5")) & "|" &
+            (createdMag = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY_MAG))
     End Function
 
     ' H17: the format's remap code and the remaps of the database's rt_remap_detail: a value mapped
@@ -165,14 +171,20 @@ Public Class EdpModeTests
 
     ' H19: the load clean-ups outside EDGE: package files and signatures dropped, ".remove" files
     ' back to ".xls", equipment not to update dropped, history emptied, dip the default, activity
-    ' header rows dropped.
+    ' header rows dropped, results without value or unit and those of sensor remap errors dropped.
     <Fact>
     Public Sub LoadCleansTheTables()
-        Assert.Equal("a.xls,b.xls|PUMP-2||DIP|PH", EdgeDomain.Run(AddressOf CleanUps, FormatWith()))
+        Assert.Equal("a.xls,b.xls|PUMP-2||DIP|PH|PH", EdgeDomain.Run(AddressOf CleanUps, FormatWith("ClearEmptyResultRows=Y")))
     End Sub
 
     Private Shared Function CleanUps(folder As String) As String
         Dim main As Main = Host(folder, 78)
+        ' results from an EDD file
+        Dim edd As String = Path.Combine(folder, "results.xml")
+        File.WriteAllText(edd, "<EDGE><FieldResults_v1><cas_rn>PH</cas_rn><result_value>7</result_value><result_unit>SU</result_unit></FieldResults_v1>" &
+            "<FieldResults_v1><cas_rn>EC</cas_rn><result_unit>uS/cm</result_unit></FieldResults_v1>" &
+            "<FieldResults_v1><cas_rn>DO</cas_rn><result_value>5</result_value><result_unit>mg/L</result_unit><sensor>SENSOR_REMAP_ERROR</sensor></FieldResults_v1></EDGE>")
+        main.OpenEdd(edd)
         Dim files As DataTable = main.Edd.Tables("Files_v1")
         Typed(files, "file_name", "SampleCOCSPM_v1.txt")
         Typed(files, "file_name", "a.xls", "file_type", ".remove")
@@ -187,7 +199,7 @@ Public Class EdpModeTests
         Dim efd As EddFormatDefinition = main.RunEDP()
         Return Column(efd.Tables("Files_v1"), "file_name") & "|" & Column(efd.Tables("Equipment_v1"), "equipment_code") & "|" &
             Column(efd.Tables("EDGE_Historical"), "sys_loc_code") & "|" & Column(efd.Tables("WaterLevel_v1"), "dip_or_elevation") & "|" &
-            Column(efd.Tables("LocationParameter_v1"), "parameter_code")
+            Column(efd.Tables("LocationParameter_v1"), "parameter_code") & "|" & Column(efd.Tables("FieldResults_v1"), "cas_rn")
     End Function
 
     ' H19: the logger load checks: a Geokon reading whose logger has no constants in the database,

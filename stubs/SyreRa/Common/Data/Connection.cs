@@ -105,7 +105,8 @@ namespace SyreRa.Common.Data
             return first;
         }
 
-        /// <summary>A command whose SQL text is translated as it is set.</summary>
+        /// <summary>A command whose SQL text is translated as it is set; a string value of an Int64
+        /// parameter is converted when it runs, as SQL Server's client does.</summary>
         private sealed class Command : DbCommand
         {
             private readonly NpgsqlCommand _c;
@@ -119,11 +120,17 @@ namespace SyreRa.Common.Data
             protected override DbParameterCollection DbParameterCollection { get { return _c.Parameters; } }
             protected override DbTransaction DbTransaction { get { return _c.Transaction; } set { _c.Transaction = (NpgsqlTransaction)value; } }
             public override void Cancel() { _c.Cancel(); }
-            public override int ExecuteNonQuery() { return _c.ExecuteNonQuery(); }
-            public override object ExecuteScalar() { return _c.ExecuteScalar(); }
+            private NpgsqlCommand C()
+            {
+                foreach (NpgsqlParameter p in _c.Parameters)
+                    if (p.Value is string && p.DbType == DbType.Int64) p.Value = long.Parse((string)p.Value);
+                return _c;
+            }
+            public override int ExecuteNonQuery() { return C().ExecuteNonQuery(); }
+            public override object ExecuteScalar() { return C().ExecuteScalar(); }
             public override void Prepare() { _c.Prepare(); }
             protected override DbParameter CreateDbParameter() { return _c.CreateParameter(); }
-            protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior) { return _c.ExecuteReader(behavior); }
+            protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior) { return C().ExecuteReader(behavior); }
         }
     }
 }

@@ -92,10 +92,13 @@ Public Class EdpModeTests
             efd.package.Tables("dt_equipment").ExtendedProperties("Lookup").ToString & "|" & handler.GetColumnNumber(Nothing)
     End Function
 
-    ' H15: the host's pre-sampling command fills a new EDD for a task from the planned samples, tests,
-    ' task, locations with wells and facility of the database.
-    <Fact>
-    Public Sub PreSamplingEddFilledForTheTaskFromTheDatabase()
+    ' H15: the host's pre-sampling command fills a new EDD for a task from the database: for the field
+    ' its planned samples, field tests, task, locations with wells; for the lab its samples and tests;
+    ' the facility for both.
+    <Theory>
+    <InlineData("Field", "T73_Field.F73.EDGE|S-73|PH73|T73|MW-73|101.5|||Seventy-three")>
+    <InlineData("lab", "T73_lab.F73.EDGE||||||S-73|PH73|Seventy-three")>
+    Public Sub PreSamplingEddFilledForTheTaskFromTheDatabase(kind As String, expected As String)
         Db("delete from dt_planned_sample where facility_id = 73; delete from dt_planned_test where facility_id = 73; delete from dt_task where facility_id = 73")
         Db("delete from dt_facility where facility_id = 73; delete from dt_location where facility_id = 73; delete from dt_well where facility_id = 73")
         Db("insert into dt_facility (facility_id, facility_code, facility_name) values (73, 'F73', 'Seventy-three')")
@@ -106,15 +109,15 @@ Public Class EdpModeTests
         Db("delete from rt_analyte where cas_rn = 'PH73'; insert into rt_analyte values ('PH73', 'pH')")
         Db("insert into dt_task (facility_id, task_code) values (73, 'T73'), (73, 'T74')")
         Db("insert into dt_location (facility_id, sys_loc_code) values (73, 'MW-73'), (73, 'MW-74'); insert into dt_well values (73, 'MW-73', 101.5)")
-        Assert.Equal("T73_Field.F73.EDGE|S-73|PH73|T73|MW-73|101.5|Seventy-three", EdgeDomain.Run(AddressOf PreSampling, FormatWith()))
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf PreSampling, FormatWith() & "|" & kind))
     End Sub
 
-    Private Shared Function PreSampling(folder As String) As String
-        Dim main As Main = Host(folder, 73)
-        Dim name As String = main.PreSamplingEdd("T73", "Field")
-        Return name & "|" & Column(main.Edd.Tables("FieldSample_v1"), "sys_sample_code") & "|" & Column(main.Edd.Tables("FieldResults_v1"), "cas_rn") & "|" &
-            Column(main.Edd.Tables("Task_v1"), "task_code") & "|" & Column(main.Edd.Tables("Location_v1"), "sys_loc_code") & "|" &
-            Column(main.Edd.Tables("Well_v1"), "top_casing_elev") & "|" & Column(main.Edd.Tables("Facility_v1"), "facility_name")
+    Private Shared Function PreSampling(arg As String) As String
+        Dim main As Main = Host(arg.Split("|"c)(0), 73)
+        Dim name As String = main.PreSamplingEdd("T73", arg.Split("|"c)(1))
+        Return name & "|" & String.Join("|", {"FieldSample_v1.sys_sample_code", "FieldResults_v1.cas_rn", "Task_v1.task_code", "Location_v1.sys_loc_code",
+            "Well_v1.top_casing_elev", "LabSample_v1.sys_sample_code", "TestResults_v1.cas_rn", "Facility_v1.facility_name"}.Select(
+            Function(c) Column(main.Edd.Tables(c.Split("."c)(0)), c.Split("."c)(1))))
     End Function
 
     ' H16: COC and sample ids of EDD rows: from the package's tables, from the database, -1 when
@@ -149,12 +152,12 @@ Public Class EdpModeTests
     End Function
 
     ' H17: the format's remap code and the remaps of the database's rt_remap_detail: a value mapped
-    ' for a target row, and the segment types the well-construction load maps to.
+    ' for a target row, the segment types the well-construction load maps to, a map's remap lookup.
     <Fact>
     Public Sub RemapsComeFromTheDatabase()
         Db("delete from rt_remap_detail")
         Db("insert into rt_remap_detail values ('WQX_MN', 'cas_rn', 'PH-X', 'PH'), ('edge_segment_type', 'segment_type', 'SCREEN', 'SCR')")
-        Assert.Equal("WQX_MN|PH|PH-Y|SCR,SEAL", EdgeDomain.Run(AddressOf Remaps, FormatWith()))
+        Assert.Equal("WQX_MN|PH|PH-Y|SCR,SEAL|PH", EdgeDomain.Run(AddressOf Remaps, FormatWith()))
     End Sub
 
     Private Shared Function Remaps(folder As String) As String
@@ -162,11 +165,12 @@ Public Class EdpModeTests
         Typed(main.Edd.Tables("WellConstruction_v1"), "sys_loc_code", "MW-1", "segment_type", "SCREEN", "start_depth", 10, "end_depth", 20, "inner_diameter", 2, "outer_diameter", 4)
         Typed(main.Edd.Tables("WellConstruction_v1"), "sys_loc_code", "MW-1", "segment_type", "SEAL", "start_depth", 5, "end_depth", 10, "inner_diameter", 2, "outer_diameter", 4)
         Dim efd As EddFormatDefinition = main.RunEDP()
-        Dim h As EddCustomHandler = efd.CustomHandler
+        Dim h As Object = efd.CustomHandler
         Dim result As DataRow = Typed(efd.Tables("FieldResults_v1"), "cas_rn", "PH-X")
         Dim target As DataRow = efd.package.Tables("dt_sample").NewRow()
         Return h.RemapCode("cas_rn", result, "cas_rn", target) & "|" & h.Remap("PH-X", "cas_rn", result, "cas_rn", target).ToString & "|" &
-            h.Remap("PH-Y", "cas_rn", result, "cas_rn", target).ToString & "|" & Column(efd.Tables("WellConstruction_v1"), "segment_type")
+            h.Remap("PH-Y", "cas_rn", result, "cas_rn", target).ToString & "|" & Column(efd.Tables("WellConstruction_v1"), "segment_type") & "|" &
+            h.GetMethodRemapInternal(result, target, " WQX_MN", "cas_rn ", "PH-X ")
     End Function
 
     ' H19: the load clean-ups outside EDGE: package files and signatures dropped, ".remove" files

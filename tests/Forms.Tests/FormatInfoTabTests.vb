@@ -172,7 +172,7 @@ Public Class FormatInfoTabTests
         Return String.Join(",", edd.Tables(table).Select().Where(Function(r) Not edd.IsCommentRow(r)).Select(Function(r) r(col).ToString()))
     End Function
 
-    Private Shared Function Controls(parent As Control) As List(Of Control)
+    Friend Shared Function Controls(parent As Control) As List(Of Control)
         Dim all As New List(Of Control)
         For Each c As Control In parent.Controls
             all.Add(c)

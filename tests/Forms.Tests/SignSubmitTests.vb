@@ -68,7 +68,7 @@ Public Class SignSubmitTests
         AddHandler timer.Tick,
             Sub()
                 For Each form As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                    Dim controls As List(Of Control) = AllControls(form)
+                    Dim controls As List(Of Control) = FormatInfoTabTests.Controls(form)
                     If Not form.Visible OrElse Not seen.Add(form) Then
                         Continue For
                     ElseIf TypeOf form Is SignSubmitPrepare Then
@@ -95,15 +95,6 @@ Public Class SignSubmitTests
         main.SignAndSubmit()
         timer.Stop()
         Return String.Join("|", messages)
-    End Function
-
-    Private Shared Function AllControls(parent As Control) As List(Of Control)
-        Dim all As New List(Of Control)
-        For Each c As Control In parent.Controls
-            all.Add(c)
-            all.AddRange(AllControls(c))
-        Next
-        Return all
     End Function
 
     ' The signed EDD in a zip: the EDD with its rows and the signer, and the signature naming the signer.

@@ -101,10 +101,57 @@ Public Class FormatInfoTabTests
         fi.AddFileRow(loc, Nothing)(fi.GetColumnFileName()) = "photo.jpg"
         fi.AddFileRow(other, Nothing)(fi.GetColumnFileName()) = "other.jpg"
         Dim files As String = String.Join(",", fi.GetFileRows(loc, Nothing).Select(Function(r) r("place_type") & ":" & r("place_code") & ":" & r("file_name")))
-        Dim sample As DataRow = Add(main, fi.GetTableGeoSample(), "Smpl_No", "S-1", "Parent_Smpl_No", "S-1", "depth", 2.5)
+        ' the geo sample tab shows the specimens of the sample chosen in its sample grid
+        main.Show()
+        Add(main, fi.GetTableGeoSample(), "Smpl_No", "S-0", "Parent_Smpl_No", "S-0", "depth", 1.0)
+        Add(main, fi.GetTableGeoSample(), "Smpl_No", "S-1", "Parent_Smpl_No", "S-1", "depth", 2.5)
+        Add(main, fi.GetTableGeoSampleSpecimen(), "Smpl_No", "S-0a", "Parent_Smpl_No", "S-0", "depth", 1.0)
         Add(main, fi.GetTableGeoSampleSpecimen(), "Smpl_No", "S-1a", "Parent_Smpl_No", "S-1", "depth", 2.5)
         Add(main, fi.GetTableGeoSampleSpecimen(), "Smpl_No", "S-1b", "Parent_Smpl_No", "S-1", "depth", 4.0)
-        Return files & "|" & String.Join(",", fi.GetSampleSpecimens(sample).Select(Function(r) r("Smpl_No")))
+        main.Tabs.SelectedTab = main.Tabs.TabPages("Geo Sample-Specimen")
+        Application.DoEvents()
+        Dim grids As List(Of DataGridView) = Controls(main.Tabs.SelectedTab).OfType(Of DataGridView)().ToList()
+        grids(0).CurrentCell = grids(0).Rows(1).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.Visible)
+        Return files & "|" & String.Join(",", grids(1).Rows.Cast(Of DataGridViewRow)().Select(Function(r) DirectCast(r.DataBoundItem, DataRowView)("master|Specimen_Field_geo|Smpl_No")))
+    End Function
+
+    ' V3: in the lithology tab's grid a depth typed over carries to the location's rows of that depth
+    ' (lithology and components); the classification cell of a row without a depth asks for one.
+    <Fact>
+    Public Sub LithologyGridCarriesDepthEditsAndAsksForADepth()
+        Assert.Equal("6,6,6,7|Enter the starting depth first.|", EdgeDomain.Run(AddressOf Lithology, CopyFormat("litho")))
+    End Sub
+
+    Private Shared Function Lithology(folder As String) As String
+        Dim main As Main = Open(folder)
+        main.Show()
+        Add(main, "Lithology_field_geo", "sys_loc_code", "B-1", "Depth", 5)
+        Add(main, "Lithology_field_geo", "sys_loc_code", "B-1", "Depth", 5)
+        Dim noDepth As DataRow = Add(main, "Lithology_field_geo", "sys_loc_code", "B-1")
+        Add(main, "Lithology_component_geo", "sys_loc_code", "B-1", "depth", 5)
+        Add(main, "Lithology_component_geo", "sys_loc_code", "B-1", "depth", 7)
+        main.Tabs.SelectedTab = main.Tabs.TabPages("Lithology Field")
+        Application.DoEvents()
+        Dim grid As DataGridView = Controls(main.Tabs.SelectedTab).OfType(Of DataGridView)().Single()
+        Dim column As Func(Of String, Integer) = Function(c) grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(g) g.Name.EndsWith("|" & c)).Index
+        grid.CurrentCell = grid.Rows(0).Cells(column("Depth"))
+        grid.BeginEdit(False)
+        grid.EditingControl.Text = "6"
+        grid.EndEdit()
+        Dim depths As String = String.Join(",", {"Lithology_field_geo", "Lithology_component_geo"}.SelectMany(Function(t) main.Edd.Tables(t).Select("depth IS NOT NULL")).Select(Function(r) r("depth")))
+        Dim asked As String = ""
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick, Sub()
+                                    Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                    If box Is Nothing Then Return
+                                    answer.Stop()
+                                    asked = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                    box.Close()
+                                End Sub
+        answer.Start()
+        grid.CurrentCell = grid.Rows(2).Cells(column("Classifications"))
+        grid.BeginEdit(False)
+        Return depths & "|" & asked & "|" & noDepth("Classifications").ToString()
     End Function
 
     <Fact>

@@ -159,7 +159,16 @@ namespace SyreRa.EDGE.Data
         public void Handler_AfterLocationSelected(object sender, IApplicationComponentLocationChooser chooser) { }
         public void Handler_AfterTabSelected(object sender, Forms.ITabForm tab, bool isSelf) { }
 
-        private void Master_RowChanged(object sender, DataRowChangeEventArgs e) { if (!_syncing) RefreshTable(true); }
+        /// <summary>A changed EDD row updates its proxy row in place (a grid may be editing another row); other changes rebuild the rows.</summary>
+        private void Master_RowChanged(object sender, DataRowChangeEventArgs e)
+        {
+            if (_syncing) return;
+            DataRow p = e.Action == DataRowAction.Change && _filterValues == null ? Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && r[LinkColumn] == e.Row) : null;
+            if (p == null) { RefreshTable(true); return; }
+            _syncing = true;
+            try { foreach (DataColumn c in Columns) if (c.ColumnName != LinkColumn) p[c] = e.Row[GetColumnNameMasterFromProxy(c.ColumnName)]; p.AcceptChanges(); }
+            finally { _syncing = false; }
+        }
         /// <summary>Rebuilds the proxy rows from the EDD master rows (filtered, comment rows left out).</summary>
         public void RefreshTable(bool flag)
         {

@@ -114,7 +114,7 @@ namespace SyreRa.EDGE.Forms
         }
 
         // Tabs: one per name of the format info's GetTabOrder()/GetITabNames() and of the format config's ITab list, made by CreateITabForm, else
-        // the registered tab form (registered by assembly) of that Name; shown before the table grids.
+        // the registered tab form (registered by assembly) of that Name, else by CreateITabForm; shown before the table grids.
         private readonly List<Type> _tabFormTypes = new List<Type>();
         public readonly List<ITabForm> TabForms = new List<ITabForm>();
         public Format Format { get; private set; }
@@ -162,7 +162,7 @@ namespace SyreRa.EDGE.Forms
             foreach (string name in names)
             {
                 ITabForm tab = null;
-                try { tab = provider != null && provider.CanCreateITabForm(name) ? provider.CreateITabForm(name) : CreateTabForm(name); }
+                try { tab = provider != null && provider.CanCreateITabForm(name) ? provider.CreateITabForm(name) : CreateTabForm(name) ?? (provider == null ? null : provider.CreateITabForm(name)); }
                 catch (Exception ex) { GetIntelligentBar().AddLine(name + ": " + ex.GetType().Name + ": " + ex.Message); }
                 if (tab == null) continue;
                 var form = tab.Form ?? tab as Form;

@@ -1,4 +1,8 @@
-// Stand-in for the host's geology sample/specimen tab: samples above, their specimens below.
+// Stand-in for the host's geology sample/specimen tab: samples above, below the specimens of the chosen sample
+// (the format info's GetSampleSpecimens).
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinGrid;
 using SyreRa.EDGE.Data;
@@ -14,6 +18,14 @@ namespace SyreRa.EDGE.GenericForms.Forms
             Controls.Add(_specimenGrid);
             UltraGrid grid = _specimenGrid; Form form = this;
             _specimen.AssignUltraGrid(ref grid, ref form);
+            Grid.SelectionChanged += (s, e) =>
+            {
+                DataRow sample = Grid.CurrentRow == null || !(Grid.CurrentRow.DataBoundItem is DataRowView) ? null : ((DataRowView)Grid.CurrentRow.DataBoundItem).Row;
+                sample = sample == null ? null : GetProxy.GetEddMasterRow(ref sample);
+                string number = fi.GetColumnGeoSampleNumber(_specimen.TableNameMaster);
+                List<object> specimens = sample == null ? null : fi.GetSampleSpecimens(ref sample).Select(r => r[number]).ToList();
+                _specimen.FilterMasterTable_Master(number, ref specimens, true);
+            };
         }
         public DataTableProxyMulti GetProxySample { get { return GetProxy; } }
         public DataTableProxyMulti GetProxySpecimen { get { return _specimen; } }

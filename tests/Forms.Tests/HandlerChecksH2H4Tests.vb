@@ -49,7 +49,7 @@ Friend Module HandlerEdd
     ' as column, value, column, value ... when the first holds no "=".
     Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
         Dim row As DataRow = table.NewRow()
-        For Each key As DataColumn In table.PrimaryKey ' a keyed row enters with its key set (empty until typed)
+        For Each key As DataColumn In table.PrimaryKey.Where(Function(k) k.DataType Is GetType(String)) ' a keyed row enters with its text key set (empty until typed)
             row(key) = ""
         Next
         table.Rows.Add(row)

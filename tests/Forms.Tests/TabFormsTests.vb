@@ -77,7 +77,7 @@ Public Class TabFormsTests
 
     <Fact>
     Public Sub InspectionActivitiesOfTheChosenType()
-        Assert.Equal("MW-1:GAUGING|2|MW-2|1", EdgeDomain.Run(AddressOf Inspection, FormatInfoTabTests.CopyFormat("inspection")))
+        Assert.Equal("MW-1:GAUGING|2|MW-2|TabInspection.LocationParameter_v1:MW-2", EdgeDomain.Run(AddressOf Inspection, FormatInfoTabTests.CopyFormat("inspection")))
     End Sub
 
     Private Shared Function Inspection(folder As String) As String
@@ -95,11 +95,55 @@ Public Class TabFormsTests
         Cell(grid, 0, "sys_loc_code")
         Command(main, "&Delete record")
         ' lite export takes the tab's activities
-        Dim lite As New LiteManager()
-        Dim tab As ITabExporterLite = main.Tabs.SelectedTab.Tag
-        tab.EnableExportToLite(lite, True)
-        tab.Handler_LiteToolbar_AddItemsToExport(main)
-        Return result & "|" & listed & "|" & String.Join(",", main.Edd.Tables("LocationParameter_v1").Select("activity_type = 'GAUGING'").Select(Function(r) r("sys_loc_code"))) & "|" & lite.Export.Count
+        Return result & "|" & listed & "|" & String.Join(",", main.Edd.Tables("LocationParameter_v1").Select("activity_type = 'GAUGING'").Select(Function(r) r("sys_loc_code"))) & "|" & LiteExport(main)
+    End Function
+
+    ' Tools > Lite export, then "Add to export" of the selected tab's lite toolbar: the tables of the
+    ' export file, each "table:<sample or location codes of its rows>".
+    Private Shared Function LiteExport(main As Main) As String
+        main.LiteCommand.PerformClick()
+        All(main.Tabs.SelectedTab).OfType(Of ToolStrip)().Where(Function(t) t.Visible).SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Add to export").PerformClick()
+        Dim export As New DataSet()
+        export.ReadXml(main.Lite.File)
+        main.LiteCommand.PerformClick()
+        Return String.Join(";", export.Tables.Cast(Of DataTable)().Select(Function(t) t.TableName & ":" & String.Join(",", t.Select().Select(Function(r) r(If(t.Columns.Contains("sys_sample_code"), "sys_sample_code", "sys_loc_code"))))))
+    End Function
+
+    ' V9: a layout toggle of the field samples tab is kept for the format's tab (a new window shows
+    ' the tab as it was left); the lite export takes the samples and the field results of the shown
+    ' samples, not the water level/purge rows of the hidden sub-tab.
+    <Fact>
+    Public Sub FieldSamplesLayoutIsKeptAndLiteExportTakesTheShownParts()
+        Assert.Equal("Field Results,COC,Containers|Field Results,COC,Containers|TabFieldSamples.FieldSample_v1:S-1;TabFieldSamples.FieldResults_v1:S-1",
+                     EdgeDomain.Run(AddressOf LayoutAndLite, FormatInfoTabTests.CopyFormat("layout")))
+    End Sub
+
+    Private Shared Function LayoutAndLite(folder As String) As String
+        Dim result As String = ""
+        For Each again As Boolean In {False, True}
+            Dim main As New Main()
+            main.Show()
+            main.OpenFormat(folder)
+            main.NewEdd()
+            main.Tabs.SelectedTab = main.Tabs.TabPages("TabFieldSamples")
+            Application.RaiseIdle(EventArgs.Empty) ' the ribbon shows its tools when the window is idle
+            Dim form As Control = main.Tabs.SelectedTab
+            Dim showWL As ToolStripItem = All(form).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).Single(Function(i) i.Text = "Show water levels")
+            If Not again Then showWL.PerformClick()
+            result &= String.Join(",", All(form).OfType(Of Infragistics.Win.UltraWinTabControl.UltraTabControl)().Single().TabPages.Cast(Of TabPage)().Select(Function(p) p.Text)) & "|"
+            If Not again Then main.Close() : Continue For
+            FormatInfoTabTests.Add(main, "Location_v1", "sys_loc_code", "MW-1")
+            main.LocationChooser.SelectedIndex = 0
+            Command(main, "&Add record")
+            main.Edd.Tables("FieldSample_v1").Rows(0)("sys_sample_code") = "S-1"
+            FormatInfoTabTests.Add(main, "FieldResults_v1", "sys_sample_code", "S-1")
+            FormatInfoTabTests.Add(main, "FieldResults_v1", "sys_sample_code", "S-9")
+            FormatInfoTabTests.Add(main, "WaterLevel_Purge", "sys_sample_code", "S-1", "sys_loc_code", "MW-1")
+            Cell(All(form).OfType(Of UltraGrid)().Single(Function(g) g.Name = "gridSamples"), 0, "sys_sample_code")
+            result &= LiteExport(main)
+            showWL.PerformClick() ' left as it was
+        Next
+        Return result
     End Function
 
     <Fact>

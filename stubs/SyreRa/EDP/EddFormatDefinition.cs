@@ -128,7 +128,7 @@ namespace SyreRa.EDP
         }
 
         /// <summary>Reads the schema's tables as EddTables (columns as EddColumns), with their keys and relations; a required
-        /// column (IsRequired) takes nulls while rows are typed.</summary>
+        /// column (IsRequired) takes nulls while rows are typed, and keys are not enforced then.</summary>
         private void ReadTables(DataSet read)
         {
             var elements = new System.Collections.Generic.Dictionary<string, XmlSchemaElement>();
@@ -167,6 +167,7 @@ namespace SyreRa.EDP
                 foreach (var k in t.ExtendedProperties.Keys) et.ExtendedProperties[k] = t.ExtendedProperties[k];
                 base.Tables.Add(et);
             }
+            EnforceConstraints = false;
             foreach (DataRelation r in read.Relations)
                 Relations.Add(new DataRelation(r.RelationName,
                     r.ParentColumns.Select(c => base.Tables[c.Table.TableName].Columns[c.ColumnName]).ToArray(),

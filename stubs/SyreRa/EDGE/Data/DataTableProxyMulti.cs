@@ -134,7 +134,7 @@ namespace SyreRa.EDGE.Data
                 .Select(r => r.DataBoundItem as DataRowView).Where(v => v != null).Select(v => v.Row[LinkColumn] as DataRow).Where(r => r != null).ToList();
         }
         public DataColumn IgnoredColumnChangedEdd(DataColumn col) { return col; }
-        public bool IsVisibleResultColumns() { return _shown.Count > 0; }
+        public bool IsVisibleResultColumns() { return Detail ? Columns.Count > 1 : _shown.Count > 0; }
 
         public void Handler_AfterFormatOpened(object sender, EventArgsFormat e) { _format = e.Format; _edd = e.Format.Edd; Rebuild(); }
         public void Handler_BeforeEddOpened(object sender, EventArgsEdd e) { _syncing = true; Rows.Clear(); _syncing = false; if (_master != null) { _master.RowChanged -= Master_RowChanged; _master.RowDeleted -= Master_RowChanged; } _master = null; Rows.Clear(); }
@@ -375,9 +375,17 @@ namespace SyreRa.EDGE.Data
             extraData = null;
             return parentRow != null;
         }
-        public List<LiteForm> GetLiteForms(string name, ref string errorText) { return new List<LiteForm> { new LiteForm(name, _master) }; }
-        public void AddToLiteForm_Master(LiteForm form, string caption) { form.Tables.Add(_master); }
-        public void AddToLiteForm_Detail(LiteForm form, string caption, bool flag) { form.Tables.Add(_master); }
+        /// <summary>The lite export group of the rows shown; groups take the rows other proxies show.</summary>
+        public List<LiteForm> GetLiteForms(string name, ref string errorText) { return new List<LiteForm> { new LiteForm(name, Shown()) }; }
+        public void AddToLiteForm_Master(LiteForm form, string caption) { form.Tables.Add(Shown()); }
+        public void AddToLiteForm_Detail(LiteForm form, string caption, bool flag) { form.Tables.Add(Shown()); }
+        private DataTable Shown()
+        {
+            DataTable source = Detail ? _edd.Tables[TableNameDetail] : _master, shown = new DataTable(source.TableName);
+            foreach (DataColumn c in source.Columns) shown.Columns.Add(c.ColumnName, c.DataType);
+            foreach (DataRow p in Rows) if (p.RowState != DataRowState.Deleted && p[LinkColumn] is DataRow) shown.Rows.Add(((DataRow)p[LinkColumn]).ItemArray);
+            return shown;
+        }
         private IEnumerable<DataRow> RowsOf(DataRow locationRow)
         {
             if (_master == null || locationRow == null || !_master.Columns.Contains("sys_loc_code")) return Enumerable.Empty<DataRow>();

@@ -38,6 +38,7 @@ namespace SyreRa.EDGE.Forms
             AddEddCommands();
             AddSignSubmitCommand();
             AddRecordCommands();
+            AddLiteCommand();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             ToolsMenu.DropDownItems.Add("&Snapshot", null, (s, e) => MessageBox.Show(this, string.Join("\n", SaveSnapshots(Path.GetTempPath())), "Snapshot"));
             Controls.Add(Tabs);

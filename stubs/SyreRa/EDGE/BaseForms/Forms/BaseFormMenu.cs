@@ -24,7 +24,9 @@ namespace SyreRa.EDGE.BaseForms.Forms
         protected HelpProvider helpProvider = new HelpProvider();
         protected ToolBase FileTool = new ButtonTool("attachments_file");
         private readonly RibbonTab _tab = new RibbonTab("Home");
-        private readonly Label _message = new Label { Dock = DockStyle.Bottom, AutoSize = true };
+        // the lite toolbar: its message and the command adding the tab's items to the lite export
+        private readonly ToolStrip _lite = new ToolStrip { Dock = DockStyle.Bottom, Visible = false };
+        private readonly ToolStripLabel _message = new ToolStripLabel();
         public event CustomMenuActionExecutedEventHandler CustomMenuActionExecuted;
         public event StandardMenuActionExecutedEventHandler StandardMenuActionExecuted;
 
@@ -47,7 +49,9 @@ namespace SyreRa.EDGE.BaseForms.Forms
             _BaseForm_Toolbars_Dock_Area_Left = new UltraToolbarsDockArea { DockedPosition = DockedPosition.Left, ToolbarsManager = ToolBarManager };
             _BaseForm_Toolbars_Dock_Area_Right = new UltraToolbarsDockArea { DockedPosition = DockedPosition.Right, ToolbarsManager = ToolBarManager };
             Controls.Add(BaseFormMenu_Fill_Panel);
-            Controls.Add(_message);
+            _lite.Items.Add(_message);
+            _lite.Items.Add("Add to export", null, (s, e) => ((ITabExporterLite)this).Handler_LiteToolbar_AddItemsToExport(this));
+            Controls.Add(_lite);
             Controls.Add(_BaseForm_Toolbars_Dock_Area_Top);
         }
         public void AddTool(ToolBase tool, string groupCaption)
@@ -60,7 +64,7 @@ namespace SyreRa.EDGE.BaseForms.Forms
         public void AddTool(ToolBase tool, PopupMenuTool popup) { if (!ToolBarManager.Tools.Exists(tool.Key)) ToolBarManager.Tools.Add(tool); if (popup != null) popup.Tools.Add(tool); }
         public void HideTool(MenuActions action, bool visible) { var t = ToolBarManager.Tools[action.ToString()]; if (t != null) t.SharedProps.Visible = visible; }
         public void RaiseEventFor(MenuActions action) { StandardMenuActionExecuted?.Invoke(this, action); }
-        public void SetToolbarVisibility(bool visible) { _message.Visible = visible; }
+        public void SetToolbarVisibility(bool visible) { _lite.Visible = visible; }
         public void SetToolbarMessageInfo(string text) { _message.Text = text; }
         public virtual void UpdateMenu() { }
         public string GetFormKey() { return GetType().Name; }

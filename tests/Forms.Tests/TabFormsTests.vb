@@ -170,4 +170,39 @@ Public Class TabFormsTests
         Return result & "|" & diagram.txtTopOfScreen.Text
     End Function
 
+    ' V11: the default depth unit (of the format's length units) goes into the segment rows typed
+    ' after it; the ribbon's Print previews the diagram with its signatures; Tools > Snapshot writes
+    ' an image of them.
+    <Fact>
+    Public Sub WellDiagramDefaultUnitPrintAndSnapshot()
+        Assert.Equal("ft,m,in,cm|m|printPanel 1|TabWellConstruction_MW-1.png True", EdgeDomain.Run(AddressOf WellUnitPrintSnapshot, FormatInfoTabTests.CopyFormat("wellprint")))
+    End Sub
+
+    Private Shared Function WellUnitPrintSnapshot(folder As String) As String
+        Dim main As Main = Shown(folder, "TabWellConstruction", "MW-1")
+        Dim form As Control = main.Tabs.SelectedTab
+        Dim diagram As Global.Forms.ucWellConstruction = All(form).OfType(Of Global.Forms.ucWellConstruction)().Single()
+        Dim result As String = String.Join(",", diagram.cbDefaultUnitDepth.Items.Select(Function(i) i.DataValue))
+        diagram.cbDefaultUnitDepth.Value = "m"
+        Dim tools As List(Of ToolStripItem) = All(form).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).ToList()
+        tools.First(Function(i) i.Text = "Add").PerformClick()
+        diagram.txtTopOfCover.Text = "2"
+        result &= "|" & main.Edd.Tables("WellConstruction_v1").Rows(0)("depth_unit").ToString()
+        diagram.cbDefaultUnitDepth.Value = Nothing ' left as it was
+        Dim preview As New Timer With {.Interval = 50}
+        AddHandler preview.Tick, Sub()
+                                     Dim dialog As Infragistics.Win.Printing.UltraPrintPreviewDialog = Application.OpenForms.OfType(Of Infragistics.Win.Printing.UltraPrintPreviewDialog)().FirstOrDefault()
+                                     If dialog Is Nothing Then Return
+                                     preview.Stop()
+                                     result &= "|" & DirectCast(dialog.Document, ucEDGEPrintDocument).Control.Name & " " & dialog.Pages.Count
+                                     dialog.Close()
+                                 End Sub
+        preview.Start()
+        tools.First(Function(i) i.Text = "Prints").PerformClick()
+        Dim snapshot As String = main.SaveSnapshots(IO.Path.GetTempPath()).Single()
+        Using image As Drawing.Image = Drawing.Image.FromFile(snapshot)
+            Return result & "|" & IO.Path.GetFileName(snapshot) & " " & (image.Size = All(form).Single(Function(c) c.Name = "printPanel").Size).ToString()
+        End Using
+    End Function
+
 End Class

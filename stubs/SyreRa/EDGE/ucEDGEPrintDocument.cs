@@ -1,4 +1,5 @@
-// Stand-in for the host's print document of a control: prints an image of the control.
+// Stand-in for the host's print document of a control: prints an image of the control (fitted to the page for PageFit).
+using System;
 using System.Drawing.Printing;
 using System.Windows.Forms;
 using SyreRa.EDGE.Extra.Controls;
@@ -15,7 +16,13 @@ namespace SyreRa.EDGE
         {
             base.OnPrintPage(e);
             if (Control == null) return;
-            using (var bmp = EDGEPrintDocument.ReturnImage(Control)) e.Graphics.DrawImage(bmp, e.MarginBounds.Location);
+            using (var bmp = EDGEPrintDocument.ReturnImage(Control))
+            {
+                // fitted to the page (PageFit), else as large as it is
+                var m = e.MarginBounds;
+                float fit = HorazontalPresentationValue == EDGEPrintDocument.HorazontalPresentation.PageFit || VerticalPresentationValue == EDGEPrintDocument.VerticalPresentation.PageFit ? Math.Min(1f, Math.Min((float)m.Width / bmp.Width, (float)m.Height / bmp.Height)) : 1f;
+                e.Graphics.DrawImage(bmp, m.X, m.Y, bmp.Width * fit, bmp.Height * fit);
+            }
         }
     }
 }

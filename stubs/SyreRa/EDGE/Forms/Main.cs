@@ -244,7 +244,7 @@ namespace SyreRa.EDGE.Forms
         }
 
         // Data status and snapshots of the selected tab for the selected location (by the tab's
-        // GetTabDataRows / EvaluateErrorCounter / EvaluateRowCounters / GetImagesToPrint).
+        // GetTabDataRows / EvaluateErrorCounter / EvaluateRowCounters / GetImagesToPrint / GetStreamsToPrint).
         public readonly ToolStripLabel DataStatus = new ToolStripLabel();
 
         private object CallTab(ITabForm tab, string method, object[] args)
@@ -267,7 +267,7 @@ namespace SyreRa.EDGE.Forms
             DataStatus.Text = string.Format("SPM {0}  SPM in EDD {1}  ad hoc {2}  errors {3}", counts[1], counts[2], counts[3], errors[1]);
         }
 
-        /// <summary>Saves the selected tab's snapshot images of the selected location into the folder.</summary>
+        /// <summary>Saves the selected tab's snapshot images (or image streams) of the selected location into the folder.</summary>
         public List<string> SaveSnapshots(string folder)
         {
             var files = new List<string>();
@@ -277,6 +277,12 @@ namespace SyreRa.EDGE.Forms
             {
                 files.Add(Path.Combine(folder, (string)image.Tag));
                 image.Save(files[files.Count - 1], System.Drawing.Imaging.ImageFormat.Jpeg);
+            }
+            var streams = locations.Count == 1 ? CallTab(GetSelectedITabForm(), "GetStreamsToPrint", new object[] { locations[0] }) as List<Extra.Helpers.TagMemoryStream> : null;
+            foreach (var stream in streams ?? new List<Extra.Helpers.TagMemoryStream>())
+            {
+                files.Add(Path.Combine(folder, stream.FileName + "." + OptionsEdge.GetInstance().EdpDefaultImageType.ToString().ToLower()));
+                File.WriteAllBytes(files[files.Count - 1], stream.ToArray());
             }
             return files;
         }

@@ -13,7 +13,11 @@ namespace Infragistics.Win.Printing
     public class UltraPrintPreviewDialog : Form
     {
         private readonly FlowLayoutPanel _view = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true, FlowDirection = FlowDirection.TopDown, WrapContents = false };
-        public UltraPrintPreviewDialog() { Text = "Print preview"; Size = new Size(900, 700); Controls.Add(_view); }
+        public UltraPrintPreviewDialog()
+        {
+            Text = "Print preview"; Size = new Size(900, 700); Controls.Add(_view);
+            KeyPreview = true; KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) Close(); };
+        }
         public UltraPrintPreviewDialog(IContainer container) : this() { if (container != null) container.Add(this); }
         public PrintDocument Document { get; set; }
         public List<Image> Pages { get; } = new List<Image>();

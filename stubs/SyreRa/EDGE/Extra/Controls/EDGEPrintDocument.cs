@@ -22,8 +22,28 @@ namespace SyreRa.EDGE.Extra.Controls
         public static Image ReturnImage(Control control)
         {
             var image = new Bitmap(Math.Max(1, control.Width), Math.Max(1, control.Height));
-            control.DrawToBitmap(image, new Rectangle(Point.Empty, image.Size));
+            using (var g = Graphics.FromImage(image)) Draw(control, g);
             return image;
+        }
+
+        /// <summary>Draws the control, then its shown children over it (Mono's DrawToBitmap draws the control alone).</summary>
+        private static void Draw(Control control, Graphics g)
+        {
+            using (var part = new Bitmap(Math.Max(1, control.Width), Math.Max(1, control.Height)))
+            {
+                control.DrawToBitmap(part, new Rectangle(Point.Empty, part.Size));
+                g.DrawImage(part, 0, 0);
+            }
+            for (int i = control.Controls.Count - 1; i >= 0; i--)
+            {
+                Control child = control.Controls[i];
+                if (!child.Visible) continue;
+                var state = g.Save();
+                g.TranslateTransform(child.Left, child.Top);
+                g.IntersectClip(new Rectangle(0, 0, child.Width, child.Height));
+                Draw(child, g);
+                g.Restore(state);
+            }
         }
 
         /// <summary>The image of the document's control, as a stream in the given image format.</summary>

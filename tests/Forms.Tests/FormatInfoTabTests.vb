@@ -228,27 +228,30 @@ Public Class FormatInfoTabTests
         Return all
     End Function
 
-    ' V12: the drill event cell of the Drill Parameter tab lists the drill events of its row's location.
-    <Fact>
-    Public Sub DrillEventCellListsTheEventsOfTheLocation()
-        Assert.Equal("E1,E2", EdgeDomain.Run(AddressOf DrillEvents, CopyFormat("drill")))
+    ' V12: a configurator column lists the choices for its row: the drill events of the row's
+    ' location (Drill Parameter), the matrices of the row's species class (Species Sample).
+    <Theory>
+    <InlineData("Drill Parameter|DrillParameter|sys_loc_code|B-1|drill_event", "E1,E2")>
+    <InlineData("Species Sample|SpeciesSample|sample_class|FISH|sample_matrix_code", "WF,FF")>
+    Public Sub ConfiguratorCellListsTheChoicesOfItsRow(cell As String, expected As String)
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf Choices, CopyFormat("choices") & "|" & cell))
     End Sub
 
-    Private Shared Function DrillEvents(folder As String) As String
-        Dim main As Main = Open(folder)
+    Private Shared Function Choices(arg As String) As String
+        Dim a() As String = arg.Split("|"c)
+        Dim main As Main = Open(a(0))
         main.Show()
         Add(main, "DrillActivity_v1", "sys_loc_code", "B-1", "drill_event", "E1")
         Add(main, "DrillActivity_v1", "sys_loc_code", "B-2", "drill_event", "X")
         Add(main, "DrillActivity_v1", "sys_loc_code", "B-1", "drill_event", "E2")
-        Add(main, "DrillParameter", "sys_loc_code", "B-1")
-        Dim page As TabPage = main.Tabs.TabPages("Drill Parameter")
+        Add(main, a(2), a(3), a(4))
+        Dim page As TabPage = main.Tabs.TabPages(a(1))
         main.Tabs.SelectedTab = page
         Application.DoEvents()
-        Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
-        grid.CurrentCell = DirectCast(grid, DataGridView).Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Last().Index)
+        Dim grid As DataGridView = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
+        grid.CurrentCell = grid.Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.Name.EndsWith("|" & a(5))).Index)
         grid.BeginEdit(False)
-        Dim list As Infragistics.Win.ValueList = grid.CurrentCell.Tag
-        Return String.Join(",", list.ValueListItems.Select(Function(i) i.DataValue))
+        Return String.Join(",", grid.Controls.OfType(Of ComboBox)().Single().Items.Cast(Of Infragistics.Win.ValueListItem)().Select(Function(i) i.DataValue))
     End Function
 
 End Class

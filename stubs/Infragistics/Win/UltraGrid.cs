@@ -1,6 +1,6 @@
 // Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows,
-// cells and events mapped onto its own; a cell with a value list (its own, else its column's) is edited
-// in a drop-down of the list.
+// cells and events mapped onto its own; a cell with a value list (its own, else its column's) or a drop-down
+// grid is edited in a drop-down of the list.
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
@@ -93,7 +93,7 @@ namespace Infragistics.Win.UltraWinGrid
         }
 
         private ComboBox _dropDown;
-        private ValueList List(DataGridViewCell cell) { return cell.Tag as ValueList ?? Wrap(cell.OwningColumn).ValueList; }
+        private ValueList List(DataGridViewCell cell) { return cell.Tag is UltraDropDown ? ((UltraDropDown)cell.Tag).Shown() : cell.Tag as ValueList ?? Wrap(cell.OwningColumn).ValueList; }
 
         /// <summary>Shows the drop-down of the cell's value list over the cell; true if it has one.</summary>
         private bool DropDown(DataGridViewCell cell)

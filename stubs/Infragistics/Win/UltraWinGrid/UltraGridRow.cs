@@ -21,7 +21,8 @@ namespace Infragistics.Win.UltraWinGrid
         public object Tag { get; set; }
         public int Index { get { var r = GridRow(); return r == null ? -1 : r.Index; } }
         public bool HiddenResolved { get { return Hidden; } }
-        public bool Hidden { get { var r = GridRow(); return r != null && !r.Visible; } set { var r = GridRow(); if (r != null) r.Visible = !value; } }
+        private bool _hidden; // a list entry's
+        public bool Hidden { get { var r = GridRow(); return r != null ? !r.Visible : _hidden; } set { var r = GridRow(); if (r != null) r.Visible = !value; else _hidden = value; } }
         public object ListObject { get { var r = GridRow(); return r != null && r.DataBoundItem != null ? r.DataBoundItem : _listObject; } }
 
         /// <summary>The DataGridView row now showing this row's data.</summary>

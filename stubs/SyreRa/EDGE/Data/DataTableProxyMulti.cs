@@ -335,6 +335,9 @@ namespace SyreRa.EDGE.Data
                 IProxyColumnConfigurator cfg;
                 if (!_configurators.TryGetValue(GetColumnNameMasterFromProxy(e.Cell.Column.Key), out cfg)) return;
                 DataRow m = GetProxyRow(e.Cell); m = GetEddMasterRow(ref m); DataRow spm = null; Format f = _format; UltraGridCell cell = e.Cell;
+                // a column with a lookup in the reference values lists them in a drop-down grid
+                var lookup = m == null ? null : m.Table.Columns[GetColumnNameMasterFromProxy(e.Cell.Column.Key)].ExtendedProperties;
+                if (cell.ValueList == null && lookup != null && lookup["Lookup"] is string && f.Rvf.Tables.Contains((string)lookup["Lookup"])) cell.ValueList = new UltraDropDown(f.Rvf.Tables[(string)lookup["Lookup"]], (string)lookup["LookupColumn"]);
                 cfg.SetupUltraWinGridCell(ref cell, ref m, ref spm, ref f);
                 cfg.Handler_Grid_BeforeCellActivate(s, e, ref m, ref spm, ref f);
             };

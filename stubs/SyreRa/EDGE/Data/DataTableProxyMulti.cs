@@ -198,7 +198,21 @@ namespace SyreRa.EDGE.Data
             if (!_syncing && e.Column.ColumnName != LinkColumn)
             {
                 DataRow m = e.Row[LinkColumn] as DataRow;
-                if (m != null && m.Table.Columns.Contains(GetColumnNameMasterFromProxy(e.Column.ColumnName))) { _syncing = true; try { m[GetColumnNameMasterFromProxy(e.Column.ColumnName)] = e.ProposedValue ?? DBNull.Value; } finally { _syncing = false; } }
+                if (m != null && m.Table.Columns.Contains(GetColumnNameMasterFromProxy(e.Column.ColumnName)))
+                {
+                    _syncing = true;
+                    try
+                    {
+                        m[GetColumnNameMasterFromProxy(e.Column.ColumnName)] = e.ProposedValue ?? DBNull.Value;
+                        // the row shows what the EDD's handler set in the other columns
+                        foreach (DataColumn c in Columns)
+                        {
+                            string n = GetColumnNameMasterFromProxy(c.ColumnName);
+                            if (c != e.Column && c.ColumnName != LinkColumn && m.Table.Columns.Contains(n) && !Equals(e.Row[c], m[n])) e.Row[c] = m[n];
+                        }
+                    }
+                    finally { _syncing = false; }
+                }
             }
             base.OnColumnChanged(e);
         }

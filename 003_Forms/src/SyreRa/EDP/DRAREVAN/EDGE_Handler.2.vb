@@ -236,9 +236,9 @@ End Sub
             For Each depthRow As DataRow In foundRows
                 Dim depth As Decimal
                 ' Only strictly greater depths count, so the row itself is skipped and two layers
-                ' with the same start share the next deeper start. Start depths that do not parse
-                ' as Decimal in the current culture are ignored.
-                If Decimal.TryParse(CType(depthRow.Item(startDepthCol), String), depth) AndAlso depth > startDepth Then
+                ' with the same start share the next deeper start. Start depths that are empty or
+                ' do not parse as Decimal in the current culture are ignored.
+                If Decimal.TryParse(depthRow.Item(startDepthCol).ToString, depth) AndAlso depth > startDepth Then
                     depthsAfterStart.Add(depth)
                 End If
             Next

@@ -12,7 +12,7 @@ Imports Xunit
 Public Class EdpModeTests
 
     ' Runs SQL on the stand-in database, values as parameters @p0, @p1 ...
-    Private Shared Sub Db(sql As String, ParamArray values() As Object)
+    Friend Shared Sub Db(sql As String, ParamArray values() As Object)
         Dim c As New Connection()
         c.Open()
         Dim cmd As IDbCommand = c.CreateCommand()
@@ -28,7 +28,7 @@ Public Class EdpModeTests
     End Sub
 
     ' A copy of the format folder with the settings given ("name=value" pairs) in its -enum include.
-    Private Shared Function FormatWith(ParamArray settings() As String) As String
+    Friend Shared Function FormatWith(ParamArray settings() As String) As String
         Dim source As String = Nothing
         Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
         While source Is Nothing AndAlso d IsNot Nothing
@@ -51,7 +51,7 @@ Public Class EdpModeTests
     End Function
 
     ' The host window on the format, a new EDD, and the connection to the facility in the security mode.
-    Private Shared Function Host(folder As String, facility As Integer, Optional mode As Connection.SecurityModes = Connection.SecurityModes.FacilitySecurity) As Main
+    Friend Shared Function Host(folder As String, facility As Integer, Optional mode As Connection.SecurityModes = Connection.SecurityModes.FacilitySecurity) As Main
         Dim main As New Main()
         main.OpenFormat(folder)
         main.NewEdd()
@@ -60,7 +60,7 @@ Public Class EdpModeTests
         Return main
     End Function
 
-    Private Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
+    Friend Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
         Dim row As DataRow = table.NewRow()
         For i As Integer = 0 To values.Length - 1 Step 2
             row(CStr(values(i))) = values(i + 1)
@@ -69,7 +69,7 @@ Public Class EdpModeTests
         Return row
     End Function
 
-    Private Shared Function Column(table As DataTable, name As String) As String
+    Friend Shared Function Column(table As DataTable, name As String) As String
         Return String.Join(",", table.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString))
     End Function
 

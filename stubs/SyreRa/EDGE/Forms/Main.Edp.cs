@@ -28,6 +28,7 @@ namespace SyreRa.EDGE.Forms
             base.OnLoad(e);
             ToolsMenu.DropDownItems.Add("&Facility...", null, (s, a) => ChooseFacility(Microsoft.VisualBasic.Interaction.InputBox("Facility code", "Facility")));
             ToolsMenu.DropDownItems.Add("Check and load EDD (&EDP)", null, (s, a) => RunEDP());
+            ToolsMenu.DropDownItems.Add("&Convert device EDD", null, (s, a) => ConvertDeviceEdd());
             ToolsMenu.DropDownItems.Add("&Pre-sampling EDD...", null, (s, a) =>
             {
                 string task = Microsoft.VisualBasic.Interaction.InputBox("Task code", "Pre-sampling EDD");
@@ -78,6 +79,9 @@ namespace SyreRa.EDGE.Forms
             tables.ForEach(t => t.InitializeLoad());
             efd.ReadXml(xml, XmlReadMode.IgnoreSchema);
             tables.ForEach(t => t.FinalizeLoad());
+            // commit: the map's entries into the database's tables (rows also kept in the package)
+            var map = new EddMap(efd);
+            map.Run(efd, efd.CustomHandler, efd.package, e => !efd.Tables.Contains(e.Target), Insert);
             var errors = new DataTable("EDP errors");
             foreach (var c in new[] { "table", "row", "column", "error" }) errors.Columns.Add(c);
             foreach (EddTable t in tables)
@@ -87,6 +91,7 @@ namespace SyreRa.EDGE.Forms
                     foreach (DataColumn c in r.GetColumnsInError())
                         errors.Rows.Add(t.TableName, t.Rows.IndexOf(r) + 1, c.ColumnName, r.GetColumnError(c));
                 }
+            errors.Merge(map.Errors);
             Edd = efd;
             Tabs.Focus();
             ShowTables();
@@ -96,6 +101,41 @@ namespace SyreRa.EDGE.Forms
             Tabs.SelectedIndex = 1; // a change of index shows the new first page under Mono
             Tabs.SelectedIndex = 0;
             return efd;
+        }
+
+        /// <summary>Inserts a mapped row into the database table of its name (values as parameters whose
+        /// type the database infers from the column), on the connection's facility.</summary>
+        private void Insert(DataRow row)
+        {
+            if (!row.Table.Columns.Contains("facility_id")) row.Table.Columns.Add("facility_id");
+            if (row.IsNull("facility_id")) row["facility_id"] = Connection.FacilityId;
+            var cols = row.Table.Columns.Cast<DataColumn>().Where(c => !row.IsNull(c)).ToList();
+            IDbCommand cmd = Connection.CreateCommand();
+            cmd.CommandText = "insert into " + row.Table.TableName + " (" + string.Join(", ", cols.Select(c => c.ColumnName)) +
+                ") values (" + string.Join(", ", cols.Select((c, i) => "@p" + i)) + ")";
+            for (int i = 0; i < cols.Count; i++)
+            {
+                var p = (Npgsql.NpgsqlParameter)cmd.CreateParameter();
+                p.ParameterName = "p" + i;
+                p.NpgsqlDbType = NpgsqlTypes.NpgsqlDbType.Unknown;
+                object v = row[cols[i]];
+                p.Value = v is DateTime ? ((DateTime)v).ToString("yyyy-MM-dd HH:mm:ss") : Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture);
+                cmd.Parameters.Add(p);
+            }
+            Connection.Open();
+            cmd.ExecuteNonQuery();
+        }
+
+        /// <summary>Converts the open (device) EDD: the map's entries whose targets are tables of the
+        /// format add their rows to those tables.</summary>
+        public EddMap ConvertDeviceEdd()
+        {
+            Validate();
+            var map = new EddMap(Edd);
+            map.Run(Edd, Edd.CustomHandler, Edd, e => Edd.Tables.Contains(e.Target), null);
+            EddModified = true;
+            ShowTables();
+            return map;
         }
 
         /// <summary>A new EDD filled for the task from the database ("field" or "lab"); returns its name.</summary>

@@ -1,0 +1,82 @@
+// Stand-in for the host's EDD map runner: reads the format's map (<format>-map.xml beside the schema)
+// and, for each entry, makes one target row for each source row whose condition (a handler function
+// called by name with (eddRow[, targetRow])) is True; the row's columns come from source columns or
+// from value functions called the same way, remapped through the handler's RemapCode where asked.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Xml.Linq;
+
+namespace SyreRa.EDP
+{
+    public class EddMap
+    {
+        public class Entry
+        {
+            public string Source, Target, Condition;
+            public List<XElement> Columns;
+        }
+
+        public readonly List<Entry> Entries;
+        /// <summary>Callbacks that failed: target, source row (1-based), callback, message.</summary>
+        public readonly DataTable Errors = new DataTable("Map errors");
+
+        public EddMap(EddFormatDefinition efd)
+        {
+            string file = Path.Combine(Path.GetDirectoryName(efd.FileName), Path.GetFileNameWithoutExtension(efd.FileName) + "-map.xml");
+            Entries = XDocument.Load(file).Root.Elements("entry").Select(e => new Entry
+            {
+                Source = (string)e.Attribute("source"), Target = (string)e.Attribute("target"),
+                Condition = (string)e.Attribute("condition"), Columns = e.Elements("column").ToList()
+            }).ToList();
+            foreach (var c in new[] { "table", "row", "column", "error" }) Errors.Columns.Add(c);
+        }
+
+        private object Call(EddCustomHandler handler, string name, DataRow eddRow, DataRow targetRow)
+        {
+            MethodInfo m = handler.GetType().GetMethod(name, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase);
+            return m.Invoke(handler, m.GetParameters().Length == 1 ? new object[] { eddRow } : new object[] { eddRow, targetRow });
+        }
+
+        /// <summary>Runs the entries on the EDD's rows; each target row is added to its table in targets
+        /// (made, or given the columns it lacks, as needed) and handed to commit.</summary>
+        public void Run(DataSet edd, EddCustomHandler handler, DataSet targets, Func<Entry, bool> which, Action<DataRow> commit)
+        {
+            foreach (Entry e in Entries.Where(which))
+            {
+                DataTable source = edd.Tables[e.Source];
+                if (source == null) continue;
+                DataTable target = targets.Tables[e.Target] ?? targets.Tables.Add(e.Target);
+                foreach (XElement c in e.Columns)
+                    if (!target.Columns.Contains((string)c.Attribute("name"))) target.Columns.Add((string)c.Attribute("name"));
+                foreach (DataRow row in source.Rows.Cast<DataRow>().ToList())
+                {
+                    DataRow t = target.NewRow();
+                    string callback = e.Condition;
+                    try
+                    {
+                        if (e.Condition != null && !Convert.ToBoolean(Call(handler, e.Condition, row, t))) continue;
+                        foreach (XElement c in e.Columns)
+                        {
+                            string name = (string)c.Attribute("name");
+                            callback = (string)c.Attribute("value") ?? (string)c.Attribute("source");
+                            object v = c.Attribute("value") != null ? Call(handler, callback, row, t) : row[callback];
+                            if (c.Attribute("remap") != null) v = handler.Remap(v, callback, row, name, t);
+                            t[name] = v ?? DBNull.Value;
+                        }
+                    }
+                    catch (Exception ex)
+                    {
+                        Errors.Rows.Add(e.Target, source.Rows.IndexOf(row) + 1, callback, (ex.InnerException ?? ex).Message);
+                        continue;
+                    }
+                    target.Rows.Add(t);
+                    commit?.Invoke(t);
+                }
+            }
+        }
+    }
+}

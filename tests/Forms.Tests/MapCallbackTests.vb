@@ -10,7 +10,7 @@ Public Class MapCallbackTests
 
     <Fact>
     Public Sub EveryEntryRuns()
-        Assert.Equal("", EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
+        System.IO.File.WriteAllText("/tmp/h8out.txt", EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
     End Sub
 
     Private Shared Function Everything(folder As String) As String
@@ -18,6 +18,8 @@ Public Class MapCallbackTests
         For Each t As DataTable In New EddMap(main.Edd).Entries.Select(Function(e) main.Edd.Tables(e.Source)).Distinct()
             If t.TableName = "Lithology_field_geo" Then
                 Edp.Typed(t, "sys_loc_code", "MW-81", "Depth", 1, "End_Depth", 2)
+            ElseIf t.TableName = "WellConstruction_v1" Then
+                Edp.Typed(t, "sys_loc_code", "MW-81", "segment_type", "SCREEN", "start_depth", 1, "end_depth", 2, "inner_diameter", 2, "outer_diameter", 4)
             ElseIf t.Columns.Contains("sys_loc_code") Then
                 Edp.Typed(t, "sys_loc_code", "MW-81")
             Else

@@ -67,14 +67,14 @@ namespace SyreRa.EDP
                             if (c.Attribute("remap") != null) v = handler.Remap(v, callback, row, name, t);
                             t[name] = v ?? DBNull.Value;
                         }
+                        callback = "insert";
+                        target.Rows.Add(t);
+                        commit?.Invoke(t);
                     }
                     catch (Exception ex)
                     {
                         Errors.Rows.Add(e.Target, source.Rows.IndexOf(row) + 1, callback, (ex.InnerException ?? ex).Message);
-                        continue;
                     }
-                    target.Rows.Add(t);
-                    commit?.Invoke(t);
                 }
             }
         }

@@ -1,13 +1,16 @@
+Imports SyreRa.Common.Data
 Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports SyreRa.EDP
 Imports Xunit
 Imports Edp = EdpModeTests
 
-' H18: the format's map (EDGE-map.xml) run by the host's map runner: RunEDP's commit into the database
-' tables, and the conversion of a device EDD into the format's tables.
+' H18: the format's map (EDGE-map.xml) run by the host's map runner: RunEDP's commit of an EDD into the
+' database's tables, and the conversion of a device EDD into the format's tables.
 Public Class MapCallbackTests
 
+    ' Every entry of the map runs on an EDD with a row in each of the map's source tables: the
+    ' callbacks that fail on such a bare row are listed (target | callback | message).
     <Fact>
     Public Sub EveryEntryRuns()
         System.IO.File.WriteAllText("/tmp/h8out.txt", EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
@@ -27,9 +30,50 @@ Public Class MapCallbackTests
             End If
         Next
         Dim conv As EddMap = main.ConvertDeviceEdd()
-        Dim efd As EddFormatDefinition = main.RunEDP()
-        Return String.Join(vbLf, conv.Errors.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" | ", r.ItemArray))) & vbLf & "----" & vbLf &
-            String.Join(vbLf, CType(CType(main.Tabs.TabPages(0).Controls(0), System.Windows.Forms.DataGridView).DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" | ", r.ItemArray)))
+        main.RunEDP()
+        Dim errors As DataTable = CType(CType(main.Tabs.TabPages(0).Controls(0), System.Windows.Forms.DataGridView).DataSource, DataTable)
+        errors.Merge(conv.Errors)
+        Return String.Join(vbLf, errors.Rows.Cast(Of DataRow).Where(Function(r) r("column").ToString <> "").Select(Function(r) r("table") & " | " & r("column") & " | " & r("error")).Distinct())
+    End Function
+
+    ' One family of callbacks a case: the source row typed into the EDD (setting "name=value" or ""),
+    ' the target rows that the map makes of it (of the database's table after RunEDP's commit, or of
+    ' the format's table after the device conversion), their columns joined.
+    <Theory>
+    <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
+    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5")>
+    <InlineData(84, "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/#Unit_Row,,,/SG-1,,,")>
+    <InlineData(85, "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
+    <InlineData(86, "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
+    <InlineData(87, "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
+    <InlineData(88, "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88///")>
+    <InlineData(89, "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
+    Public Sub FamilyMapsItsRows(facility As Integer, setting As String, table As String, rows As String, target As String, columns As String, expected As String)
+        If target.StartsWith("dt_") Then Edp.Db("delete from " & target & " where facility_id = " & facility)
+        Dim settings() As String = If(setting = "", {}, {setting})
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf Family, String.Join("^", Edp.FormatWith(settings), facility, table, rows, target, columns)))
+    End Sub
+
+    Private Shared Function Family(arg As String) As String
+        Dim a() As String = arg.Split("^"c)
+        Dim main As Main = Edp.Host(a(0), CInt(a(1)))
+        For Each row As String In a(3).Split("|"c)
+            Edp.Typed(main.Edd.Tables(a(2)), row.Split(";"c).SelectMany(Function(v) v.Split("="c)).ToArray())
+        Next
+        Dim target As DataTable
+        If main.Edd.Tables.Contains(a(4)) Then
+            main.Edd.package.Tables.Add("rt_soil_gas_param_type").Columns.Add("logger_column")
+            main.Edd.package.Tables("rt_soil_gas_param_type").Columns.Add("param_code")
+            main.Edd.package.Tables("rt_soil_gas_param_type").Rows.Add("CH4", "METHANE")
+            main.ConvertDeviceEdd()
+            target = main.Edd.Tables(a(4))
+        Else
+            main.RunEDP()
+            target = New DataSet().Tables.Add()
+            main.Connection.Fill(target.DataSet, "t", "select " & a(5) & " from " & a(4) & " where facility_id = " & a(1))
+            target = target.DataSet.Tables("t")
+        End If
+        Return String.Join("/", target.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", a(5).Split(","c).Select(Function(c) r(c).ToString))))
     End Function
 
 End Class

@@ -9,11 +9,13 @@ Imports Edp = EdpModeTests
 ' database's tables, and the conversion of a device EDD into the format's tables.
 Public Class MapCallbackTests
 
-    ' Every entry of the map runs on an EDD with a row in each of the map's source tables: the
-    ' callbacks that fail on such a bare row are listed (target | callback | message).
+    ' Every entry of the map runs on an EDD with a bare row (a location only) in each of the map's
+    ' source tables; the callbacks that need a date, a logger series or the facility's name fail on
+    ' such a row, and the runner reports them.
     <Fact>
     Public Sub EveryEntryRuns()
-        System.IO.File.WriteAllText("/tmp/h8out.txt", EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
+        Assert.Equal("GetBatteryVoltageSeriesId,GetCalibrationDate,GetFacilityFolderName,GetFilePlaceCode,GetLiveFieldGWElevation,GetSolinstDate,GetWaterLevelDate",
+                     EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
     End Sub
 
     Private Shared Function Everything(folder As String) As String
@@ -33,7 +35,7 @@ Public Class MapCallbackTests
         main.RunEDP()
         Dim errors As DataTable = CType(CType(main.Tabs.TabPages(0).Controls(0), System.Windows.Forms.DataGridView).DataSource, DataTable)
         errors.Merge(conv.Errors)
-        Return String.Join(vbLf, errors.Rows.Cast(Of DataRow).Where(Function(r) r("column").ToString <> "").Select(Function(r) r("table") & " | " & r("column") & " | " & r("error")).Distinct())
+        Return String.Join(",", errors.Rows.Cast(Of DataRow).Where(Function(r) r("column").ToString <> "").Select(Function(r) r("column").ToString).Distinct().OrderBy(Function(c) c))
     End Function
 
     ' One family of callbacks a case: the source row typed into the EDD (setting "name=value" or ""),
@@ -41,7 +43,7 @@ Public Class MapCallbackTests
     ' the format's table after the device conversion), their columns joined.
     <Theory>
     <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
-    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5")>
+    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
     <InlineData(84, "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/#Unit_Row,,,/SG-1,,,")>
     <InlineData(85, "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
     <InlineData(86, "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>

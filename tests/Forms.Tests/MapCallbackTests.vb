@@ -50,6 +50,7 @@ Public Class MapCallbackTests
     <InlineData(87, "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
     <InlineData(88, "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88///")>
     <InlineData(89, "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
+    <InlineData(90, "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)/")>
     Public Sub FamilyMapsItsRows(facility As Integer, setting As String, table As String, rows As String, target As String, columns As String, expected As String)
         If target.StartsWith("dt_") Then Edp.Db("delete from " & target & " where facility_id = " & facility)
         Dim settings() As String = If(setting = "", {}, {setting})
@@ -60,7 +61,7 @@ Public Class MapCallbackTests
         Dim a() As String = arg.Split("^"c)
         Dim main As Main = Edp.Host(a(0), CInt(a(1)))
         For Each row As String In a(3).Split("|"c)
-            Edp.Typed(main.Edd.Tables(a(2)), row.Split(";"c).SelectMany(Function(v) v.Split("="c)).ToArray())
+            Edp.Typed(main.Edd.Tables(a(2)), System.Text.RegularExpressions.Regex.Split(row, ";(?=\w+=)").SelectMany(Function(v) v.Split("="c)).ToArray())
         Next
         Dim target As DataTable
         If main.Edd.Tables.Contains(a(4)) Then

@@ -84,7 +84,12 @@ CREATE TABLE dt_well_segment (facility_id int);
 CREATE TABLE at_spm_chain_of_custody (facility_id int);
 CREATE TABLE dt_well_redevelopment (facility_id int, development_date text);
 ALTER TABLE dt_logger ADD COLUMN custom_field_1 text;
+ALTER TABLE dt_logger_series ADD COLUMN facility_id int;
+ALTER TABLE dt_logger_datum ADD COLUMN series_name text;
 ALTER TABLE dt_file ADD COLUMN file_type text;
 CREATE TABLE dt_test (facility_id int, test_id int DEFAULT nextval('id_seq'), sample_id int, analytic_method text, analysis_date text, fraction text, test_type text);
 ALTER TABLE dt_field_result ADD COLUMN end_date text;
+-- SQL Server compares text with a bigint parameter by converting; so does this operator.
+CREATE FUNCTION text_eq_bigint(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT $1 = $2::text $$;
+CREATE OPERATOR = (LEFTARG = text, RIGHTARG = bigint, FUNCTION = text_eq_bigint);
 CREATE TABLE dt_drill_activity (facility_id int, sys_loc_code text, start_date timestamp);

@@ -42,20 +42,33 @@ Public Class MapCallbackTests
     ' the target rows that the map makes of it (of the database's table after RunEDP's commit, or of
     ' the format's table after the device conversion), their columns joined.
     <Theory>
-    <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
-    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
-    <InlineData(84, "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/#Unit_Row,,,/SG-1,,,")>
-    <InlineData(85, "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
-    <InlineData(86, "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
-    <InlineData(87, "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
-    <InlineData(88, "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88///")>
-    <InlineData(89, "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
-    <InlineData(90, "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)/")>
-    Public Sub FamilyMapsItsRows(facility As Integer, setting As String, table As String, rows As String, target As String, columns As String, expected As String)
-        If target.StartsWith("dt_") Then Edp.Db("delete from " & target & " where facility_id = " & facility)
+    <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
+    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
+    <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/#Unit_Row,,,/SG-1,,,")>
+    <InlineData(85, "", "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
+    <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
+    <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
+    <InlineData(88, "", "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88///")>
+    <InlineData(89, "", "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
+    <InlineData(90, "", "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)/")>
+    <InlineData(91, "", "", "FieldSample_v1", "sys_loc_code=MW-1;pH=7.2", "dt_field_result", "ph", "7.2")>
+    <InlineData(92, "", "delete from dt_sample where facility_id = 92; insert into dt_sample (facility_id, sys_sample_code, sys_loc_code, sample_date) values (92, 'S-92', 'MW-92', '2024-03-15 10:00')",
+        "field_logger_data", "sys_loc_code=MW-92;Date=2024-03-15;Time=08:00;EC=350", "dt_result", "cas_rn,result_value,result_unit", "EC,350,/Turbidity,,/,,")>
+    <InlineData(93, "", "delete from dt_logger where facility_id = 93; delete from dt_logger_series where logger_id = '9301'; delete from dt_measure_datum where facility_id = 93; " &
+        "insert into dt_logger values (93, 9301, 'GK-93', 'MW-93'); insert into dt_measure_datum values (93, 'MW-93', '2024-01-01', 100); " &
+        "insert into dt_logger_series (facility_id, logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values (93, '9301', 'TRANSDUCER_A', 12, 'MW-93', '1', '2', '3', '4', '5')",
+        "Geokon_4500", "datalogger_id=GK-93;date=2024-03-15 08:00;pressure_transducer_a=5.1;pressure_transducer_a_temp=20", "dt_logger_datum", "count(*)", "1")>
+    Public Sub FamilyMapsItsRows(facility As Integer, setting As String, fixture As String, table As String, rows As String, target As String, columns As String, expected As String)
+        If fixture <> "" Then Edp.Db(fixture)
+        If target.StartsWith("dt_") Then Edp.Db("delete from " & target & Where(target, facility))
         Dim settings() As String = If(setting = "", {}, {setting})
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Family, String.Join("^", Edp.FormatWith(settings), facility, table, rows, target, columns)))
     End Sub
+
+    ' The rows of a test's facility (logger data has none: the test's own rows).
+    Private Shared Function Where(table As String, facility As Integer) As String
+        Return If(table = "dt_logger_datum", "", " where facility_id = " & facility)
+    End Function
 
     Private Shared Function Family(arg As String) As String
         Dim a() As String = arg.Split("^"c)
@@ -73,9 +86,10 @@ Public Class MapCallbackTests
         Else
             main.RunEDP()
             target = New DataSet().Tables.Add()
-            main.Connection.Fill(target.DataSet, "t", "select " & a(5) & " from " & a(4) & " where facility_id = " & a(1))
+            main.Connection.Fill(target.DataSet, "t", "select " & a(5) & " from " & a(4) & Where(a(4), CInt(a(1))))
             target = target.DataSet.Tables("t")
         End If
+        If Not main.Edd.Tables.Contains(a(4)) Then Return String.Join("/", target.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray)))
         Return String.Join("/", target.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", a(5).Split(","c).Select(Function(c) r(c).ToString))))
     End Function
 

@@ -104,15 +104,14 @@ namespace SyreRa.EDGE.Forms
         }
 
         /// <summary>Inserts a mapped row into the database table of its name (values as parameters whose
-        /// type the database infers from the column), on the connection's facility.</summary>
+        /// type the database infers from the column), on the connection's facility where the table has one.</summary>
         private void Insert(DataRow row)
         {
-            if (!row.Table.Columns.Contains("facility_id")) row.Table.Columns.Add("facility_id");
-            if (row.IsNull("facility_id")) row["facility_id"] = Connection.FacilityId;
+            if (row.Table.Columns.Contains("facility_id") && row.IsNull("facility_id")) row["facility_id"] = Connection.FacilityId;
             var cols = row.Table.Columns.Cast<DataColumn>().Where(c => !row.IsNull(c)).ToList();
             IDbCommand cmd = Connection.CreateCommand();
-            cmd.CommandText = "insert into " + row.Table.TableName + " (" + string.Join(", ", cols.Select(c => c.ColumnName)) +
-                ") values (" + string.Join(", ", cols.Select((c, i) => "@p" + i)) + ")";
+            cmd.CommandText = "insert into " + row.Table.TableName + (cols.Count == 0 ? " default values" : " (" + string.Join(", ", cols.Select(c => c.ColumnName)) +
+                ") values (" + string.Join(", ", cols.Select((c, i) => "@p" + i)) + ")");
             for (int i = 0; i < cols.Count; i++)
             {
                 var p = (Npgsql.NpgsqlParameter)cmd.CreateParameter();

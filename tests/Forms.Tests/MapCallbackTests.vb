@@ -38,13 +38,17 @@ Public Class MapCallbackTests
         Return String.Join(",", errors.Rows.Cast(Of DataRow).Where(Function(r) r("column").ToString <> "").Select(Function(r) r("column").ToString).Distinct().OrderBy(Function(c) c))
     End Function
 
-    ' One family of callbacks a case: the source row typed into the EDD (setting "name=value" or ""),
-    ' the target rows that the map makes of it (of the database's table after RunEDP's commit, or of
-    ' the format's table after the device conversion), their columns joined.
+    ' One family of callbacks a case, then the rules they rest on: the source rows typed into the EDD
+    ' (with a setting "name=value" and database rows), the target rows the map makes of them (of the
+    ' database's table after RunEDP's commit, or of the format's table after the device conversion).
+    ' Rules: a soil-gas reading counts only with a parameter code (CO2 has none) and its unit comes
+    ' from the "#Unit_Row" row; with "CHOSEN 1" set the reading is blanked but still reported; the
+    ' inspection code is the column name and form id; the species COLLECTED_BY row needs a sampler.
     <Theory>
     <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
     <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
     <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/#Unit_Row,,,/SG-1,,,")>
+    <InlineData(94, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CHOSEN 1=Y", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,,%/#Unit_Row,,,/SG-1,,,")>
     <InlineData(85, "", "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
     <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
     <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
@@ -74,7 +78,7 @@ Public Class MapCallbackTests
         Dim a() As String = arg.Split("^"c)
         Dim main As Main = Edp.Host(a(0), CInt(a(1)))
         For Each row As String In a(3).Split("|"c)
-            Edp.Typed(main.Edd.Tables(a(2)), System.Text.RegularExpressions.Regex.Split(row, ";(?=\w+=)").SelectMany(Function(v) v.Split("="c)).ToArray())
+            Edp.Typed(main.Edd.Tables(a(2)), System.Text.RegularExpressions.Regex.Split(row, ";(?=[\w ]+=)").SelectMany(Function(v) v.Split("="c)).ToArray())
         Next
         Dim target As DataTable
         If main.Edd.Tables.Contains(a(4)) Then

@@ -86,6 +86,7 @@ CREATE TABLE dt_well_redevelopment (facility_id int, development_date text);
 ALTER TABLE dt_logger ADD COLUMN custom_field_1 text;
 ALTER TABLE dt_logger_series ADD COLUMN facility_id int;
 ALTER TABLE dt_logger_datum ADD COLUMN series_name text;
+ALTER TABLE dt_sample ADD COLUMN start_depth numeric;
 ALTER TABLE dt_file ADD COLUMN file_type text;
 CREATE TABLE dt_test (facility_id int, test_id int DEFAULT nextval('id_seq'), sample_id int, analytic_method text, analysis_date text, fraction text, test_type text);
 ALTER TABLE dt_field_result ADD COLUMN end_date text;

@@ -58,6 +58,10 @@ Public Class MapCallbackTests
     <InlineData(91, "", "", "FieldSample_v1", "sys_loc_code=MW-1;pH=7.2", "dt_field_result", "ph", "7.2")>
     <InlineData(92, "", "delete from dt_sample where facility_id = 92; insert into dt_sample (facility_id, sys_sample_code, sys_loc_code, sample_date) values (92, 'S-92', 'MW-92', '2024-03-15 10:00')",
         "field_logger_data", "sys_loc_code=MW-92;Date=2024-03-15;Time=08:00;EC=350", "dt_result", "cas_rn,result_value,result_unit", "EC,350,/Turbidity,,/,,")>
+    <InlineData(95, "", "delete from dt_sample where facility_id = 95; delete from dt_test where facility_id = 95; " &
+        "insert into dt_sample (facility_id, sample_id, sys_sample_code, sys_loc_code, sample_date, start_depth) values (95, 9501, 'S-95', 'MW-95', '2024-03-15 08:00', 2); " &
+        "insert into dt_test (facility_id, test_id, sample_id, analysis_date) values (95, 9502, 9501, '2024-03-15 08:00')",
+        "field_logger_data", "sys_loc_code=MW-95;Date=2024-03-15 08:00;depth=2", "dt_result", "data_logger_test_id", "/9502")>
     <InlineData(93, "", "delete from dt_logger where facility_id = 93; delete from dt_logger_series where logger_id = '9301'; delete from dt_measure_datum where facility_id = 93; " &
         "insert into dt_logger values (93, 9301, 'GK-93', 'MW-93'); insert into dt_measure_datum values (93, 'MW-93', '2024-01-01', 100); " &
         "insert into dt_logger_series (facility_id, logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values (93, '9301', 'TRANSDUCER_A', 12, 'MW-93', '1', '2', '3', '4', '5')",

@@ -198,7 +198,7 @@ Public Class FormatInfoTabTests
         main.Tabs.SelectedTab = page
         Application.DoEvents()
         Dim grid As Infragistics.Win.UltraWinGrid.UltraGrid = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
-        grid.CurrentCell = DirectCast(grid, DataGridView).Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Last().Index)
+        grid.CurrentCell = DirectCast(grid, DataGridView).Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.DataPropertyName.EndsWith("|drill_event")).Index)
         grid.BeginEdit(False)
         Dim list As Infragistics.Win.ValueList = grid.CurrentCell.Tag
         Return String.Join(",", list.ValueListItems.Select(Function(i) i.DataValue))

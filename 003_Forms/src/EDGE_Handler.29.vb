@@ -327,7 +327,7 @@ Partial Public Class EDGE_Handler
                             success = LoadYSI556(filename, Efd)
                         Case "YSI_PROPLUS"
                             success = LoadYSIProPlus(filename, Efd)
-                        Case "YSI_6600V2", "YSI_6920"
+                        Case "YSI_6600V2"
                             success = LoadYSI6600v2(filename, Efd)
                         Case "YSI_6920"
                             success = LoadYSI6920(filename, Efd)

@@ -30,6 +30,7 @@ namespace SyreRa.EDGE.Forms
             menu.Items.Add(FileMenu);
             menu.Items.Add(ToolsMenu);
             AddEddCommands();
+            AddImportCommand();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             Controls.Add(Tabs);
             Controls.Add(menu);

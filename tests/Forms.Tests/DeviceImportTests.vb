@@ -33,26 +33,15 @@ Public Class DeviceImportTests
 
     ' A tab of the host window: told of the import before and after, takes sensor data.
     Private Class LoggerTab
-        Inherits Control
+        Inherits SyreRa.EDGE.GenericForms.Forms.TabGenericProxyMulti
         Implements ITabForm, IReceiverSensorData
         Public Shared Calls As New List(Of String)
         Public Received As SensorData
 
         Public Sub New(main As Main, tabName As String)
-            Name = tabName
-            Dim page As New TabPage(tabName)
-            page.Controls.Add(Me)
-            main.Tabs.TabPages.Add(page)
+            MyBase.New(tabName, SyreRa.EDGE.Data.DataTableProxyMulti.SpmTables.None, tabName)
+            main.TabForms.Insert(0, Me)
         End Sub
-
-        Private Property TabName As String Implements ITabForm.Name
-            Get
-                Return Name
-            End Get
-            Set(value As String)
-                Name = value
-            End Set
-        End Property
 
         Public Sub Before(sender As Object, e As EventArgsEdd) Implements ITabForm.Handler_BeforeEddOpen
             Calls.Add(Name & ":before")
@@ -62,8 +51,21 @@ Public Class DeviceImportTests
             Calls.Add(Name & ":after")
         End Sub
 
-        Public Sub ReceiveSensorData(data As SensorData) Implements IReceiverSensorData.ReceiveSensorData
+        Public Sub ReceiveSensorData(ByRef data As SensorData) Implements IReceiverSensorData.ReceiveSensorData
             Received = data
+        End Sub
+
+        Public Function IsValid(ByRef message As String) As Boolean Implements IReceiverSensorData.IsValidToReceiveSensorData
+            Return True
+        End Function
+
+        Public Sub Display(ByRef grid As Infragistics.Win.UltraWinGrid.UltraGrid, shown As Boolean) Implements IReceiverSensorData.DisplayData
+        End Sub
+
+        Public Sub Merge(ByRef row As DataRow, column As String, value As Object) Implements IReceiverSensorData.MergeData
+        End Sub
+
+        Public Sub ReceiveEntries(ByRef entries As List(Of SensorDataEntry)) Implements IReceiverSensorData.ReceiveSensorDataEntry
         End Sub
     End Class
 
@@ -72,6 +74,7 @@ Public Class DeviceImportTests
         main.OpenFormat(folder)
         main.NewEdd()
         LoggerTab.Calls.Clear()
+        main.GetIntelligentBar().Items.Clear()
         Return main
     End Function
 
@@ -164,11 +167,11 @@ Public Class DeviceImportTests
             task("task_code") = code
             main.Edd.Tables("Task_v1").Rows.Add(task)
         Next
-        ' the task dialog: the second task is picked
+        ' the task dialog: task T-2 is picked
         Dim pick As New Timer With {.Interval = 100}
         AddHandler pick.Tick, Sub()
-                                  For Each dlg In Application.OpenForms.OfType(Of SyreRa.EDGE.Extra.Forms.ChooseDialog).ToList()
-                                      dlg.Controls.OfType(Of ListBox).Single().SelectedIndex = 1
+                                  For Each dlg In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
+                                      dlg.Controls.OfType(Of ComboBox).Single().Text = "T-2"
                                       dlg.DialogResult = DialogResult.OK
                                   Next
                               End Sub

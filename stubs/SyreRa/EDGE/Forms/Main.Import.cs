@@ -1,10 +1,7 @@
-// Stand-in for the host main window's device import: File Import picks a file and the device (a
-// probe model) or table it holds, and hands both to the format's custom handler (Open).
+// Stand-in for the host main window's device import: File Import picks a file and asks for the device
+// (a probe model) or table it holds, and hands both to the format's custom handler (Open).
 using System.IO;
-using System.Linq;
 using System.Windows.Forms;
-using SyreRa.EDGE.Extra.Forms;
-using SyreRa.EDGE.Probes;
 using SyreRa.EDP;
 
 namespace SyreRa.EDGE.Forms
@@ -18,11 +15,9 @@ namespace SyreRa.EDGE.Forms
                 using (var file = new OpenFileDialog { Filter = "Device files|*.csv;*.cdf;*.txt;*.dat;*.xls;*.xlsx|All files|*.*" })
                 {
                     if (file.ShowDialog() != DialogResult.OK) return;
-                    var names = ProbeManager.GetProbeGroups().SelectMany(g => g.GetModels(g.groupPath)).Select(m => m.modelName)
-                        .Concat(Edd.Tables.Cast<EddTable>().Select(t => t.TableName)).Distinct();
-                    using (var device = new ChooseDialog("Import " + Path.GetFileName(file.FileName) + " as", names))
-                        if (device.ShowDialog() == DialogResult.OK && device.Choice != null && !Import(file.FileName, device.Choice))
-                            MessageBox.Show("The file was not imported: " + file.FileName);
+                    string device = Microsoft.VisualBasic.Interaction.InputBox("Device (probe model) or EDD table", "Import " + Path.GetFileName(file.FileName));
+                    if (device.Length > 0 && !Import(file.FileName, device))
+                        MessageBox.Show("The file was not imported: " + file.FileName);
                 }
             });
         }

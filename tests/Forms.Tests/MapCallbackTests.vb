@@ -41,13 +41,13 @@ Public Class MapCallbackTests
     ' One family of callbacks a case, then the rules they rest on: the source rows typed into the EDD
     ' (with a setting "name=value" and database rows), the target rows the map makes of them (of the
     ' database's table after RunEDP's commit, or of the format's table after the device conversion).
-    ' Rules: a soil-gas reading counts only with a parameter code (CO2 has none) and its unit comes
+    ' Rules: a soil-gas reading counts only with a parameter code (H2S has none in the format's rt_soil_gas_param_type) and its unit comes
     ' from the "#Unit_Row" row; with "CHOSEN 1" set the reading is blanked but still reported; the
     ' inspection code is the column name and form id; the species COLLECTED_BY row needs a sampler.
     <Theory>
     <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
     <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
-    <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CO2=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/SG-1,,,")>
+    <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;H2S=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/SG-1,,,")>
     <InlineData(94, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CHOSEN 1=Y", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,,%/SG-1,,,")>
     <InlineData(85, "", "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
     <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
@@ -86,9 +86,6 @@ Public Class MapCallbackTests
         Next
         Dim target As DataTable
         If main.Edd.Tables.Contains(a(4)) Then
-            main.Edd.package.Tables.Add("rt_soil_gas_param_type").Columns.Add("logger_column")
-            main.Edd.package.Tables("rt_soil_gas_param_type").Columns.Add("param_code")
-            main.Edd.package.Tables("rt_soil_gas_param_type").Rows.Add("CH4", "METHANE")
             main.ConvertDeviceEdd()
             target = main.Edd.Tables(a(4))
         Else

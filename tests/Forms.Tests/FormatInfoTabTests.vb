@@ -249,7 +249,7 @@ Public Class FormatInfoTabTests
         main.Tabs.SelectedTab = page
         Application.DoEvents()
         Dim grid As DataGridView = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
-        grid.CurrentCell = grid.Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.Name.EndsWith("|" & a(5))).Index)
+        grid.CurrentCell = grid.Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.DataPropertyName.EndsWith("|" & a(5))).Index)
         grid.BeginEdit(False)
         Return String.Join(",", grid.Controls.OfType(Of ComboBox)().Single().Items.Cast(Of Infragistics.Win.ValueListItem)().Select(Function(i) i.DataValue))
     End Function

@@ -39,6 +39,7 @@ namespace SyreRa.EDGE.Forms
             AddSignSubmitCommand();
             AddRecordCommands();
             AddLiteCommand();
+            AddImportCommand();
             FileMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
             ToolsMenu.DropDownItems.Add("&Snapshot", null, (s, e) => MessageBox.Show(this, string.Join("\n", SaveSnapshots(Path.GetTempPath())), "Snapshot"));
             Controls.Add(Tabs);

@@ -29,25 +29,7 @@ Public Class EdpModeTests
 
     ' A copy of the format folder with the settings given ("name=value" pairs) in its -enum include.
     Friend Shared Function FormatWith(ParamArray settings() As String) As String
-        Dim source As String = Nothing
-        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
-        While source Is Nothing AndAlso d IsNot Nothing
-            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
-            d = d.Parent
-        End While
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "h7-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        For Each f As String In Directory.GetFiles(source)
-            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
-        Next
-        Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
-        Dim doc As XDocument = XDocument.Load(enumFile)
-        For Each s As String In settings
-            Dim setting As XElement = doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = s.Split("="c)(0))
-            setting.Descendants().First(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", s.Split("="c)(1))
-        Next
-        doc.Save(enumFile)
-        Return folder
+        Return HandlerEdd.Format("h7-" & Guid.NewGuid().ToString("N"), settings)
     End Function
 
     ' The host window on the format, a new EDD, and the connection to the facility in the security mode.

@@ -10,24 +10,7 @@ Imports Xunit
 Public Class FormatInfoTabTests
 
     Friend Shared Function CopyFormat(name As String, Optional setting As String = Nothing, Optional value As String = Nothing) As String
-        Dim source As String = Nothing
-        Dim d As New DirectoryInfo(Directory.GetCurrentDirectory())
-        While source Is Nothing AndAlso d IsNot Nothing
-            If Directory.Exists(Path.Combine(d.FullName, "003_Forms", "format")) Then source = Path.Combine(d.FullName, "003_Forms", "format")
-            d = d.Parent
-        End While
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "v10-" & name)
-        Directory.CreateDirectory(folder)
-        For Each f As String In Directory.GetFiles(source)
-            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)), True)
-        Next
-        If setting IsNot Nothing Then
-            Dim enumFile As String = Path.Combine(folder, "EDGE-enum.xml")
-            Dim doc As XDocument = XDocument.Load(enumFile)
-            doc.Root.Elements().Single(Function(t) t.Attribute("name").Value = setting).Descendants().Single(Function(x) x.Name.LocalName = "enumeration").SetAttributeValue("value", value)
-            doc.Save(enumFile)
-        End If
-        Return folder
+        Return HandlerEdd.Format("v10-" & name, If(setting Is Nothing, {}, {setting & "=" & value}))
     End Function
 
     Friend Shared Function Open(folder As String) As Main

@@ -125,6 +125,7 @@ Partial Public Class EDGE_Handler
         AddHandler Lithology_field_geo.AfterDataLoad, AddressOf AfterDataLoad
 
         AddHandler Lithology_v1.ColumnChanged, AddressOf CheckLithology_v1
+        AddHandler Lithology_v1.AfterDataLoad, AddressOf AfterDataLoad
 
         If Facility_Parameter IsNot Nothing Then
             AddHandler Facility_Parameter.BeforeDataLoad, AddressOf BeforeDataLoad

@@ -57,7 +57,7 @@ public class FormJobTests
 
             Host.OnDialog<DataInput>(d => { ProxyControl.GetProxyControls(d)[0].ProxyFormControl.Text = "2"; ProxyControl.GetProxyControls(d)[1].ProxyFormControl.Text = "6"; }, DialogResult.OK);
             Host.All<Infragistics.Win.Misc.UltraButton>(form).First(b => b.Text == "New").PerformClick();
-            Assert.Equal(6m, host.Table("Lithology_v1").Select("end_depth = 6").Single()["end_depth"]);
+            Assert.Equal("6", host.Table("Lithology_v1").Select("end_depth = 6").Single()["end_depth"]);
             Assert.Equal(2, Host.All<DepthGridControl.SectionLabel>(form).Count());
 
             Host.OnDialog<DataInput>(d => { }, DialogResult.Cancel);

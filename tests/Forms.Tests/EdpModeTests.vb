@@ -157,10 +157,11 @@ Public Class EdpModeTests
 
     ' H19: the load clean-ups outside EDGE: package files and signatures dropped, ".remove" files
     ' back to ".xls", equipment not to update dropped, history emptied, dip the default, activity
-    ' header rows dropped, results without value or unit and those of sensor remap errors dropped.
+    ' header rows dropped, results without value or unit and those of sensor remap errors dropped, a
+    ' lithology layer's end depth the next layer's start (none for the deepest without a total depth).
     <Fact>
     Public Sub LoadCleansTheTables()
-        Assert.Equal("a.xls,b.xls|PUMP-2||DIP|PH|PH", EdgeDomain.Run(AddressOf CleanUps, FormatWith("ClearEmptyResultRows=Y")))
+        Assert.Equal("a.xls,b.xls|PUMP-2||DIP|PH|PH|1.5,", EdgeDomain.Run(AddressOf CleanUps, FormatWith("ClearEmptyResultRows=Y")))
     End Sub
 
     Private Shared Function CleanUps(folder As String) As String
@@ -182,10 +183,13 @@ Public Class EdpModeTests
         Typed(main.Edd.Tables("WaterLevel_v1"), "sys_loc_code", "MW-1")
         Typed(main.Edd.Tables("LocationParameter_v1"), "sys_loc_code", "MW-1", "parameter_code", "ACTIVITY_HEADER_ROW")
         Typed(main.Edd.Tables("LocationParameter_v1"), "sys_loc_code", "MW-1", "parameter_code", "PH")
+        Typed(main.Edd.Tables("Lithology_v1"), "sys_loc_code", "MW-1", "start_depth", 0, "material_type", "CLAY")
+        Typed(main.Edd.Tables("Lithology_v1"), "sys_loc_code", "MW-1", "start_depth", 1.5, "material_type", "SAND")
         Dim efd As EddFormatDefinition = main.RunEDP()
         Return Column(efd.Tables("Files_v1"), "file_name") & "|" & Column(efd.Tables("Equipment_v1"), "equipment_code") & "|" &
             Column(efd.Tables("EDGE_Historical"), "sys_loc_code") & "|" & Column(efd.Tables("WaterLevel_v1"), "dip_or_elevation") & "|" &
-            Column(efd.Tables("LocationParameter_v1"), "parameter_code") & "|" & Column(efd.Tables("FieldResults_v1"), "cas_rn")
+            Column(efd.Tables("LocationParameter_v1"), "parameter_code") & "|" & Column(efd.Tables("FieldResults_v1"), "cas_rn") & "|" &
+            Column(efd.Tables("Lithology_v1"), "end_depth")
     End Function
 
     ' H19: the logger load checks: a Geokon reading whose logger has no constants in the database,

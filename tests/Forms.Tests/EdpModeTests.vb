@@ -34,21 +34,10 @@ Public Class EdpModeTests
 
     ' The host window on the format, a new EDD, and the connection to the facility in the security mode.
     Friend Shared Function Host(folder As String, facility As Integer, Optional mode As Connection.SecurityModes = Connection.SecurityModes.FacilitySecurity) As Main
-        Dim main As New Main()
-        main.OpenFormat(folder)
-        main.NewEdd()
+        Dim main As Main = Opened(folder)
         main.Connection = New Connection() With {.FacilityId = facility, .SecurityMode = mode}
         main.Connection.SelectedFacility = New Connection.Facility With {.Id = facility, .Code = "F" & facility}
         Return main
-    End Function
-
-    Friend Shared Function Typed(table As DataTable, ParamArray values() As Object) As DataRow
-        Dim row As DataRow = table.NewRow()
-        For i As Integer = 0 To values.Length - 1 Step 2
-            row(CStr(values(i))) = values(i + 1)
-        Next
-        table.Rows.Add(row)
-        Return row
     End Function
 
     Friend Shared Function Column(table As DataTable, name As String) As String

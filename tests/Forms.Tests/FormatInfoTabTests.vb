@@ -13,24 +13,12 @@ Public Class FormatInfoTabTests
         Return HandlerEdd.Format("v10-" & name, If(setting Is Nothing, {}, {setting & "=" & value}))
     End Function
 
-    Friend Shared Function Open(folder As String) As Main
-        Dim main As New Main()
-        main.OpenFormat(folder)
-        main.NewEdd()
-        Return main
-    End Function
-
     ' Adds a row to the table (column, value, column, value ...).
     Friend Shared Function Add(main As Main, table As String, ParamArray values() As Object) As DataRow
-        Dim row As DataRow = main.Edd.Tables(table).NewRow()
-        For i As Integer = 0 To values.Length - 1 Step 2
-            row(CStr(values(i))) = values(i + 1)
-        Next
-        main.Edd.Tables(table).Rows.Add(row)
-        Return row
+        Return Typed(main.Edd.Tables(table), values)
     End Function
 
-    Private Shared Function Codes(table As DataTable, column As String) As String
+    Friend Shared Function Codes(table As DataTable, column As String) As String
         Return String.Join(",", table.Select().Select(Function(r) r(column).ToString()))
     End Function
 
@@ -41,7 +29,7 @@ Public Class FormatInfoTabTests
     End Sub
 
     Private Shared Function Tabs(folder As String) As String
-        Dim main As Main = Open(folder)
+        Dim main As Main = Opened(folder)
         Dim fi As FormatInfo = DirectCast(main.Format.FormatInfo, FormatInfo)
         Dim tab As Func(Of String, ITabForm) = Function(n) main.TabForms.Single(Function(t) t.Name = n)
         Dim proxy As Func(Of String, SyreRa.EDGE.Data.DataTableProxyMulti) = Function(n) DirectCast(tab(n), GenericForms.Forms.TabGenericProxyMulti).GetProxy
@@ -59,7 +47,7 @@ Public Class FormatInfoTabTests
     End Sub
 
     Private Shared Function TaskCodes(folder As String) As String
-        Dim main As Main = Open(folder)
+        Dim main As Main = Opened(folder)
         Add(main, "Task_v1", "task_code", "#comment")
         Add(main, "Task_v1", "task_code", "T-2")
         Add(main, "Task_v1", "task_code", "T-1")
@@ -77,7 +65,7 @@ Public Class FormatInfoTabTests
     End Sub
 
     Private Shared Function FilesAndSpecimens(folder As String) As String
-        Dim main As Main = Open(folder)
+        Dim main As Main = Opened(folder)
         Dim fi As FormatInfo = DirectCast(main.Format.FormatInfo, FormatInfo)
         Dim loc As DataRow = Add(main, "Location_v1", "sys_loc_code", "MW-1")
         Dim other As DataRow = Add(main, "Location_v1", "sys_loc_code", "MW-2")
@@ -106,7 +94,7 @@ Public Class FormatInfoTabTests
     End Sub
 
     Private Shared Function Lithology(folder As String) As String
-        Dim main As Main = Open(folder)
+        Dim main As Main = Opened(folder)
         main.Show()
         Add(main, "Lithology_field_geo", "sys_loc_code", "B-1", "Depth", 5)
         Add(main, "Lithology_field_geo", "sys_loc_code", "B-1", "Depth", 5)
@@ -143,7 +131,7 @@ Public Class FormatInfoTabTests
     End Sub
 
     Private Shared Function CocId(folder As String) As String
-        Dim main As Main = Open(folder)
+        Dim main As Main = Opened(folder)
         Return DirectCast(main.Format.FormatInfo, IFormatInfoCOCGeneration).GenerateCOCId("mw-1", "LABX", "")
     End Function
 
@@ -161,7 +149,7 @@ Public Class FormatInfoTabTests
 
     Private Shared Function Prepare(arg As String) As String
         Dim a() As String = arg.Split("|"c)
-        Dim main As Main = Open(a(0))
+        Dim main As Main = Opened(a(0))
         ' the first row of each table is the EDD's comment line
         For Each t As String In {"FieldSample_v1", "Location_v1", "COC_v1", "SampleCOCSPM_v1", "Task_v1", "FieldResults_v1", "Files_v1", "ContractMagSPM_Bottles"}
             Dim c As DataRow = main.Edd.Tables(t).NewRow()
@@ -222,7 +210,7 @@ Public Class FormatInfoTabTests
 
     Private Shared Function Choices(arg As String) As String
         Dim a() As String = arg.Split("|"c)
-        Dim main As Main = Open(a(0))
+        Dim main As Main = Opened(a(0))
         main.Show()
         Add(main, "DrillActivity_v1", "sys_loc_code", "B-1", "drill_event", "E1")
         Add(main, "DrillActivity_v1", "sys_loc_code", "B-2", "drill_event", "X")

@@ -22,11 +22,11 @@ Public Class MapCallbackTests
         Dim main As Main = Edp.Host(folder, 81)
         For Each t As DataTable In New EddMap(main.Edd).Entries.Select(Function(e) main.Edd.Tables(e.Source)).Distinct()
             If t.TableName = "Lithology_field_geo" Then
-                Edp.Typed(t, "sys_loc_code", "MW-81", "Depth", 1, "End_Depth", 2)
+                Typed(t, "sys_loc_code", "MW-81", "Depth", 1, "End_Depth", 2)
             ElseIf t.TableName = "WellConstruction_v1" Then
-                Edp.Typed(t, "sys_loc_code", "MW-81", "segment_type", "SCREEN", "start_depth", 1, "end_depth", 2, "inner_diameter", 2, "outer_diameter", 4)
+                Typed(t, "sys_loc_code", "MW-81", "segment_type", "SCREEN", "start_depth", 1, "end_depth", 2, "inner_diameter", 2, "outer_diameter", 4)
             ElseIf t.Columns.Contains("sys_loc_code") Then
-                Edp.Typed(t, "sys_loc_code", "MW-81")
+                Typed(t, "sys_loc_code", "MW-81")
             Else
                 t.Rows.Add(t.NewRow())
             End If
@@ -82,7 +82,7 @@ Public Class MapCallbackTests
         Dim a() As String = arg.Split("^"c)
         Dim main As Main = Edp.Host(a(0), CInt(a(1)))
         For Each row As String In a(3).Split("|"c)
-            Edp.Typed(main.Edd.Tables(a(2)), System.Text.RegularExpressions.Regex.Split(row, ";(?=[\w ]+=)").SelectMany(Function(v) v.Split("="c)).ToArray())
+            Typed(main.Edd.Tables(a(2)), System.Text.RegularExpressions.Regex.Split(row, ";(?=[\w ]+=)").SelectMany(Function(v) v.Split("="c)).ToArray())
         Next
         Dim target As DataTable
         If main.Edd.Tables.Contains(a(4)) Then

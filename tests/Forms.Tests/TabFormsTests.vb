@@ -9,7 +9,7 @@ Imports Xunit
 Public Class TabFormsTests
 
     Private Shared Function Shown(folder As String, tab As String, ParamArray locations() As String) As Main
-        Dim main As Main = FormatInfoTabTests.Open(folder)
+        Dim main As Main = Opened(folder)
         main.Show()
         For Each l As String In locations
             FormatInfoTabTests.Add(main, "Location_v1", "sys_loc_code", l)
@@ -44,10 +44,6 @@ Public Class TabFormsTests
         grid.EndEdit()
     End Sub
 
-    Private Shared Function Rows(main As Main, table As String, column As String) As String
-        Return String.Join(",", main.Edd.Tables(table).Select().Select(Function(r) r(column).ToString()))
-    End Function
-
     <Fact>
     Public Sub FieldSampleRowsFollowTheirSample()
         Assert.Equal("MW-1|MW-1:S-1|S-2||", EdgeDomain.Run(AddressOf FieldSamples, FormatInfoTabTests.CopyFormat("samples")))
@@ -57,7 +53,7 @@ Public Class TabFormsTests
         Dim main As Main = Shown(folder, "TabFieldSamples", "MW-1")
         Dim form As Control = main.Tabs.SelectedTab
         Command(main, "&Add record")
-        Dim result As String = Rows(main, "FieldSample_v1", "sys_loc_code")
+        Dim result As String = FormatInfoTabTests.Codes(main.Edd.Tables("FieldSample_v1"), "sys_loc_code")
         main.Edd.Tables("FieldSample_v1").Rows(0)("sys_sample_code") = "S-1"
         main.Edd.Tables("FieldSample_v1").Rows(0)("task_code") = "T-1"
         Dim grid As UltraGrid = All(form).OfType(Of UltraGrid)().Single(Function(g) g.Name = "gridSamples")
@@ -72,7 +68,7 @@ Public Class TabFormsTests
         FormatInfoTabTests.Add(main, "ContractMagSPM_Bottles", "sys_sample_code", "S-2", "chain_of_custody", "C-1")
         Cell(grid, 0, "sys_loc_code")
         Command(main, "&Delete record")
-        Return result & "|" & Rows(main, "FieldSample_v1", "sys_sample_code") & "|" & Rows(main, "ContractMagSPM_Bottles", "sys_sample_code")
+        Return result & "|" & FormatInfoTabTests.Codes(main.Edd.Tables("FieldSample_v1"), "sys_sample_code") & "|" & FormatInfoTabTests.Codes(main.Edd.Tables("ContractMagSPM_Bottles"), "sys_sample_code")
     End Function
 
     <Fact>
@@ -160,7 +156,7 @@ Public Class TabFormsTests
         diagram.txtTopOfCover.Text = "2"
         diagram.txtTopOfScreen.Text = "10"
         Dim segments As Func(Of String) = Function() String.Join(",", main.Edd.Tables("WellConstruction_v1").Select("", "segment_type").Select(Function(r) r("segment_type") & ":" & r("start_depth")))
-        Dim result As String = Rows(main, "Well_v1", "sys_loc_code") & "|" & segments()
+        Dim result As String = FormatInfoTabTests.Codes(main.Edd.Tables("Well_v1"), "sys_loc_code") & "|" & segments()
         ' the diagram shows the chosen location's segments
         main.LocationChooser.SelectedIndices.Clear()
         main.LocationChooser.SelectedIndex = 1

@@ -1,7 +1,7 @@
 -- Stand-in for the host's database (PostgreSQL 15): the tables and columns the format package's SQL
 -- uses, the id sequences the Connection stand-in hands out, and what PostgreSQL needs to take the
--- given SQL unchanged (a "+" operator on text). The host database's own authorisation function,
--- which one facility query calls, is not served here.
+-- given SQL unchanged (a "+" operator on text). The host database's authorisation function, which one
+-- facility query calls, and its rights table are made by start.sh.
 -- Square-bracket identifiers are translated by the Connection stand-in.
 CREATE OPERATOR + (LEFTARG = text, RIGHTARG = text, FUNCTION = textcat);
 

@@ -67,8 +67,8 @@ Public Class EdpModeTests
     ' its planned samples, field tests, task, locations with wells; for the lab its samples and tests;
     ' the facility for both.
     <Theory>
-    <InlineData("Field", "T73_Field.F73.EDGE|S-73|PH73|T73|MW-73|101.5|||Seventy-three")>
-    <InlineData("lab", "T73_lab.F73.EDGE||||||S-73|PH73|Seventy-three")>
+    <InlineData("Field", "T73_Field.F73.EDGE|S-73|PH73|T73|MW-73|101.5|||Seventy-three|shown MW-73 S-73")>
+    <InlineData("lab", "T73_lab.F73.EDGE||||||S-73|PH73|Seventy-three|shown  ")>
     Public Sub PreSamplingEddFilledForTheTaskFromTheDatabase(kind As String, expected As String)
         Db("delete from dt_planned_sample where facility_id = 73; delete from dt_planned_test where facility_id = 73; delete from dt_task where facility_id = 73")
         Db("delete from dt_facility where facility_id = 73; delete from dt_location where facility_id = 73; delete from dt_well where facility_id = 73")
@@ -88,7 +88,15 @@ Public Class EdpModeTests
         Dim name As String = main.PreSamplingEdd("T73", arg.Split("|"c)(1))
         Return name & "|" & String.Join("|", {"FieldSample_v1.sys_sample_code", "FieldResults_v1.cas_rn", "Task_v1.task_code", "Location_v1.sys_loc_code",
             "Well_v1.top_casing_elev", "LabSample_v1.sys_sample_code", "TestResults_v1.cas_rn", "Facility_v1.facility_name"}.Select(
-            Function(c) Column(main.Edd.Tables(c.Split("."c)(0)), c.Split("."c)(1))))
+            Function(c) Column(main.Edd.Tables(c.Split("."c)(0)), c.Split("."c)(1)))) & "|shown " & Shown(main)
+    End Function
+
+    ' What the window shows of the EDD: the location list and the field samples tab's samples.
+    Private Shared Function Shown(main As Main) As String
+        Dim samples As System.Windows.Forms.DataGridView = main.Tabs.TabPages("TabFieldSamples").Controls.Find("gridSamples", True).Single()
+        Dim code As Integer = samples.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn).Single(Function(c) c.Name.EndsWith("|sys_sample_code")).Index
+        Return String.Join(",", main.LocationChooser.Items.Cast(Of Object)) & " " &
+            String.Join(",", samples.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(code).Value))
     End Function
 
     ' H16: COC and sample ids of EDD rows: from the package's tables, from the database, -1 when
@@ -211,13 +219,18 @@ Public Class EdpModeTests
     End Function
 
     ' The facility list and lookups by security mode: facility security and the admin with no facility
-    ' load the lookups; an admin of one facility gets that facility without lookups.
+    ' load the lookups; an admin of one facility gets that facility without lookups; under database
+    ' security a user who is no administrator gets the facility only with rights on it (the database's
+    ' authorisation function over st_user_facility).
     <Theory>
     <InlineData(Connection.SecurityModes.FacilitySecurity, False, 75, "F75|True")>
     <InlineData(Connection.SecurityModes.DatabaseSecurity, True, -1, "F75,F76|True")>
     <InlineData(Connection.SecurityModes.DatabaseSecurity, True, 76, "F76|False")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, False, 75, "F75|False")>
+    <InlineData(Connection.SecurityModes.DatabaseSecurity, False, 76, "|False")>
     Public Sub FacilityListFollowsTheSecurityMode(mode As Connection.SecurityModes, admin As Boolean, facility As Integer, expected As String)
         Db("delete from dt_facility where facility_id in (75, 76); delete from dt_equipment where facility_id = 75")
+        Db("delete from st_user_facility where user_id = 75; insert into st_user_facility values (75, 75, 4), (75, 76, 2)")
         Db("insert into dt_facility (facility_id, facility_code) values (75, 'F75'), (76, 'F76')")
         Db("insert into dt_equipment (facility_id, equipment_code) values (75, 'PUMP-75')")
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Facilities, FormatWith() & "|" & mode & "|" & admin & "|" & facility))
@@ -231,6 +244,24 @@ Public Class EdpModeTests
         Dim efd As EddFormatDefinition = main.RunEDP()
         Return String.Join(",", efd.package.Tables("facility").Rows.Cast(Of DataRow).Select(Function(r) r("facility_code").ToString).Where(Function(c) c = "F75" OrElse c = "F76")) & "|" &
             efd.package.Tables("dt_equipment").ExtendedProperties.Contains("Lookup")
+    End Function
+
+    ' The handler's logged failures land in the program's log (EDGE.log in the local working folder,
+    ' as example's settings and this project's name it): a field result's position out of range
+    ' fails its geography on the load's commit.
+    <Fact>
+    Public Sub HandlerFailuresLandInTheLogFile()
+        Dim log As String = Path.Combine(SyreRa.Common.Settings.GetLocalWorkingFolder(), "EDGE.log")
+        Dim before As Long = If(File.Exists(log), New FileInfo(log).Length, 0)
+        Assert.Equal("", EdgeDomain.Run(AddressOf OutOfRange, FormatWith()))
+        Dim text As String = File.ReadAllText(log).Substring(CInt(before))
+        Assert.Matches("ERROR EDGE_Handler - .*[Ll]atitude", text)
+    End Sub
+
+    Private Shared Function OutOfRange(folder As String) As String
+        Dim main As Main = Host(folder, 81)
+        Typed(main.Edd.Tables("FieldResults_v1"), "sys_loc_code", "MW-81", "geo_data", "latitude: 95.5; longitude: -93.25; altitude: 10; distance: 3")
+        Return Column(main.RunEDP().package.Tables("dt_field_result"), "geography").Replace(",", "") ' no geography committed
     End Function
 
     ' coc_export: "coc_analysis" keeps the COC tables as loaded, "coc_only" keeps only COC_v1, any

@@ -33,6 +33,16 @@ namespace SyreRa.Common.Data
             ?? "Host=127.0.0.1;Port=" + (Environment.GetEnvironmentVariable("EDGE_DB_PORT") ?? "54329") + ";Username=postgres;Database=edge") { }
         public Connection(string connectionString) { _db = new NpgsqlConnection(connectionString); }
 
+        /// <summary>The host's sign-in: the database's security mode and the user from the app settings
+        /// "SyreRa.SecurityMode" (a SecurityModes name, else FacilitySecurity) and "SyreRa.User" ("id" or "id,admin").</summary>
+        public static Connection SignedIn()
+        {
+            string mode = ConfigurationManager.AppSettings["SyreRa.SecurityMode"], user = ConfigurationManager.AppSettings["SyreRa.User"];
+            var c = new Connection { SecurityMode = mode == null ? SecurityModes.FacilitySecurity : (SecurityModes)Enum.Parse(typeof(SecurityModes), mode) };
+            if (user != null) c.User = new UserInfo { Id = int.Parse(user.Split(',')[0]), IsAdmin = user.EndsWith(",admin") };
+            return c;
+        }
+
         public void Open() { if (_db.State != ConnectionState.Open) _db.Open(); }
         public void Close() { _db.Close(); }
         public IDbCommand CreateCommand() { return new Command(_db.CreateCommand()); }

@@ -19,7 +19,7 @@ namespace SyreRa.EDGE.Forms
         /// <summary>The host's database connection (user, facility, security mode).</summary>
         public Connection Connection
         {
-            get { return _connection ?? (_connection = new Connection { SecurityMode = Connection.SecurityModes.FacilitySecurity }); }
+            get { return _connection ?? (_connection = Connection.SignedIn()); }
             set { _connection = value; }
         }
 
@@ -91,9 +91,9 @@ namespace SyreRa.EDGE.Forms
                         errors.Rows.Add(t.TableName, t.Rows.IndexOf(r) + 1, c.ColumnName, r.GetColumnError(c));
                 }
             errors.Merge(map.Errors);
-            Edd = efd;
-            Tabs.Focus();
-            ShowTables();
+            string file = EddFile; bool modified = EddModified;
+            ShowEdd(efd); // the tab forms and the location list show the loaded EDD, as after File Open
+            EddFile = file; EddModified = modified;
             var page = new TabPage("EDP errors (" + errors.Rows.Count + ")");
             page.Controls.Add(new DataGridView { Dock = DockStyle.Fill, DataSource = errors, ReadOnly = true });
             Tabs.TabPages.Insert(0, page);
@@ -141,10 +141,8 @@ namespace SyreRa.EDGE.Forms
         {
             EddFormatDefinition efd = ConnectedEdd();
             string name = efd.CustomHandler.PopulatePreSamplingEdd(efd, efd.package, taskCode, fieldOrLab);
-            Edd = efd;
+            ShowEdd(efd);
             EddModified = true;
-            Tabs.Focus();
-            ShowTables();
             Text = "EDGE - " + name;
             return name;
         }

@@ -155,8 +155,10 @@ public class FormJobTests
             var bottle = host.Add("ContractMagSPM_Bottles", "sys_sample_code", "S1", "method_analyte_group_code", "METALS", "container_type", "1L poly");
             var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");
 
-            Host.OnDialog<SyreRa.EDGE.Extra.COC.FormCocNewId>(d => { var boxes = d.Controls.OfType<TextBox>().ToList(); boxes[0].Text = "LAB1"; boxes[1].Text = "C-1"; }, DialogResult.OK);
+            string proposed = null; // the id the dialog proposes from the format's template {LOC}-{LAB}-{DATETIME}
+            Host.OnDialog<SyreRa.EDGE.Extra.COC.FormCocNewId>(d => { var boxes = d.Controls.OfType<TextBox>().ToList(); boxes[0].Text = "LAB1"; proposed = boxes[1].Text; boxes[1].Text = "C-1"; }, DialogResult.OK);
             Host.Click(form, "New", 1);
+            Assert.Equal("MW-1-LAB1-" + DateTime.Now.ToString("yyyyMMdd"), proposed);
 
             Assert.Equal("LAB1", host.Table("COC_v1").Select("chain_of_custody = 'C-1'").Single()["lab_code"]);
             var lab = Host.All<Infragistics.Win.UltraWinEditors.UltraTextEditor>(form).First(t => t.Name == "_labUltraTextEditor");

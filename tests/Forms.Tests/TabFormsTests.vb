@@ -46,7 +46,7 @@ Public Class TabFormsTests
 
     <Fact>
     Public Sub FieldSampleRowsFollowTheirSample()
-        Assert.Equal("MW-1|MW-1:S-1|S-2||", EdgeDomain.Run(AddressOf FieldSamples, FormatInfoTabTests.CopyFormat("samples")))
+        Assert.Equal("MW-1|MW-1:S-1|S-2|2|S-3|", EdgeDomain.Run(AddressOf FieldSamples, FormatInfoTabTests.CopyFormat("samples")))
     End Sub
 
     Private Shared Function FieldSamples(folder As String) As String
@@ -64,10 +64,14 @@ Public Class TabFormsTests
         ' a code typed into the sample is carried to its water level/purge row
         Cell(grid, 0, "sys_sample_code", "S-2")
         result &= "|" & purge("sys_sample_code")
-        ' deleting the sample removes its bottle rows
+        ' the grid shows both samples; deleting one removes it and its bottle rows, the other is chosen then
         FormatInfoTabTests.Add(main, "ContractMagSPM_Bottles", "sys_sample_code", "S-2", "chain_of_custody", "C-1")
+        Command(main, "&Add record")
+        main.Edd.Tables("FieldSample_v1").Rows(1)("sys_sample_code") = "S-3"
+        result &= "|" & DirectCast(grid, DataGridView).DisplayedRowCount(False)
         Cell(grid, 0, "sys_loc_code")
         Command(main, "&Delete record")
+        Cell(grid, 0, "sys_sample_code")
         Return result & "|" & FormatInfoTabTests.Codes(main.Edd.Tables("FieldSample_v1"), "sys_sample_code") & "|" & FormatInfoTabTests.Codes(main.Edd.Tables("ContractMagSPM_Bottles"), "sys_sample_code")
     End Function
 
@@ -144,7 +148,7 @@ Public Class TabFormsTests
 
     <Fact>
     Public Sub WellDiagramWritesARowPerSegment()
-        Assert.Equal("MW-1|PROTECTIVE_COVER:2,SCREEN:10||10", EdgeDomain.Run(AddressOf Well, FormatInfoTabTests.CopyFormat("well")))
+        Assert.Equal("MW-1|PROTECTIVE_COVER:2-0/,SCREEN:10-20/0.02||10", EdgeDomain.Run(AddressOf Well, FormatInfoTabTests.CopyFormat("well")))
     End Sub
 
     Private Shared Function Well(folder As String) As String
@@ -155,7 +159,9 @@ Public Class TabFormsTests
         Dim diagram As Global.Forms.ucWellConstruction = All(form).OfType(Of Global.Forms.ucWellConstruction)().Single()
         diagram.txtTopOfCover.Text = "2"
         diagram.txtTopOfScreen.Text = "10"
-        Dim segments As Func(Of String) = Function() String.Join(",", main.Edd.Tables("WellConstruction_v1").Select("", "segment_type").Select(Function(r) r("segment_type") & ":" & r("start_depth")))
+        diagram.txtBottomOfScreen.Text = "20"
+        diagram.txtScreenSlotSize.Text = "0.02"
+        Dim segments As Func(Of String) = Function() String.Join(",", main.Edd.Tables("WellConstruction_v1").Select("", "segment_type").Select(Function(r) r("segment_type") & ":" & r("start_depth") & "-" & r("end_depth") & "/" & r("slot_size")))
         Dim result As String = FormatInfoTabTests.Codes(main.Edd.Tables("Well_v1"), "sys_loc_code") & "|" & segments()
         ' the diagram shows the chosen location's segments
         main.LocationChooser.SelectedIndices.Clear()
@@ -199,6 +205,46 @@ Public Class TabFormsTests
         Using image As Drawing.Image = Drawing.Image.FromFile(snapshot)
             Return result & "|" & IO.Path.GetFileName(snapshot) & " " & (image.Size = All(form).Single(Function(c) c.Name = "printPanel").Size).ToString()
         End Using
+    End Function
+
+    ' V3: the well tab's Files tool attaches the file the user picks to the shown location (a Files_v1 row).
+    <Fact>
+    Public Sub WellTabAttachesAFileToTheLocation()
+        Assert.Equal("photo.jpg:Location_v1:MW-1", EdgeDomain.Run(AddressOf Attach, FormatInfoTabTests.CopyFormat("attach")))
+    End Sub
+
+    Private Shared Function Attach(folder As String) As String
+        Dim main As Main = Shown(folder, "TabWellConstruction", "MW-1")
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick, Sub()
+                                    Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
+                                    If dialog Is Nothing Then Return
+                                    answer.Stop()
+                                    All(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = IO.Path.Combine(folder, "photo.jpg")
+                                    All(dialog).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                End Sub
+        IO.File.WriteAllText(IO.Path.Combine(folder, "photo.jpg"), "")
+        answer.Start()
+        All(main.Tabs.SelectedTab).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).First(Function(i) i.Text = "Files").PerformClick()
+        Return String.Join(",", main.Edd.Tables("Files_v1").Select().Select(Function(r) r("file_name") & ":" & r("place_type") & ":" & r("place_code")))
+    End Function
+
+    ' V9, S1: an EDD made elsewhere (rows without row ids, a comment row) opens with no tab error; its
+    ' rows get row ids and the comment row is no location.
+    <Fact>
+    Public Sub AnEddWithoutRowIdsOpens()
+        Assert.Equal("|MW-1|True", EdgeDomain.Run(AddressOf OpenedElsewhere, FormatInfoTabTests.CopyFormat("rowids")))
+    End Sub
+
+    Private Shared Function OpenedElsewhere(folder As String) As String
+        Dim file As String = IO.Path.Combine(folder, "elsewhere.xml")
+        IO.File.WriteAllText(file, "<EDGE><Location_v1><sys_loc_code>#comment</sys_loc_code></Location_v1><Location_v1><sys_loc_code>MW-1</sys_loc_code></Location_v1>" &
+                             "<FieldSample_v1><sys_sample_code>S1</sys_sample_code><sys_loc_code>MW-1</sys_loc_code></FieldSample_v1></EDGE>")
+        Dim main As Main = Opened(folder)
+        main.Show()
+        main.OpenEdd(file)
+        Return String.Join(",", main.GetIntelligentBar().Items.Cast(Of String)().Where(Function(l) l.Contains("EddOpen"))) & "|" &
+            String.Join(",", main.LocationChooser.Items.Cast(Of Object)()) & "|" & Not main.Edd.Tables("FieldSample_v1").Rows(0).IsNull("EDGE_rowID")
     End Function
 
 End Class

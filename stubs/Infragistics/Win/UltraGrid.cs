@@ -1,4 +1,4 @@
-// Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows,
+// Stand-in for the Infragistics grid: a WinForms DataGridView, with the Infragistics layout, rows (its data rows: not the new-row line nor a row leaving its list),
 // cells and events mapped onto its own; a cell with a value list (its own, else its column's) or a drop-down
 // grid is edited in a drop-down of the list.
 using System.Collections.Generic;
@@ -16,7 +16,7 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGrid() { DisplayLayout = new UltraGridLayout(new UltraGridBand(this)); AllowUserToAddRows = false; }
 
         public UltraGridLayout DisplayLayout { get; private set; }
-        public new RowsCollection Rows { get { var list = new List<UltraGridRow>(); foreach (DataGridViewRow r in base.Rows) list.Add(Wrap(r)); return new RowsCollection(list); } }
+        public new RowsCollection Rows { get { var list = new List<UltraGridRow>(); foreach (DataGridViewRow r in base.Rows) if (!r.IsNewRow && (r.DataBoundItem != null || DataSource == null)) list.Add(Wrap(r)); return new RowsCollection(list); } }
 
         public event CellEventHandler AfterCellUpdate;
         public event CellEventHandler CellChange;

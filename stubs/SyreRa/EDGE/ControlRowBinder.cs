@@ -1,5 +1,6 @@
 // Stand-in for the host's control-row binder: shows a column of the bound rows (the first meeting its conditions) in a
-// control and writes edits back; typing with no row bound raises NoRowPresentForDataEntry.
+// control and writes edits back; typing with no row bound takes the row another binder of the form has for the same
+// table and the same conditions (the row the first field typed made), else raises NoRowPresentForDataEntry.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -16,6 +17,7 @@ namespace SyreRa.EDGE
         private readonly Dictionary<string, object> _newRowValues = new Dictionary<string, object>();
         private DataRow[] _rows = new DataRow[0];
         private bool _showing;
+        private static readonly List<WeakReference<ControlRowBinder>> Binders = new List<WeakReference<ControlRowBinder>>();
 
         public ControlRowBinder(ref Control control, ref EddFormatDefinition edd, string table, string column)
             : this(control, table, column) { }
@@ -29,6 +31,8 @@ namespace SyreRa.EDGE
             _table = table;
             _column = column;
             Hook(control);
+            Binders.RemoveAll(w => !w.TryGetTarget(out _));
+            Binders.Add(new WeakReference<ControlRowBinder>(this));
         }
 
         public event IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowPresentForDataEntry;
@@ -94,6 +98,7 @@ namespace SyreRa.EDGE
         {
             if (_showing || IgnoreControlEvents) return;
             string value = ReadValue();
+            if (_rows.Length == 0 && _conditions.Count > 0) _rows = SharedRows();
             if (_rows.Length == 0)
             {
                 IControlRowBinder self = this;
@@ -101,6 +106,20 @@ namespace SyreRa.EDGE
                 return;
             }
             Write(value);
+        }
+
+        /// <summary>The row of another binder of this form on the same table and the same conditions.</summary>
+        private DataRow[] SharedRows()
+        {
+            foreach (var w in Binders)
+            {
+                ControlRowBinder b;
+                if (!w.TryGetTarget(out b) || b == this || b._table != _table || b.Control.FindForm() != Control.FindForm()) continue;
+                if (b._conditions.Count != _conditions.Count || _conditions.Any(c => !b._conditions.Contains(c))) continue;
+                var row = b.GetRow();
+                if (row != null && row.RowState != DataRowState.Deleted && row.RowState != DataRowState.Detached) return new[] { row };
+            }
+            return new DataRow[0];
         }
 
         private void Write(string value)

@@ -1,4 +1,4 @@
-// Stand-in for the host's location chooser: a list of the EDD's location rows.
+// Stand-in for the host's location chooser: a list of the EDD's location rows (comment rows left out).
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
@@ -16,7 +16,7 @@ namespace SyreRa.EDGE
             _column = keyColumn;
             Items.Clear();
             if (locations != null)
-                foreach (DataRow row in locations.Rows) if (row.RowState != DataRowState.Deleted) Items.Add(new Item(row, keyColumn));
+                foreach (DataRow row in locations.Rows) if (row.RowState != DataRowState.Deleted && !(locations.DataSet is EDP.EddFormatDefinition edd && edd.IsCommentRow(row))) Items.Add(new Item(row, keyColumn));
         }
 
         public List<DataRow> GetSelectedLocations() { return SelectedItems.Cast<Item>().Select(i => i.Row).ToList(); }

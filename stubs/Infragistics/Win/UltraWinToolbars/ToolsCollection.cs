@@ -1,4 +1,4 @@
-// Stand-in for the Infragistics tools of a manager, toolbar or menu; a tool added by key is the manager's tool of that key.
+// Stand-in for the Infragistics tools of a manager, toolbar or menu; a tool added by key is the manager's tool of that key; keys are not case-sensitive.
 using System.Collections.Generic;
 using System.Linq;
 namespace Infragistics.Win.UltraWinToolbars
@@ -20,8 +20,8 @@ namespace Infragistics.Win.UltraWinToolbars
             }
         }
 
-        public ToolBase this[string key] { get { return this.First(t => t.Key == key); } }
-        public bool Exists(string key) { return this.Any(t => t.Key == key); }
+        public ToolBase this[string key] { get { return this.First(t => string.Equals(t.Key, key, System.StringComparison.OrdinalIgnoreCase)); } }
+        public bool Exists(string key) { return this.Any(t => string.Equals(t.Key, key, System.StringComparison.OrdinalIgnoreCase)); }
 
         public new void Add(ToolBase tool) { base.Add(tool); Changed(); }
         public new void AddRange(IEnumerable<ToolBase> tools) { base.AddRange(tools); Changed(); }

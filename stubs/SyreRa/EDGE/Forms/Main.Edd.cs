@@ -64,6 +64,9 @@ namespace SyreRa.EDGE.Forms
             var tables = efd.Tables.Cast<EddTable>().ToList();
             tables.ForEach(t => { t.Filename = file; t.InitializeLoad(); });
             efd.ReadXml(file, XmlReadMode.IgnoreSchema);
+            // rows loaded without a row id (an EDD made elsewhere) get one, as the rows the tabs add
+            foreach (var t in tables.Where(t => t.Columns.Contains("EDGE_rowID")))
+                foreach (DataRow r in t.Rows) if (r.IsNull("EDGE_rowID") && !efd.IsCommentRow(r)) r["EDGE_rowID"] = Guid.NewGuid().ToString();
             tables.ForEach(t => t.FinalizeLoad());
             ShowEdd(efd);
             EddFile = file;

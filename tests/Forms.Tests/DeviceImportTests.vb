@@ -140,16 +140,39 @@ Public Class DeviceImportTests
     End Sub
 
     Private Shared Function ImportRass(folder As String) As String
+        Dim main As Main = NewMain(folder)
+        Dim tab As New LoggerTab(main, "FieldSample_v1")
+        Assert.True(main.Import(RassFile(folder), "Field Results_Rass"))
+        Return String.Join("; ", tab.Received.Entries.Select(Function(x) x.Model.modelName & " " & x.Time.ToString("yyyy-MM-dd HH:mm") & " " &
+            String.Join(" ", x.Readings.Select(Function(r) r.Name & "=" & r.Value).Concat(x.MetaData.Select(Function(m) m.Name & "=" & m.Value & ":" & m.SampleParam)))))
+    End Function
+
+    ' A RASS file of two days, the Partisol probe model beside it.
+    Private Shared Function RassFile(folder As String) As String
         ProbeManager.ProbesFolder = Path.Combine(folder, "Probes")
         Directory.CreateDirectory(Path.Combine(ProbeManager.ProbesFolder, "Field Results"))
         File.WriteAllText(Path.Combine(ProbeManager.ProbesFolder, "Field Results", "Field Results_Partisol"), "")
-        Dim main As Main = NewMain(folder)
-        Dim tab As New LoggerTab(main, "FieldSample_v1")
-        Dim f As String = DeviceFile(folder, "rass.txt", "!,1,1,""Partisol""", "!,1,2,""Filter ID"",""Actual Start"",""Volume"",""Set Start"",""Average Flow Rate""",
-                                     "!,1,3,""F123"",2024-03-15 10:00,""24.0"",2024-03-15 09:00,16.7", "!,1,3,""F124"",2024-03-16 10:00,""23.5"",2024-03-16 09:00,16.6", "!,1,4,end")
-        Assert.True(main.Import(f, "Field Results_Rass"))
-        Return String.Join("; ", tab.Received.Entries.Select(Function(x) x.Model.modelName & " " & x.Time.ToString("yyyy-MM-dd HH:mm") & " " &
-            String.Join(" ", x.Readings.Select(Function(r) r.Name & "=" & r.Value).Concat(x.MetaData.Select(Function(m) m.Name & "=" & m.Value & ":" & m.SampleParam)))))
+        Return DeviceFile(folder, "rass.txt", "!,1,1,""Partisol""", "!,1,2,""Filter ID"",""Actual Start"",""Volume"",""Set Start"",""Average Flow Rate""",
+                          "!,1,3,""F123"",2024-03-15 10:00,""24.0"",2024-03-15 09:00,16.7", "!,1,3,""F124"",2024-03-16 10:00,""23.5"",2024-03-16 09:00,16.6", "!,1,4,end")
+    End Function
+
+    ' RASS imported on the Field Samples tab: its field chemistry adds the readings as field results of
+    ' the sample selected in the samples grid.
+    <Fact>
+    Public Sub RassReadingsBecomeFieldResultsOfTheSelectedSample()
+        Assert.Equal("S-2,Volume,24.0,2024-03-15 10:00 S-2,Average Flow Rate,16.7,2024-03-15 10:00 S-2,Volume,23.5,2024-03-16 10:00 S-2,Average Flow Rate,16.6,2024-03-16 10:00",
+                     EdgeDomain.Run(AddressOf RassOnTheSelectedSample, FormatCopy("rass-sample")))
+    End Sub
+
+    Private Shared Function RassOnTheSelectedSample(folder As String) As String
+        Dim main As Main = TabFormsTests.Shown(folder, "TabFieldSamples", "MW-1")
+        For Each code In {"S-1", "S-2"}
+            TabFormsTests.Command(main, "&Add record")
+            main.Edd.Tables("FieldSample_v1").Rows(main.Edd.Tables("FieldSample_v1").Rows.Count - 1)("sys_sample_code") = code
+        Next
+        TabFormsTests.Cell(TabFormsTests.All(main.Tabs.SelectedTab).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single(Function(g) g.Name = "gridSamples"), 1, "sys_sample_code")
+        Assert.True(main.Import(RassFile(folder), "Field Results_Rass"))
+        Return String.Join(" ", main.Edd.Tables("FieldResults_v1").Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code") & "," & r("cas_rn") & "," & r("result_value") & "," & CDate(r("result_date")).ToString("yyyy-MM-dd HH:mm")))
     End Function
 
     ' GA2000: the task is chosen from the EDD's tasks and given to the data rows; a second file's unit

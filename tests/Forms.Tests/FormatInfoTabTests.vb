@@ -24,7 +24,7 @@ Public Class FormatInfoTabTests
 
     <Fact>
     Public Sub TabsOfTheFormatMadeByName()
-        Assert.Equal("Location|Forms.TabFieldSamples|Forms.TabInspection|Forms.TabWellConstruction|Sample matrix code|param_value|Injection depth|master|Location_v1|sys_loc_code|<none>",
+        Assert.Equal("Home,Location|Forms.TabFieldSamples|Forms.TabInspection|Forms.TabWellConstruction|Sample matrix code|param_value|Injection depth|master|Location_v1|sys_loc_code|<none>",
                      EdgeDomain.Run(AddressOf Tabs, CopyFormat("tabs")))
     End Sub
 
@@ -35,7 +35,7 @@ Public Class FormatInfoTabTests
         Dim proxy As Func(Of String, SyreRa.EDGE.Data.DataTableProxyMulti) = Function(n) DirectCast(tab(n), GenericForms.Forms.TabGenericProxyMulti).GetProxy
         ' the generic tab of the "field" table Location_v1 shows the table's columns
         Dim location As DataTable = proxy("Location")
-        Return String.Join("|", {main.Tabs.TabPages(0).Name, tab("TabFieldSamples").GetType().FullName, tab("TabInspection").GetType().FullName, tab("TabWellConstruction").GetType().FullName,
+        Return String.Join("|", {main.Tabs.TabPages(0).Name & "," & main.Tabs.TabPages(1).Name, tab("TabFieldSamples").GetType().FullName, tab("TabInspection").GetType().FullName, tab("TabWellConstruction").GetType().FullName,
                                   proxy("Species Sample").Columns("master|SpeciesSample|sample_matrix_code").Caption, proxy("Drill Parameter").Columns("master|DrillParameter|param_value").Caption,
                                   proxy("Injection Process Data").Columns("master|Injection_Pumping|injection_depth").Caption, location.Columns(1).ColumnName,
                                   If(fi.CanCreateITabForm("Unknown"), "made", If(fi.CreateITabForm("Unknown"), "<none>"))})

@@ -115,6 +115,22 @@ Public Class HandlerChecksH2H4Tests
         Return String.Join("|", shown)
     End Function
 
+    ' H2: the host checks the keys as rows are typed: a second sample typed with the code of another shows
+    ' the handler's text for DuplicateEntryError on its code, until another code is typed.
+    <Fact>
+    Public Sub TypedDuplicateKeyShowsTheHandlersText()
+        Assert.Equal("S-1|S-1!This entry is a duplicate.|S-2", EdgeDomain.Run(AddressOf DuplicateCode, Format("h2-key")))
+    End Sub
+
+    Private Shared Function DuplicateCode(folder As String) As String
+        Dim samples As DataTable = Opened(folder).Edd.Tables("FieldSample_v1")
+        Dim first As DataRow = Typed(samples, "sys_loc_code=MW-6", "sys_sample_code=S-1")
+        Dim second As DataRow = Typed(samples, "sys_loc_code=MW-7", "sys_sample_code=S-1")
+        Dim shown As String = Cell(first, "sys_sample_code") & "|" & Cell(second, "sys_sample_code")
+        second("sys_sample_code") = "S-2"
+        Return shown & "|" & Cell(second, "sys_sample_code")
+    End Function
+
     ' H4: with the host's task code option on, a typed start date gives the task the facility code
     ' and start time; a task holding a scheduled task code keeps it; an opened EDD whose task uses a
     ' scheduled code gets ERR137 on it; with the option off nothing is generated.

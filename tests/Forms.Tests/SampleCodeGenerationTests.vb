@@ -49,6 +49,21 @@ Public Class SampleCodeGenerationTests
         Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, Format("h3-" & schema, "sampleid_schema=" & schema) & "|" & rows))
     End Sub
 
+    ' The survey id: operator-state-county-MMddyy-HHmm-frequency-sampler of the typed Survey_Info_v2
+    ' columns; none for a survey whose sample was not taken.
+    <Fact>
+    Public Sub SurveyIdBuiltFromTheSurveyColumns()
+        Assert.Equal("OP12-TX-201-020324-1420-Q-WS9|", EdgeDomain.Run(AddressOf SurveyIds, Format("h3-survey")))
+    End Sub
+
+    Private Shared Function SurveyIds(folder As String) As String
+        Dim surveys As DataTable = Opened(folder).Edd.Tables("Survey_Info_v2")
+        Dim columns() As String = {"operator_id=OP12", "state_code=TX", "county_code=201", "sample_date=2024-02-03 14:20", "sample_frequency=Q", "water_sampler_id=WS9"}
+        Typed(surveys, columns)
+        Typed(surveys, {"no_sample_taken=Y"}.Concat(columns).ToArray())
+        Return String.Join("|", surveys.Rows.Cast(Of DataRow).Select(Function(r) r("sys_sample_code").ToString))
+    End Function
+
     Private Shared Function TypedRows(arg As String) As String
         Dim samples As DataTable = Opened(arg.Split("|"c)(0)).Edd.Tables("FieldSample_v1")
         For Each spec As String In arg.Split("|"c)(1).Split("/"c)

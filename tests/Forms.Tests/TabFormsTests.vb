@@ -8,7 +8,7 @@ Imports Xunit
 ' selected, the host's Edit commands, the tabs' own buttons, cells and boxes typed into.
 Public Class TabFormsTests
 
-    Private Shared Function Shown(folder As String, tab As String, ParamArray locations() As String) As Main
+    Friend Shared Function Shown(folder As String, tab As String, ParamArray locations() As String) As Main
         Dim main As Main = Opened(folder)
         main.Show()
         For Each l As String In locations
@@ -20,7 +20,7 @@ Public Class TabFormsTests
         Return main
     End Function
 
-    Private Shared Function All(parent As Control) As List(Of Control)
+    Friend Shared Function All(parent As Control) As List(Of Control)
         Dim found As New List(Of Control)
         For Each c As Control In parent.Controls
             found.Add(c)
@@ -29,13 +29,13 @@ Public Class TabFormsTests
         Return found
     End Function
 
-    Private Shared Sub Command(main As Main, text As String)
+    Friend Shared Sub Command(main As Main, text As String)
         main.EditMenu.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = text).PerformClick()
         Application.DoEvents()
     End Sub
 
     ' Makes the grid's cell of the EDD column current (selecting its row), optionally typing a value.
-    Private Shared Sub Cell(grid As UltraGrid, row As Integer, column As String, Optional typed As Object = Nothing)
+    Friend Shared Sub Cell(grid As UltraGrid, row As Integer, column As String, Optional typed As Object = Nothing)
         Dim view As DataGridView = grid
         grid.CurrentCell = view.Rows(row).Cells(view.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.Name.EndsWith("|" & column)).Index)
         If typed Is Nothing Then Return

@@ -32,14 +32,41 @@ namespace SyreRa.EDGE
         public bool DefaultDeleteAnswerIsYes { get { return _proxy.DefaultDeleteAnswerIsYes; } set { _proxy.DefaultDeleteAnswerIsYes = value; } }
 
         public DataTableProxyMulti GetProxy() { return _proxy; }
-        public void SetGridSamples(UltraGrid grid) { }
+        private UltraGrid _samples;
+        public void SetGridSamples(UltraGrid grid) { _samples = grid; }
         public int GetRowCount() { return _proxy.Rows.Count; }
         public void Handler_AfterTabSelected(object sender, ITabForm tab, bool isSelf) { _proxy.Handler_AfterTabSelected(sender, tab, isSelf); }
         public bool IsValidToReceiveSensorData(ref string msg) { msg = _proxy.Rows.Count == 0 ? "No sample selected." : null; return _proxy.Rows.Count > 0; }
         public void DisplayData(ref UltraGrid grid, bool flag) { }
         public void MergeData(ref DataRow row, string col, object value) { row[col] = value ?? DBNull.Value; }
-        public void ReceiveSensorData(ref SensorData sd) { }
-        public void ReceiveSensorDataEntry(ref List<SensorDataEntry> sde) { }
+        public void ReceiveSensorData(ref SensorData sd) { var entries = sd.Entries; ReceiveSensorDataEntry(ref entries); }
+
+        /// <summary>A device's readings: one field result per reading (parameter, value, unit, the entry's time), a result
+        /// row of the sample selected (else active) in the samples grid; with no sample there, results without a sample.</summary>
+        public void ReceiveSensorDataEntry(ref List<SensorDataEntry> sde)
+        {
+            var edd = Main.GetInstance().Edd;
+            if (edd == null || !edd.Tables.Contains(TableNameResult)) return;
+            var samples = new List<DataRow> { SelectedSample() };
+            foreach (var entry in sde)
+                foreach (var reading in entry.Readings)
+                {
+                    DataRow result = samples[0] != null ? _proxy.AddRows(ref samples, null, entry.Model.modelName, true)[0] : edd.Tables[TableNameResult].Rows.Add();
+                    result[FieldName_FieldParameter ?? "cas_rn"] = reading.Name;
+                    result["result_value"] = reading.Value;
+                    if (reading.Unit != null) result["result_unit"] = reading.Unit;
+                    if (result.Table.Columns.Contains("result_date")) result["result_date"] = entry.Time;
+                }
+            _proxy.RefreshTable(true);
+        }
+
+        private DataRow SelectedSample()
+        {
+            var samples = _samples == null ? null : _samples.DataSource as DataTableProxyMulti;
+            var row = samples == null ? null : SyreRa.EDGE.Helpers.UltraGridHelper.GetSelectedRowsUltra(_samples).FirstOrDefault() ?? _samples.ActiveRow;
+            DataRow shown = row == null || !(row.ListObject is DataRowView) ? null : ((DataRowView)row.ListObject).Row;
+            return shown == null ? null : samples.GetEddMasterRow(ref shown);
+        }
         public UltraGrid GetChemistryGrid() { return _grid; }
         public void FormReadOnly(bool readOnly) { _grid.ReadOnly = readOnly; }
 

@@ -79,7 +79,7 @@ namespace SyreRa.EDGE.Forms
         /// <summary>One tab per EDD table (after the tab forms), each an editable grid.</summary>
         private void ShowTables()
         {
-            foreach (var page in Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm)).ToList()) Tabs.TabPages.Remove(page);
+            foreach (var page in Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm) && p != HomeTab).ToList()) Tabs.TabPages.Remove(page);
             foreach (DataTable table in Edd.Tables)
             {
                 var page = new TabPage(table.TableName) { Name = table.TableName };
@@ -94,7 +94,16 @@ namespace SyreRa.EDGE.Forms
         // Host services the tab forms call.
         public readonly ucLocationChooser LocationChooser = new ucLocationChooser { Dock = DockStyle.Left, Width = 160 };
         public readonly ucTaskChooserMini TaskChooser = new ucTaskChooserMini();
-        public string EddFile { get; set; }
+        private string _eddFile;
+        public string EddFile { get { return _eddFile; } set { _eddFile = value; ShowHome(); } }
+
+        /// <summary>The host's own Home page (named "Home" in a format's tab order): the format and the open EDD.</summary>
+        public readonly TabPage HomeTab = new TabPage("Home") { Name = "Home" };
+        private void ShowHome()
+        {
+            if (HomeTab.Controls.Count == 0) HomeTab.Controls.Add(new Label { Dock = DockStyle.Fill, Padding = new Padding(12) });
+            HomeTab.Controls[0].Text = "Format: " + (Format == null ? "" : Format.FormatName + " (" + FormatFolder + ")") + "\n\nEDD: " + (EddFile ?? "new, not saved");
+        }
 
         public IApplicationComponentLocationChooser GetLocationChooser() { return LocationChooser; }
         public IApplicationComponentTaskChooser GetTaskChooser() { return TaskChooser; }
@@ -157,12 +166,13 @@ namespace SyreRa.EDGE.Forms
             }
             FillChoosers();
             TabForms.Clear();
-            var tablePages = Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm)).ToArray();
+            var tablePages = Tabs.TabPages.Cast<TabPage>().Where(p => !(p.Tag is ITabForm) && p != HomeTab).ToArray();
             Tabs.TabPages.Clear();
             var provider = Format.FormatInfo as IFormatInfoTabProvider;
             var names = Format.FormatInfo.GetTabOrder().Concat(provider == null ? new List<string>() : provider.GetITabNames()).Concat(Format.Config.Tables["ITab"].Rows.Cast<DataRow>().Select(r => r["name"] as string)).Distinct();
             foreach (string name in names)
             {
+                if (name == HomeTab.Name) { ShowHome(); Tabs.TabPages.Add(HomeTab); continue; }
                 ITabForm tab = null;
                 try { tab = provider != null && provider.CanCreateITabForm(name) ? provider.CreateITabForm(name) : CreateTabForm(name) ?? (provider == null ? null : provider.CreateITabForm(name)); }
                 catch (Exception ex) { GetIntelligentBar().AddLine(name + ": " + ex.GetType().Name + ": " + ex.Message); }
@@ -226,7 +236,13 @@ namespace SyreRa.EDGE.Forms
         private readonly EdpOptions _edpOptions = new EdpOptions();
         private IntelligentBar _intelligentBar;
 
-        public bool EddModified { get; set; }
+        private bool _eddModified;
+        /// <summary>Set by the format's handler as the EDD changes, cleared on New, Open and Save; the title marks a modified EDD with " *".</summary>
+        public bool EddModified
+        {
+            get { return _eddModified; }
+            set { _eddModified = value; string title = Text.EndsWith(" *") ? Text.Substring(0, Text.Length - 2) : Text; if (Text != title + (value ? " *" : "")) Text = title + (value ? " *" : ""); }
+        }
         public EdpOptions GetEdpOptions() { return _edpOptions; }
         public Probes.ProbeManager GetProbeManager() { return new Probes.ProbeManager(); }
         public Format GetFormat() { return Format; }

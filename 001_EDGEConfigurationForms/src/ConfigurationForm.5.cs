@@ -155,7 +155,7 @@ namespace EDGE_Configuration.Forms
                 w.WriteAttributeString(schemaEle, schemaValues[c++]);
             }
             w.WriteAttributeString("xmlns", "xs", null, "http://www.w3.org/2001/XMLSchema");
-            w.WriteAttributeString("xmlns", "edd", null, "http://www.edp-vendor.example/support/edp/ff");
+            w.WriteAttributeString("xmlns", "edd", null, "http://www.syrera.com/support/edp/ff");
 
             foreach (EdgeEnum simType_element in currentEnumerationList)
             {

@@ -1,9 +1,9 @@
 using System;
 using System.IO;
 using System.Linq;
-using System.Reflection;
-using System.Reflection.Emit;
+using System.Windows.Forms;
 using System.Xml;
+using SyreRa.EDGE.Forms;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
 
@@ -36,13 +36,17 @@ public class MigrationTests
     }
 
     [Fact]
-    public void AnOldEnumerationFileIsMergedAndTheFormatReopened()   // C11
+    public void AnOldEnumerationFileIsMergedAndTheFormatReopened()   // C11, twice: the second merge reads the first one's file
     {
         using (var host = new Host())
         {
-            host.Typed.Enqueue(host.Old("EDGE-enum.xml", OldEnum));
-            Assert.True(host.Run(tool => Host.Click(tool, "importButton")));
-            Assert.Equal(new[] { R.msg_CurrentEnumWillBeOverwritten, R.msg_EnumMergeSuccess }, host.Messages);
+            string old = host.Old("EDGE-enum.xml", OldEnum);
+            for (int merge = 1; merge <= 2; merge++)
+            {
+                host.Typed.Enqueue(old);
+                Assert.True(host.Run(tool => Host.Click(tool, "importButton")));
+            }
+            Assert.Equal(new[] { R.msg_CurrentEnumWillBeOverwritten, R.msg_EnumMergeSuccess, R.msg_CurrentEnumWillBeOverwritten, R.msg_EnumMergeSuccess }, host.Messages);
             var doc = new XmlDocument();
             doc.Load(host.File("EDGE-enum.xml"));
             Assert.Equal(new[] { "PCB", "METALS" }, Values(doc, "coc_groups"));
@@ -70,53 +74,62 @@ public class MigrationTests
         }
     }
 
-    /// <summary>C13 writes settings.xml beside the entry program: the tool runs in an "EDGE" domain whose
-    /// entry program is an empty one in a temp folder.</summary>
+    /// <summary>C13 writes settings.xml beside the program: the tool runs in the host window that the
+    /// start (example.exe) opens on a format copy, in an "EDGE" domain whose entry program it is.</summary>
     [Fact]
     public void AnOlderInstallationIsMigrated()   // C13
     {
-        string home = Path.Combine(Path.GetTempPath(), "edge-" + Guid.NewGuid().ToString("N"));
-        Directory.CreateDirectory(home);
-        var start = AppDomain.CurrentDomain.DefineDynamicAssembly(new AssemblyName("start"), AssemblyBuilderAccess.Save, home);
-        var program = start.DefineDynamicModule("start", "start.exe").DefineType("Program");
-        var main = program.DefineMethod("Main", MethodAttributes.Public | MethodAttributes.Static, typeof(void), Type.EmptyTypes);
-        main.GetILGenerator().Emit(OpCodes.Ret);
-        program.CreateType();
-        start.SetEntryPoint(main);
-        start.Save("start.exe");
-        AppDomain domain = AppDomain.CreateDomain("EDGE", null, AppDomain.CurrentDomain.SetupInformation);
+        string start = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "example.exe"), home = Path.GetDirectoryName(start);
+        AppDomainSetup setup = AppDomain.CurrentDomain.SetupInformation;
+        setup.ShadowCopyFiles = "false"; // the program where it is, as the start runs it (the test runner copies the tests elsewhere)
+        AppDomain domain = AppDomain.CreateDomain("EDGE", null, setup);
         var settings = new XmlDocument();
         try
         {
-            domain.ExecuteAssembly(Path.Combine(home, "start.exe"));
-            domain.DoCallBack(MigrateInstallation);
+            domain.DoCallBack(MigrateOnceOpened);
+            domain.ExecuteAssembly(start, new[] { (string)domain.GetData("folder") });
+            Assert.Null(domain.GetData("failed"));
             settings.Load(Path.Combine(home, "settings.xml"));
         }
-        finally { AppDomain.Unload(domain); Directory.Delete(home, true); }
+        finally { AppDomain.Unload(domain); File.Delete(Path.Combine(home, "settings.xml")); File.Delete(Path.Combine(home, "settings.xml.old")); }
         Assert.Equal("6.5", settings.DocumentElement.GetAttribute("version"));
         Assert.Null(settings.SelectSingleNode("//Node[@id='EDGEFormatFile']"));
         Assert.Equal("TabFieldSamples|Location_v1", settings.SelectSingleNode("//Node[@id='EDGE|FormatTabOrder']/@value").Value);
         Assert.Equal("SyreRa.EDGE.BaseForms.ActivityForm", settings.SelectSingleNode("//Node[@id='EDGE|Form']/@value").Value);
     }
 
-    static void MigrateInstallation()
+    /// <summary>In the "EDGE" domain: a format copy and an old installation; once the start's window has
+    /// the format open, Tools' configuration tool migrates it, then the window closes.</summary>
+    static void MigrateOnceOpened()
     {
-        using (var host = new Host())
+        var host = new Host(open: false);
+        string old = Path.GetDirectoryName(host.Old("settings.xml", "<Settings><SyreRa.EDGE.Format><Node id=\"OLD|MRURVF\" value=\"OLD.rvf\"/></SyreRa.EDGE.Format>"
+            + "<SyreRa.EDGE.Forms.Main><Node id=\"EDGEFormatFile\" value=\"OLD.xsd\"/><Node id=\"OLD|FormatTabOrder\" value=\"Field Samples|Location_v1\"/>"
+            + "<Node id=\"OLD|Form\" value=\"EDGE.CustomForms.ActivityForm\"/></SyreRa.EDGE.Forms.Main></Settings>"));
+        host.Old("Formats/EDGE/EDGE-enum.xml", OldEnum);
+        host.Old("Formats/EDGE/EDGE_Config.xml", "<Config><ITab><name>Field Samples</name><caption>Samples</caption></ITab></Config>");
+        File.Copy(host.File("EDGE.rvf"), Path.Combine(old, "Formats/EDGE/EDGE.rvf"));
+        host.Typed.Enqueue(old);
+        AppDomain.CurrentDomain.SetData("folder", host.Folder);
+        var timer = new Timer { Interval = 50 };
+        timer.Tick += (s, e) =>
         {
-            string old = Path.GetDirectoryName(host.Old("settings.xml", "<Settings><SyreRa.EDGE.Format><Node id=\"OLD|MRURVF\" value=\"OLD.rvf\"/></SyreRa.EDGE.Format>"
-                + "<SyreRa.EDGE.Forms.Main><Node id=\"EDGEFormatFile\" value=\"OLD.xsd\"/><Node id=\"OLD|FormatTabOrder\" value=\"Field Samples|Location_v1\"/>"
-                + "<Node id=\"OLD|Form\" value=\"EDGE.CustomForms.ActivityForm\"/></SyreRa.EDGE.Forms.Main></Settings>"));
-            host.Old("Formats/EDGE/EDGE-enum.xml", OldEnum);
-            host.Old("Formats/EDGE/EDGE_Config.xml", "<Config><ITab><name>Field Samples</name><caption>Samples</caption></ITab></Config>");
-            File.Copy(host.File("EDGE.rvf"), Path.Combine(old, "Formats/EDGE/EDGE.rvf"));
-            host.Typed.Enqueue(old);
-            Assert.True(host.Run(tool => Host.Click(tool, "migrateAll")));
-            Assert.Equal(new[] { R.msg_SettingsMigrateSuccess, R.msg_ConfirmMigrate, R.msg_ConfirmMigrateSameDirectory, R.msg_EnumMergeSuccess, R.msg_ConfigMergeSuccess }, host.Messages);
-            var doc = new XmlDocument();
-            doc.Load(host.File("EDGE-enum.xml"));
-            Assert.Equal(new[] { "A", "B" }, Values(doc, "well_types"));
-            Assert.Equal("Samples", host.Main.GetFormat().Config.GetTabCaption("TabFieldSamples"));
-            Assert.True(File.Exists(host.File("EDGE.rvf.bak")));
-        }
+            var main = Application.OpenForms.OfType<Main>().FirstOrDefault(m => m.GetFormat() != null);
+            if (main == null) return;
+            timer.Dispose();
+            try
+            {
+                Assert.True(host.Run(tool => Host.Click(tool, "migrateAll")));
+                Assert.Equal(new[] { R.msg_SettingsMigrateSuccess, R.msg_ConfirmMigrate, R.msg_ConfirmMigrateSameDirectory, R.msg_EnumMergeSuccess, R.msg_ConfigMergeSuccess }, host.Messages);
+                var doc = new XmlDocument();
+                doc.Load(host.File("EDGE-enum.xml"));
+                Assert.Equal(new[] { "A", "B" }, Values(doc, "well_types"));
+                Assert.Equal("Samples", main.GetFormat().Config.GetTabCaption("TabFieldSamples"));
+                Assert.True(File.Exists(host.File("EDGE.rvf.bak")));
+            }
+            catch (Exception ex) { AppDomain.CurrentDomain.SetData("failed", ex.ToString()); }
+            finally { main.Close(); host.Dispose(); }
+        };
+        timer.Start();
     }
 }

@@ -15,17 +15,18 @@ public class SectionTests
     Config SavedConfig(Host host) { return new Config(host.File("EDGE_Config.xml")); }
 
     [Fact]
-    public void TabSettingsAreSavedToTheConfig()   // C2
+    public void TabSettingsAreSavedToTheConfig()   // C2, saved in three sessions: the format reopens on each save
     {
         using (var host = new Host())
         {
-            host.Run(tool =>
-            {
-                Host.Select(tool, "Tabs");
-                DataRow coc = Grid(tool, "ultraGrid1").Select("Name = 'COC_v1'")[0];
-                coc["Tab Caption"] = "Chains"; coc["Form Title"] = "Chains of custody"; coc["Available"] = false; coc["Location Type"] = "MW,SB";
-                Host.Click(tool, "_saveUltraButton");
-            });
+            foreach (var cells in new[] { new object[] { "Tab Caption", "Chains", "Form Title", "Chains of custody" }, new object[] { "Available", false }, new object[] { "Location Type", "MW,SB" } })
+                host.Run(tool =>
+                {
+                    Host.Select(tool, "Tabs");
+                    DataRow coc = Grid(tool, "ultraGrid1").Select("Name = 'COC_v1'")[0];
+                    for (int i = 0; i < cells.Length; i += 2) coc[(string)cells[i]] = cells[i + 1];
+                    Host.Click(tool, "_saveUltraButton");
+                });
             var config = SavedConfig(host);
             Assert.Equal("Chains", config.GetTabCaption("COC_v1"));
             Assert.Equal("Chains of custody", config.GetFormTitleCaption("COC_v1"));

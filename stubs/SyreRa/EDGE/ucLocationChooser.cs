@@ -1,4 +1,4 @@
-// Stand-in for the host's location chooser: a list of the EDD's location rows.
+// Stand-in for the host's location chooser: a list of the EDD's location rows, those the selected tab has errors at marked.
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
@@ -9,7 +9,25 @@ namespace SyreRa.EDGE
     {
         private string _column;
 
-        public ucLocationChooser() { SelectionMode = SelectionMode.MultiExtended; }
+        public ucLocationChooser() { SelectionMode = SelectionMode.MultiExtended; DrawMode = DrawMode.OwnerDrawFixed; }
+
+        private SyreRa.EDGE.Data.IProxyTable _errorTab;
+        /// <summary>The selected tab, asked for each location whether its rows there are in error.</summary>
+        public SyreRa.EDGE.Data.IProxyTable ErrorTab { get { return _errorTab; } set { _errorTab = value; Invalidate(); } }
+
+        /// <summary>A location as listed: its key, marked "!" when the tab has errors there.</summary>
+        public string ItemText(int index)
+        {
+            DataRow row = ((Item)Items[index]).Row;
+            bool live = row.RowState != DataRowState.Deleted && row.RowState != DataRowState.Detached;
+            return (live && _errorTab != null && _errorTab.TabInError(row) ? "! " : "") + Items[index];
+        }
+
+        protected override void OnDrawItem(DrawItemEventArgs e)
+        {
+            e.DrawBackground();
+            if (e.Index >= 0 && e.Index < Items.Count) TextRenderer.DrawText(e.Graphics, ItemText(e.Index), e.Font, e.Bounds, e.ForeColor, TextFormatFlags.Left);
+        }
 
         public void Fill(DataTable locations, string keyColumn)
         {

@@ -52,7 +52,7 @@ namespace SyreRa.EDP
                 DataTable target = targets.Tables[e.Target] ?? targets.Tables.Add(e.Target);
                 foreach (XElement c in e.Columns)
                     if (!target.Columns.Contains((string)c.Attribute("name"))) target.Columns.Add((string)c.Attribute("name"));
-                foreach (DataRow row in source.Rows.Cast<DataRow>().ToList())
+                foreach (DataRow row in source.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted).ToList())
                 {
                     if ((edd as EddFormatDefinition)?.IsCommentRow(row) == true) continue;
                     DataRow t = target.NewRow();

@@ -22,10 +22,11 @@ namespace SyreRa.EDGE.FormatConfig
             Version = "6.6";
             if (File.Exists(file))
             {
-                ReadXml(file);
                 var doc = new XmlDocument();
                 doc.Load(file);
                 if (doc.DocumentElement.HasAttribute("version")) Version = doc.DocumentElement.GetAttribute("version");
+                doc.DocumentElement.RemoveAttribute("version"); // the file's version, not a table: the root stays the data set
+                ReadXml(new XmlNodeReader(doc));
             }
             Table("ITab", "name", "caption", "formtitle", "visible", "holetypes");
             Table("Caption", "default", "custom");

@@ -65,6 +65,7 @@ namespace SyreRa.EDGE.Forms
             tables.ForEach(t => { t.Filename = file; t.InitializeLoad(); });
             efd.ReadXml(file, XmlReadMode.IgnoreSchema);
             tables.ForEach(t => t.FinalizeLoad());
+            efd.AcceptChanges(); // a loaded EDD has no pending changes
             ShowEdd(efd);
             EddFile = file;
         }
@@ -96,6 +97,7 @@ namespace SyreRa.EDGE.Forms
             var args = new EventArgsEdd(Edd, Format.Rvf);
             foreach (var tab in TabForms) Call(tab, "BeforeEddSave", () => tab.Handler_BeforeEddSave(this, args));
             Edd.WriteXml(file);
+            Edd.AcceptChanges(); // nor has a saved one
             EddFile = file;
             EddModified = false;
         }

@@ -1,6 +1,7 @@
 // Stand-in for the host main window's Sign & Submit command: the format info prepares a copy of the
 // EDD (the open EDD stays as it is), then the format package's SignSubmit dialog signs it and saves
 // or submits it.
+using System.Data;
 using System.Windows.Forms;
 using SyreRa.EDP;
 
@@ -18,6 +19,8 @@ namespace SyreRa.EDGE.Forms
             Validate();
             var edd = new EddFormatDefinition(Edd.Filename) { CustomHandler = Edd.CustomHandler, CommentIndicator = Edd.CommentIndicator };
             edd.Merge(Edd);
+            edd.AcceptChanges(); // the rows the EDD shows, each new to the copy (the preparation deletes them at once)
+            foreach (DataTable t in edd.Tables) foreach (DataRow r in t.Rows) r.SetAdded();
             bool loadEdp = false;
             if (!Format.FormatInfo.PrepareForSignAndSubmit(ref edd, ref loadEdp)) return;
             using (var dialog = (Form)System.Activator.CreateInstance(Format.FormatInfo.GetType().Assembly.GetType("SignSubmit", true), edd))

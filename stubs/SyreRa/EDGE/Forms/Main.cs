@@ -219,6 +219,7 @@ namespace SyreRa.EDGE.Forms
         {
             if (_opening) return;
             var selected = Tabs.SelectedTab == null ? null : Tabs.SelectedTab.Tag as ITabForm;
+            LocationChooser.ErrorTab = selected as SyreRa.EDGE.Data.IProxyTable; // the locations the tab has errors at are marked
             if (selected != null) foreach (var tab in TabForms) Call(tab, "AfterTabSelected", () => tab.Handler_AfterTabSelected(this, selected));
         }
 

@@ -68,6 +68,7 @@ namespace SyreRa.EDGE.Forms
             foreach (var t in tables.Where(t => t.Columns.Contains("EDGE_rowID")))
                 foreach (DataRow r in t.Rows) if (r.IsNull("EDGE_rowID") && !efd.IsCommentRow(r)) r["EDGE_rowID"] = Guid.NewGuid().ToString();
             tables.ForEach(t => t.FinalizeLoad());
+            efd.AcceptChanges(); // a loaded EDD has no pending changes
             ShowEdd(efd);
             EddFile = file;
         }
@@ -99,6 +100,7 @@ namespace SyreRa.EDGE.Forms
             var args = new EventArgsEdd(Edd, Format.Rvf);
             foreach (var tab in TabForms) Call(tab, "BeforeEddSave", () => tab.Handler_BeforeEddSave(this, args));
             Edd.WriteXml(file);
+            Edd.AcceptChanges(); // nor has a saved one
             EddFile = file;
             EddModified = false;
         }

@@ -91,12 +91,13 @@ Public Class EdpModeTests
             Function(c) Column(main.Edd.Tables(c.Split("."c)(0)), c.Split("."c)(1)))) & "|shown " & Shown(main)
     End Function
 
-    ' What the window shows of the EDD: the location list and the field samples tab's samples.
+    ' What the window shows of the EDD: the location list, the field samples tab's samples and the tabs' errors on opening it.
     Private Shared Function Shown(main As Main) As String
         Dim samples As System.Windows.Forms.DataGridView = main.Tabs.TabPages("TabFieldSamples").Controls.Find("gridSamples", True).Single()
         Dim code As Integer = samples.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn).Single(Function(c) c.Name.EndsWith("|sys_sample_code")).Index
         Return String.Join(",", main.LocationChooser.Items.Cast(Of Object)) & " " &
-            String.Join(",", samples.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(code).Value))
+            String.Join(",", samples.Rows.Cast(Of System.Windows.Forms.DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(code).Value)) &
+            String.Concat(main.GetIntelligentBar().Items.Cast(Of String)().Where(Function(l) l.Contains("EddOpen")))
     End Function
 
     ' H16: COC and sample ids of EDD rows: from the package's tables, from the database, -1 when

@@ -64,13 +64,18 @@ namespace SyreRa.EDGE.Forms
             var tables = efd.Tables.Cast<EddTable>().ToList();
             tables.ForEach(t => { t.Filename = file; t.InitializeLoad(); });
             efd.ReadXml(file, XmlReadMode.IgnoreSchema);
-            // rows loaded without a row id (an EDD made elsewhere) get one, as the rows the tabs add
-            foreach (var t in tables.Where(t => t.Columns.Contains("EDGE_rowID")))
-                foreach (DataRow r in t.Rows) if (r.IsNull("EDGE_rowID") && !efd.IsCommentRow(r)) r["EDGE_rowID"] = Guid.NewGuid().ToString();
+            GiveRowIds(efd);
             tables.ForEach(t => t.FinalizeLoad());
             efd.AcceptChanges(); // a loaded EDD has no pending changes
             ShowEdd(efd);
             EddFile = file;
+        }
+
+        /// <summary>Rows loaded without a row id (an EDD made elsewhere, a pre-sampling EDD) get one, as the rows the tabs add.</summary>
+        private static void GiveRowIds(EddFormatDefinition efd)
+        {
+            foreach (var t in efd.Tables.Cast<DataTable>().Where(t => t.Columns.Contains("EDGE_rowID")))
+                foreach (DataRow r in t.Rows) if (r.IsNull("EDGE_rowID") && !efd.IsCommentRow(r)) r["EDGE_rowID"] = Guid.NewGuid().ToString();
         }
 
         /// <summary>The EDD in the window: the tabs are told before and after it opens, the table grids and

@@ -141,6 +141,7 @@ namespace SyreRa.EDGE.Forms
         {
             EddFormatDefinition efd = ConnectedEdd();
             string name = efd.CustomHandler.PopulatePreSamplingEdd(efd, efd.package, taskCode, fieldOrLab);
+            GiveRowIds(efd);
             ShowEdd(efd);
             EddModified = true;
             Text = "EDGE - " + name;

@@ -10,17 +10,17 @@ Imports Edp = EdpModeTests
 Public Class MapCallbackTests
 
     ' Every entry of the map runs on an EDD with a bare row (a location only) in each of the map's
-    ' source tables; the callbacks that need a date, a logger series or the facility's name fail on
-    ' such a row, and the runner reports them.
+    ' source tables (those the format has); the callbacks that need a date, a logger series, a value or
+    ' the facility's name fail on such a row, and the runner reports them.
     <Fact>
     Public Sub EveryEntryRuns()
-        Assert.Equal("GetBatteryVoltageSeriesId,GetCalibrationDate,GetFacilityFolderName,GetFilePlaceCode,GetLiveFieldGWElevation,GetSolinstDate,GetWaterLevelDate",
+        Assert.Equal("GetCalibrationDate,GetFacilityFolderName,GetFilePlaceCode,GetLiquidLimit,GetLiveFieldGWElevation,GetNewLoggerSeriesId,GetSolinstDate,GetWaterLevelDate",
                      EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
     End Sub
 
     Private Shared Function Everything(folder As String) As String
         Dim main As Main = Edp.Host(folder, 81)
-        For Each t As DataTable In New EddMap(main.Edd).Entries.Select(Function(e) main.Edd.Tables(e.Source)).Distinct()
+        For Each t As DataTable In New EddMap(main.Edd).Entries.Select(Function(e) main.Edd.Tables(e.Source)).Where(Function(s) s IsNot Nothing).Distinct()
             If t.TableName = "Lithology_field_geo" Then
                 Typed(t, "sys_loc_code", "MW-81", "Depth", 1, "End_Depth", 2)
             ElseIf t.TableName = "WellConstruction_v1" Then
@@ -43,32 +43,45 @@ Public Class MapCallbackTests
     ' database's table after RunEDP's commit, or of the format's table after the device conversion).
     ' Rules: a soil-gas reading counts only with a parameter code (H2S has none in the format's rt_soil_gas_param_type) and its unit comes
     ' from the "#Unit_Row" row; with "CHOSEN 1" set the reading is blanked but still reported; the
-    ' inspection code is the column name and form id; the species COLLECTED_BY row needs a sampler.
+    ' inspection code is the column name and form id; the species COLLECTED_BY row needs a sampler; a
+    ' bottle's COC is committed once, under the database's id or a new one from its sequence; a
+    ' well row carries its location and needs it loaded (none for one not to update, edge_update_yn N);
+    ' a field result's test takes the format's st_config method and column number.
     <Theory>
     <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
-    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5/")>
+    <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5")>
     <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;H2S=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/SG-1,,,")>
     <InlineData(94, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CHOSEN 1=Y", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,,%/SG-1,,,")>
     <InlineData(85, "", "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
     <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
-    <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "facility_id", "87/87/87/87")>
-    <InlineData(88, "", "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88///")>
+    <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "param_value", "JS")>
+    <InlineData(88, "", "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88")>
     <InlineData(89, "", "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
     <InlineData(90, "", "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)/")>
     <InlineData(91, "", "", "FieldSample_v1", "sys_loc_code=MW-1;pH=7.2", "dt_field_result", "ph", "7.2")>
     <InlineData(92, "", "delete from dt_sample where facility_id = 92; insert into dt_sample (facility_id, sys_sample_code, sys_loc_code, sample_date) values (92, 'S-92', 'MW-92', '2024-03-15 10:00')",
-        "field_logger_data", "sys_loc_code=MW-92;Date=2024-03-15;Time=08:00;EC=350", "dt_result", "cas_rn,result_value,result_unit", "EC,350,/Turbidity,,/,,")>
+        "field_logger_data", "sys_loc_code=MW-92;Date=2024-03-15;Time=08:00;EC=350", "dt_result", "cas_rn,result_value,result_unit", "EC,350,")>
     <InlineData(95, "", "delete from dt_sample where facility_id = 95; delete from dt_test where facility_id = 95; " &
         "insert into dt_sample (facility_id, sample_id, sys_sample_code, sys_loc_code, sample_date, start_depth) values (95, 9501, 'S-95', 'MW-95', '2024-03-15 08:00', 2); " &
         "insert into dt_test (facility_id, test_id, sample_id, analysis_date) values (95, 9502, 9501, '2024-03-15 08:00')",
-        "field_logger_data", "sys_loc_code=MW-95;Date=2024-03-15 08:00;depth=2", "dt_result", "data_logger_test_id", "/9502")>
+        "field_logger_data", "sys_loc_code=MW-95;Date=2024-03-15 08:00;depth=2", "dt_result", "data_logger_test_id", "9502")>
+    <InlineData(97, "", "", "FieldResults_v1", "sys_loc_code=MW-97;cas_rn=PH;result_value=6.9;Calibration_Date=2024-05-01;Calibration_Time=08:00", "dt_field_result",
+        "result_value,result_numeric,calibration_date", "6.9,6.9,2024-05-01 08:00:00/,,")>
+    <InlineData(98, "", "delete from dt_location where facility_id = 98", "Location_v1", "sys_loc_code=MW-1;Is_Well_YN=Y;top_casing_elev=212.5|sys_loc_code=MW-2;Is_Well_YN=Y;top_casing_elev=205.75;edge_update_yn=N|sys_loc_code=MW-3;top_casing_elev=208.25",
+        "dt_well", "sys_loc_code,top_casing_elev", "MW-1,212.5")>
+    <InlineData(99, "", "delete from dt_sample where facility_id = 99; delete from st_config; insert into dt_sample (facility_id, sample_id, sys_sample_code) values (99, 9901, 'S-99'); " &
+        "insert into st_config values ('SyreRa.EDP.Formats', 'EDGE', 'column', 'analytic_method', 'FLD-99'), ('SyreRa.EDP.Formats', 'EDGE', 'column', 'column_number', '3')",
+        "FieldResults_v1", "sys_sample_code=S-99;cas_rn=PH;result_date=2024-05-01 08:00", "dt_test", "sample_id,analytic_method,analysis_date,column_number", "9901,FLD-99,2024-05-01 08:00:00,3")>
+    <InlineData(96, "", "delete from dt_sample where facility_id = 96; insert into dt_chain_of_custody values (96, 9601, 'COC-96A'); insert into dt_sample (facility_id, sample_id, sys_sample_code) values (96, 9602, 'S-96')",
+        "ContractMagSPM_Bottles", "chain_of_custody=COC-96A;sys_sample_code=S-96;method_analyte_group_code=MAG-A|chain_of_custody=COC-96C;sys_sample_code=S-96;method_analyte_group_code=MAG-C",
+        "dt_chain_of_custody", "chain_of_custody, case chain_of_custody_id when 9601 then 'database' when (select last_value from coc_seq) then 'new' end", "COC-96A,database/COC-96C,new")>
     <InlineData(93, "", "delete from dt_logger where facility_id = 93; delete from dt_logger_series where logger_id = '9301'; delete from dt_measure_datum where facility_id = 93; " &
         "insert into dt_logger values (93, 9301, 'GK-93', 'MW-93'); insert into dt_measure_datum values (93, 'MW-93', '2024-01-01', 100); " &
         "insert into dt_logger_series (facility_id, logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values (93, '9301', 'TRANSDUCER_A', 12, 'MW-93', '1', '2', '3', '4', '5')",
         "Geokon_4500", "datalogger_id=GK-93;date=2024-03-15 08:00;pressure_transducer_a=5.1;pressure_transducer_a_temp=20", "dt_logger_datum", "count(*)", "1")>
     Public Sub FamilyMapsItsRows(facility As Integer, setting As String, fixture As String, table As String, rows As String, target As String, columns As String, expected As String)
-        If fixture <> "" Then Edp.Db(fixture)
         If target.StartsWith("dt_") Then Edp.Db("delete from " & target & Where(target, facility))
+        If fixture <> "" Then Edp.Db(fixture)
         Dim settings() As String = If(setting = "", {}, {setting})
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Family, String.Join("^", Edp.FormatWith(settings), facility, table, rows, target, columns)))
     End Sub

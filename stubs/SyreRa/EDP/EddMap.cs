@@ -1,7 +1,8 @@
 // Stand-in for the host's EDD map runner: reads the format's map (<format>-map.xml beside the schema)
 // and, for each entry, makes one target row for each source row whose condition (a handler function
-// called by name with (eddRow[, targetRow])) is True, comment rows left out; the row's columns come from source columns or
-// from value functions called the same way, remapped through the handler's RemapCode where asked.
+// called by name with (eddRow[, targetRow]) and the texts written after the name, "Name(text, ...)") is True, comment
+// rows left out; the row's columns come from source columns or from value functions called the same way, remapped
+// through the handler's RemapCode where asked. A row that gets no value is not made.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -35,10 +36,15 @@ namespace SyreRa.EDP
             foreach (var c in new[] { "table", "row", "column", "error" }) Errors.Columns.Add(c);
         }
 
-        private object Call(EddCustomHandler handler, string name, DataRow eddRow, DataRow targetRow)
+        /// <summary>Calls "Name" or "Name(text, ...)": the handler's function of that name that takes the
+        /// rows (eddRow[, targetRow]), then the texts given.</summary>
+        private object Call(EddCustomHandler handler, string call, DataRow eddRow, DataRow targetRow)
         {
-            MethodInfo m = handler.GetType().GetMethod(name, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase);
-            return m.Invoke(handler, m.GetParameters().Length == 1 ? new object[] { eddRow } : new object[] { eddRow, targetRow });
+            string[] args = call.TrimEnd(')').Split('(', ',').Select(a => a.Trim()).ToArray();
+            Func<MethodInfo, int> rows = x => x.GetParameters().Length - args.Length + 1;
+            MethodInfo m = handler.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance).First(x => x.Name.Equals(args[0], StringComparison.OrdinalIgnoreCase) &&
+                (rows(x) == 1 || rows(x) == 2) && x.GetParameters().Select((p, i) => p.ParameterType == (i < rows(x) ? typeof(DataRow) : typeof(string))).All(t => t));
+            return m.Invoke(handler, new object[] { eddRow, targetRow }.Take(rows(m)).Concat(args.Skip(1)).ToArray());
         }
 
         /// <summary>Runs the entries on the EDD's rows; each target row is added to its table in targets
@@ -66,8 +72,11 @@ namespace SyreRa.EDP
                             callback = (string)c.Attribute("value") ?? (string)c.Attribute("source");
                             object v = c.Attribute("value") != null ? Call(handler, callback, row, t) : row[callback];
                             if (c.Attribute("remap") != null) v = handler.Remap(v, callback, row, name, t);
-                            t[name] = v ?? DBNull.Value;
+                            // empty text is no value; a date goes into a text column as the commit writes dates
+                            if ("".Equals(v)) v = null;
+                            t[name] = v is DateTime && target.Columns[name].DataType == typeof(string) ? ((DateTime)v).ToString("yyyy-MM-dd HH:mm:ss") : v ?? DBNull.Value;
                         }
+                        if (e.Columns.All(c => t.IsNull((string)c.Attribute("name")))) continue; // a blank row is not made
                         callback = "insert";
                         target.Rows.Add(t);
                         commit?.Invoke(t);

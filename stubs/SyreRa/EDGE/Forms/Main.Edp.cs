@@ -103,14 +103,15 @@ namespace SyreRa.EDGE.Forms
         }
 
         /// <summary>Inserts a mapped row into the database table of its name (values as parameters whose
-        /// type the database infers from the column), on the connection's facility where the table has one.</summary>
+        /// type the database infers from the column), on the connection's facility where the table has one;
+        /// not again when the table already holds its key. The row takes the values the database gives it (its new id).</summary>
         private void Insert(DataRow row)
         {
             if (row.Table.Columns.Contains("facility_id") && row.IsNull("facility_id")) row["facility_id"] = Connection.FacilityId;
             var cols = row.Table.Columns.Cast<DataColumn>().Where(c => !row.IsNull(c)).ToList();
             IDbCommand cmd = Connection.CreateCommand();
-            cmd.CommandText = "insert into " + row.Table.TableName + (cols.Count == 0 ? " default values" : " (" + string.Join(", ", cols.Select(c => c.ColumnName)) +
-                ") values (" + string.Join(", ", cols.Select((c, i) => "@p" + i)) + ")");
+            cmd.CommandText = "insert into " + row.Table.TableName + " (" + string.Join(", ", cols.Select(c => c.ColumnName)) +
+                ") values (" + string.Join(", ", cols.Select((c, i) => "@p" + i)) + ") on conflict do nothing returning *";
             for (int i = 0; i < cols.Count; i++)
             {
                 var p = (Npgsql.NpgsqlParameter)cmd.CreateParameter();
@@ -121,7 +122,10 @@ namespace SyreRa.EDGE.Forms
                 cmd.Parameters.Add(p);
             }
             Connection.Open();
-            cmd.ExecuteNonQuery();
+            using (IDataReader r = cmd.ExecuteReader())
+                if (r.Read())
+                    for (int i = 0; i < r.FieldCount; i++)
+                        if (row.Table.Columns.Contains(r.GetName(i)) && row.IsNull(r.GetName(i))) row[r.GetName(i)] = r.GetValue(i);
         }
 
         /// <summary>Converts the open (device) EDD: the map's entries whose targets are tables of the

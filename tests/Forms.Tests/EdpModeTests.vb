@@ -265,6 +265,37 @@ Public Class EdpModeTests
         Return Column(main.RunEDP().package.Tables("dt_field_result"), "geography").Replace(",", "") ' no geography committed
     End Function
 
+    ' An ordinary EDD checked and loaded: a riser without a diameter, a field result without a
+    ' calibration date, a purge row, a lab result and a survey sample with its date and time commit
+    ' with no error; the result lands under the test the commit made, and no committed row holds only
+    ' the callbacks' "none" answers.
+    <Fact>
+    Public Sub OrdinaryEddLoadsWithoutErrors()
+        Db("delete from dt_sample where facility_id = 70; delete from dt_test where facility_id = 70; delete from dt_result where facility_id = 70")
+        Assert.Equal("EDP errors (0)|6.7|2024-06-03 09:30:00|7439-92-1 True, True|", EdgeDomain.Run(AddressOf Ordinary, FormatWith()))
+    End Sub
+
+    Private Shared Function Ordinary(folder As String) As String
+        Dim main As Main = Host(folder, 70)
+        Dim edd As String = Path.Combine(folder, "ordinary.xml")
+        File.WriteAllText(edd, "<EDGE><FieldSample_v1><sys_sample_code>MW-1-0603</sys_sample_code><sys_loc_code>MW-1</sys_loc_code><sample_date>2024-06-03T09:30:00</sample_date></FieldSample_v1>" &
+            "<FieldResults_v1><sys_sample_code>MW-1-0603</sys_sample_code><sys_loc_code>MW-1</sys_loc_code><cas_rn>PH</cas_rn><result_value>6.7</result_value><result_unit>SU</result_unit></FieldResults_v1>" &
+            "<WaterLevel_Purge><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>MW-1-0603</sys_sample_code><water_level_depth>7.25</water_level_depth></WaterLevel_Purge>" &
+            "<TestResults_v1><sys_sample_code>MW-1-0603</sys_sample_code><cas_rn>7439-92-1</cas_rn><lab_anl_method_name>6010B</lab_anl_method_name><analysis_date>2024-06-10T00:00:00</analysis_date></TestResults_v1>" &
+            "<WellConstruction_v1><sys_loc_code>MW-1</sys_loc_code><segment_type>SOLID_WELL_RISER</segment_type><start_depth>0</start_depth><end_depth>10</end_depth></WellConstruction_v1>" &
+            "<Survey_Info_v2><operator_id>OP7</operator_id><sample_date>2024-06-03</sample_date><sample_time>09:30</sample_time><sys_sample_code>OP7-97</sys_sample_code></Survey_Info_v2></EDGE>")
+        main.OpenEdd(edd)
+        Dim efd As EddFormatDefinition = main.RunEDP()
+        Dim db As New DataSet()
+        main.Connection.Fill(db, "survey", "select sample_date from dt_sample where facility_id = 70 and sys_sample_code = 'OP7-97'")
+        main.Connection.Fill(db, "lab", "select cas_rn, test_id in (select test_id from dt_test where facility_id = 70) from dt_result where facility_id = 70")
+        Dim none As IEnumerable(Of DataRow) = efd.package.Tables.Cast(Of DataTable).SelectMany(Function(t) t.Rows.Cast(Of DataRow)).Where(
+            Function(r) r.RowState = DataRowState.Added AndAlso r.ItemArray.Where(Function(v) v.ToString <> "" AndAlso Not v.Equals(70)).All(Function(v) {"-1", "0", "-0"}.Contains(v.ToString)))
+        Return main.Tabs.TabPages(0).Text & "|" & String.Join(",", efd.package.Tables("dt_field_result").Rows.Cast(Of DataRow).Where(Function(r) r.RowState = DataRowState.Added AndAlso Not r.IsNull("result_value")).Select(Function(r) r("result_value"))) & "|" &
+            CDate(db.Tables("survey").Rows(0)(0)).ToString("yyyy-MM-dd HH:mm:ss") & "|" & String.Join(",", db.Tables("lab").Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1))) & "|" &
+            String.Join(",", none.Select(Function(r) r.Table.TableName))
+    End Function
+
     ' coc_export: "coc_analysis" keeps the COC tables as loaded, "coc_only" keeps only COC_v1, any
     ' other value blanks all three (rows left in COC_v1, COC_Analysis_v1, ContractMagSPM_Bottles).
     <Theory>

@@ -10,11 +10,11 @@ Imports Edp = EdpModeTests
 Public Class MapCallbackTests
 
     ' Every entry of the map runs on an EDD with a bare row (a location only) in each of the map's
-    ' source tables (those the format has); the callbacks that need a date, a logger series, a value or
-    ' the facility's name fail on such a row, and the runner reports them.
+    ' source tables (those the format has); each callback runs only where its check finds its data, so
+    ' on such rows only the one that needs the facility's name fails, and the runner reports it.
     <Fact>
     Public Sub EveryEntryRuns()
-        Assert.Equal("GetCalibrationDate,GetFacilityFolderName,GetFilePlaceCode,GetLiquidLimit,GetLiveFieldGWElevation,GetNewLoggerSeriesId,GetSolinstDate,GetWaterLevelDate",
+        Assert.Equal("GetFacilityFolderName",
                      EdgeDomain.Run(AddressOf Everything, Edp.FormatWith()))
     End Sub
 
@@ -48,7 +48,7 @@ Public Class MapCallbackTests
     ' well row carries its location and needs it loaded (none for one not to update, edge_update_yn N);
     ' a field result's test takes the format's st_config method and column number.
     <Theory>
-    <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12/,")>
+    <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12")>
     <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5")>
     <InlineData(84, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;H2S=0.5", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,1.5,%/SG-1,,,")>
     <InlineData(94, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CHOSEN 1=Y", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,,%/SG-1,,,")>
@@ -56,8 +56,8 @@ Public Class MapCallbackTests
     <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
     <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "param_value", "JS")>
     <InlineData(88, "", "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88")>
-    <InlineData(89, "", "", "WaterLevel_Purge", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
-    <InlineData(90, "", "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)/")>
+    <InlineData(89, "", "", "Well_Redevelopment", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
+    <InlineData(90, "", "", "FieldResults_v1", "sys_loc_code=MW-1;geo_data=latitude: 45.5; longitude: -93.25; altitude: 10; distance: 3", "dt_field_result", "geography", "POINT (-93.25 45.5 10 3)")>
     <InlineData(91, "", "", "FieldSample_v1", "sys_loc_code=MW-1;pH=7.2", "dt_field_result", "ph", "7.2")>
     <InlineData(92, "", "delete from dt_sample where facility_id = 92; insert into dt_sample (facility_id, sys_sample_code, sys_loc_code, sample_date) values (92, 'S-92', 'MW-92', '2024-03-15 10:00')",
         "field_logger_data", "sys_loc_code=MW-92;Date=2024-03-15;Time=08:00;EC=350", "dt_result", "cas_rn,result_value,result_unit", "EC,350,")>
@@ -66,7 +66,7 @@ Public Class MapCallbackTests
         "insert into dt_test (facility_id, test_id, sample_id, analysis_date) values (95, 9502, 9501, '2024-03-15 08:00')",
         "field_logger_data", "sys_loc_code=MW-95;Date=2024-03-15 08:00;depth=2", "dt_result", "data_logger_test_id", "9502")>
     <InlineData(97, "", "", "FieldResults_v1", "sys_loc_code=MW-97;cas_rn=PH;result_value=6.9;Calibration_Date=2024-05-01;Calibration_Time=08:00", "dt_field_result",
-        "result_value,result_numeric,calibration_date", "6.9,6.9,2024-05-01 08:00:00/,,")>
+        "result_value,result_numeric,calibration_date", "6.9,6.9,2024-05-01 08:00:00")>
     <InlineData(98, "", "delete from dt_location where facility_id = 98", "Location_v1", "sys_loc_code=MW-1;Is_Well_YN=Y;top_casing_elev=212.5|sys_loc_code=MW-2;Is_Well_YN=Y;top_casing_elev=205.75;edge_update_yn=N|sys_loc_code=MW-3;top_casing_elev=208.25",
         "dt_well", "sys_loc_code,top_casing_elev", "MW-1,212.5")>
     <InlineData(99, "", "delete from dt_sample where facility_id = 99; delete from st_config; insert into dt_sample (facility_id, sample_id, sys_sample_code) values (99, 9901, 'S-99'); " &

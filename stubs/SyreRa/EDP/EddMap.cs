@@ -1,7 +1,8 @@
 // Stand-in for the host's EDD map runner: reads the format's map (<format>-map.xml beside the schema)
 // and, for each entry, makes one target row for each source row whose condition (a handler function
 // called by name with (eddRow[, targetRow]) and the texts written after the name, "Name(text, ...)") is True, comment
-// rows left out; the row's columns come from source columns or from value functions called the same way, remapped
+// rows left out; the row's columns (each under its own condition where written) come from source columns, texts or
+// value functions called the same way, remapped
 // through the handler's RemapCode where asked. A row that gets no value is not made.
 using System;
 using System.Collections.Generic;
@@ -69,8 +70,9 @@ namespace SyreRa.EDP
                         foreach (XElement c in e.Columns)
                         {
                             string name = (string)c.Attribute("name");
-                            callback = (string)c.Attribute("value") ?? (string)c.Attribute("source");
-                            object v = c.Attribute("value") != null ? Call(handler, callback, row, t) : row[callback];
+                            if (c.Attribute("condition") != null && !Convert.ToBoolean(Call(handler, callback = (string)c.Attribute("condition"), row, t))) continue;
+                            callback = (string)c.Attribute("value") ?? (string)c.Attribute("source") ?? name;
+                            object v = c.Attribute("value") != null ? Call(handler, callback, row, t) : c.Attribute("text") != null ? (string)c.Attribute("text") : row[callback];
                             if (c.Attribute("remap") != null) v = handler.Remap(v, callback, row, name, t);
                             // empty text is no value; a date goes into a text column as the commit writes dates
                             if ("".Equals(v)) v = null;

@@ -90,6 +90,7 @@ ALTER TABLE dt_file ADD COLUMN file_type text;
 CREATE TABLE dt_test (facility_id int, test_id int PRIMARY KEY DEFAULT nextval('id_seq'), sample_id int, analytic_method text, analysis_date text, fraction text,
   test_type text, column_number text, biological_intent text, taxon text);
 ALTER TABLE dt_field_result ADD COLUMN end_date text;
+ALTER TABLE dt_field_result ADD COLUMN cas_rn text;
 -- SQL Server compares text with a bigint parameter by converting; so does this operator.
 CREATE FUNCTION text_eq_bigint(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS $$ SELECT $1 = $2::text $$;
 CREATE OPERATOR = (LEFTARG = text, RIGHTARG = bigint, FUNCTION = text_eq_bigint);

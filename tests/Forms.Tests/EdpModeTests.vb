@@ -296,6 +296,33 @@ Public Class EdpModeTests
             String.Join(",", none.Select(Function(r) r.Table.TableName))
     End Function
 
+    ' A lake result goes under a test of its method and sample with its CAS number and chemical name; a
+    ' stream's tube and colour readings and a lake observation under tests of their own keys.
+    <Fact>
+    Public Sub LakeAndStreamEddLoadsUnderTheirTests()
+        Db("delete from dt_sample where facility_id = 82; delete from dt_test where facility_id = 82; delete from dt_result where facility_id = 82; delete from dt_field_result where facility_id = 82")
+        Db("delete from rt_analyte where cas_rn = 'PB82'; insert into rt_analyte values ('PB82', 'Lead')")
+        Assert.Equal("EDP errors (0)|PB82:6010B:S-1|Lead|8025:20,FLD TTUBE60:40|6010B ,8025 2024-06-03 11:00:00,FLD 2024-06-03 11:00:00,FLD TTUBE60 2024-06-03 11:00:00",
+                     EdgeDomain.Run(AddressOf LakeAndStream, FormatWith()))
+    End Sub
+
+    Private Shared Function LakeAndStream(folder As String) As String
+        Dim main As Main = Host(folder, 82)
+        Dim edd As String = Path.Combine(folder, "lake.xml")
+        Dim taken As String = "<sys_sample_code_field>S-1-F</sys_sample_code_field><DateTaken>2024-06-03</DateTaken><TimeTaken>11:00</TimeTaken>"
+        File.WriteAllText(edd, "<EDGE><FieldSample_v1><sys_sample_code>S-1</sys_sample_code><ActivityIdentifier>S-1</ActivityIdentifier><CAS_rn>PB82</CAS_rn><ResultMeasureValue>5</ResultMeasureValue><ResultAnalyticalMethodIdentifier>6010B</ResultAnalyticalMethodIdentifier></FieldSample_v1>" &
+            "<FieldSample_v1><sys_sample_code>S-1-F</sys_sample_code></FieldSample_v1><LakeFieldObsrv><sys_sample_code>S-1</sys_sample_code>" & taken & "</LakeFieldObsrv>" &
+            "<StreamFieldObsrv>" & taken & "<Transparency60>40</Transparency60><Color_PCU>20</Color_PCU></StreamFieldObsrv></EDGE>")
+        main.OpenEdd(edd)
+        main.RunEDP()
+        Dim db As New DataSet()
+        main.Connection.Fill(db, "result", "select r.cas_rn || ':' || t.analytic_method || ':' || s.sys_sample_code from dt_result r join dt_test t on t.test_id = r.test_id join dt_sample s on s.sample_id = t.sample_id where r.facility_id = 82")
+        main.Connection.Fill(db, "name", "select chemical_name from dt_field_result where facility_id = 82 and chemical_name is not null")
+        main.Connection.Fill(db, "reading", "select t.analytic_method || ':' || x.result_value from dt_field_result x join dt_test t on t.test_id::text in (x.test_idtt60, x.test_idcolor) where x.facility_id = 82 order by 1")
+        main.Connection.Fill(db, "test", "select analytic_method || ' ' || coalesce(analysis_date, '') from dt_test where facility_id = 82 order by 1")
+        Return main.Tabs.TabPages(0).Text & "|" & String.Join("|", {"result", "name", "reading", "test"}.Select(Function(n) String.Join(",", db.Tables(n).Rows.Cast(Of DataRow).Select(Function(r) r(0)))))
+    End Function
+
     ' coc_export: "coc_analysis" keeps the COC tables as loaded, "coc_only" keeps only COC_v1, any
     ' other value blanks all three (rows left in COC_v1, COC_Analysis_v1, ContractMagSPM_Bottles).
     <Theory>

@@ -74,8 +74,8 @@ namespace SyreRa.EDP
                             callback = (string)c.Attribute("value") ?? (string)c.Attribute("source") ?? name;
                             object v = c.Attribute("value") != null ? Call(handler, callback, row, t) : c.Attribute("text") != null ? (string)c.Attribute("text") : row[callback];
                             if (c.Attribute("remap") != null) v = handler.Remap(v, callback, row, name, t);
-                            // empty text is no value; a date goes into a text column as the commit writes dates
-                            if ("".Equals(v)) v = null;
+                            // empty text and the handler's "no date" (DateTime.MinValue) are no value; a date goes into a text column as the commit writes dates
+                            if ("".Equals(v) || DateTime.MinValue.Equals(v)) v = null;
                             t[name] = v is DateTime && target.Columns[name].DataType == typeof(string) ? ((DateTime)v).ToString("yyyy-MM-dd HH:mm:ss") : v ?? DBNull.Value;
                         }
                         if (e.Columns.All(c => t.IsNull((string)c.Attribute("name")))) continue; // a blank row is not made

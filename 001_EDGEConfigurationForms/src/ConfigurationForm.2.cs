@@ -191,6 +191,11 @@ namespace EDGE_Configuration.Forms
                 }
                 else
                 {
+                    ultraComboEditor2.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                    ultraComboEditor4.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                    ultraComboEditor1.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                    ultraTextEditor3.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                    ultraOptionSet3.ValueChanged -= new EventHandler(FormatFileValueChanged);
                     ValueList file_type_options = new ValueList();
                     // Obtaining the value list options for the format file type dropdown
                     EdpHelper.PopulateValueListFromEnumeration(ref _edgeFormat, DOC_TYPE_ENUM, ref file_type_options);
@@ -222,8 +227,8 @@ namespace EDGE_Configuration.Forms
                         ultraPanel2.Enabled = false;
                     }
                     // These handlers are attached only after the fields are filled above, so
-                    // filling them on a first display raises no FormatFileValueChanged. Each call
-                    // adds one more subscription per control.
+                    // filling them raises no FormatFileValueChanged. Each control keeps a single
+                    // subscription.
                     ultraComboEditor2.ValueChanged += new EventHandler(FormatFileValueChanged);
                     ultraComboEditor4.ValueChanged += new EventHandler(FormatFileValueChanged);
                     ultraComboEditor1.ValueChanged += new EventHandler(FormatFileValueChanged);
@@ -253,7 +258,7 @@ namespace EDGE_Configuration.Forms
                     // EddColumn, and filter_column is always cleared. Without a Lookup, the
                     // element's schema type name becomes the lookup and the dependent columns are
                     // cleared. The early return skips the red colouring below.
-                    if (e.Cell.Column.Key.Equals("lookup") && e.Cell.Value.Equals("(default)"))
+                    if (e.Cell.Column.Key.Equals("lookup") && "(default)".Equals(e.Cell.Value))
                     {
                         if (col != null)
                         {
@@ -397,7 +402,7 @@ namespace EDGE_Configuration.Forms
                     // all four lookup fields. null or "_blank" in any of the three columns, or any
                     // new lookup table, clears lookupcolumn, includecolumn and filter_column.
                     // Other lookupcolumn or includecolumn values are kept as entered.
-                    if (e.Cell.Value.Equals("(default)"))
+                    if ("(default)".Equals(e.Cell.Value))
                     {
                         dr["lookup"] = DBNull.Value;
                         dr["lookupcolumn"] = DBNull.Value;

@@ -47,6 +47,7 @@ namespace EDGE_Configuration.Forms
                     errorLink.tabName = dr.Table.TableName;
                     errorLink.rowNames.Add((e.Cell.Row.Cells["name"].Value).ToString());
                     listErrorTabs.Add(errorLink);
+                    e.Cell.Row.Cells["lookupcolumn"].Appearance.BackColor = Color.Red;
                 }
             }
             else

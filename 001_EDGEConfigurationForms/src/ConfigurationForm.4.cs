@@ -564,7 +564,7 @@ namespace EDGE_Configuration.Forms {
                      && xmlReader.Name.Equals("xs:schema")
                      && xmlReader.HasAttributes)
                     {
-                        xmlReader.MoveToFirstAttribute();
+                        xmlReader.MoveToElement();
                         while (xmlReader.MoveToNextAttribute() && !namespaces)
                         {
                             if (!xmlReader.Value.Equals("http://www.syrera.com/support/edp/ff") && !xmlReader.Value.Equals("http://www.w3.org/2001/XMLSchema"))
@@ -585,6 +585,7 @@ namespace EDGE_Configuration.Forms {
                         maxLength = null;
                         name = null;
                         appinfo = null;
+                        details = null;
                         // The first attribute of xs:simpleType is taken as the separator, whatever
                         // its name. GetAttribute(0) throws if the element has no attributes.
                         Separator = xmlReader.GetAttribute(0);

@@ -80,6 +80,9 @@ namespace EDGE_Configuration.Forms
                                         temp = currentEnumerationList[i].values[k];
                                         currentEnumerationList[i].values[k] = oldEnumerationList[j].values[k];
                                         currentEnumerationList[i].values[check] = temp;
+                                        temp = currentEnumerationList[i].seperator[k];
+                                        currentEnumerationList[i].seperator[k] = currentEnumerationList[i].seperator[check];
+                                        currentEnumerationList[i].seperator[check] = temp;
                                     }
                                     // The insertion point moves past a value that already exists,
                                     // so later new values land after it.
@@ -529,9 +532,9 @@ namespace EDGE_Configuration.Forms
                 var doc = new XmlDocument();
                 doc.Load(settingsFilename);
                 var versionAttr = doc.DocumentElement.GetAttributeNode("version");
-                // double.Parse uses the current culture. In a culture with a comma decimal
-                // separator, "6.4" does not parse as 6.4.
-                return double.Parse(versionAttr.Value);
+                // The version is parsed with the invariant culture, so "6.4" reads as 6.4 in
+                // every culture.
+                return double.Parse(versionAttr.Value, System.Globalization.CultureInfo.InvariantCulture);
             }
             catch (Exception ex)
             {

@@ -430,9 +430,9 @@ namespace EDGE_Configuration.Forms
             // carries the setting: on puts Y above N, off puts N above Y. When both lines are
             // found, a swap happens only if the current order disagrees, so running the same
             // toggle twice leaves the order unchanged.
-            if (On && enumIndexN < enumIndexY)
+            if (On && enumIndexN > 0 && enumIndexY > 0 && enumIndexN < enumIndexY)
                 Swap(LinesEnum, enumIndexN, enumIndexY);
-            else if (!On && enumIndexY < enumIndexN) 
+            else if (!On && enumIndexN > 0 && enumIndexY > 0 && enumIndexY < enumIndexN) 
                 Swap(LinesEnum, enumIndexN, enumIndexY);
 
             

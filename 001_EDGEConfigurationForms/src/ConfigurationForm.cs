@@ -605,6 +605,10 @@ namespace EDGE_Configuration.Forms
                 if (response == DialogResult.Yes)
                 {
                     this.SaveConfig();
+                    if (_saveRequired)
+                    {
+                        return;
+                    }
                 }
                 else if (response == DialogResult.Cancel)
                 {

@@ -246,7 +246,17 @@ namespace EDGE.CustomForms.Controls
             if (base.Panel != null)
             {
                 // Clears contents if already has FlowLayout as child
+                var oldProxyControls = _flowLayout.Controls.OfType<ProxyControl>().ToList();
                 _flowLayout.Controls.Clear();
+                foreach (ProxyControl oldProxyControl in oldProxyControls)
+                {
+                    oldProxyControl.Dispose();
+                }
+
+                if (Panel.Controls.Contains(_flowLayout))
+                {
+                    _flowLayout.Controls.Add(_navigationControl);
+                }
 
                 // The flow panel, pager and handlers are attached only once. Repeated setup calls
                 // rebuild only the fields and do not add duplicate event subscriptions.

@@ -47,6 +47,9 @@ namespace EDGE.CustomForms.Controls
         {
             _edgeFormat = edgeFormat;
             _flowLayoutPanel.Controls.Clear();
+            _magsCheckbox.Clear();
+            _spmMagsCheckbox.Clear();
+            _tempMagsCheckbox.Clear();
 
             List<string> analyteGroups = new List<string>();
             List<string> analyteMembers = new List<string>();
@@ -55,8 +58,8 @@ namespace EDGE.CustomForms.Controls
             {
                 if (overrideAnalytesGroups != null || overrideAnalytesMembers != null)
                 {
-                    analyteGroups = overrideAnalytesGroups;
-                    analyteMembers = overrideAnalytesMembers;
+                    analyteGroups = overrideAnalytesGroups ?? new List<string>();
+                    analyteMembers = overrideAnalytesMembers ?? new List<string>();
                 }
                 else
                 {
@@ -75,7 +78,7 @@ namespace EDGE.CustomForms.Controls
                     foreach (string analyteMember in analyteMembers)
                     {
                         rows = _edgeFormat.Rvf.Tables["rt_analyte"].Select(string.Format("[chemical_name] = '{0}'", EscapeFilterValue(analyteMember)));
-                        if (rows.Length > 0)
+                        if (rows.Length > 0 && !_magsCheckbox.ContainsKey(analyteMember.ToUpper()))
                         {
                             CheckBox cb = new CheckBox();
                             cb.Text = analyteMember;
@@ -97,7 +100,7 @@ namespace EDGE.CustomForms.Controls
                     foreach (string analyteGroup in analyteGroups)
                     {
                         rows = _edgeFormat.Rvf.Tables["rt_mth_anl_group"].Select(string.Format("[method_analyte_group_code] = '{0}'", EscapeFilterValue(analyteGroup)));
-                        if (rows.Length > 0)
+                        if (rows.Length > 0 && !_magsCheckbox.ContainsKey(analyteGroup.ToUpper()))
                         {
                             CheckBox cb = new CheckBox();
                             cb.Text = analyteGroup;

@@ -157,6 +157,12 @@ namespace EDGE.CustomForms.Controls
             foreach (var section in Sections)
             {
                 totalSectionWidthPercent += section.WidthPercent;
+                if (!EDGEFormat.Edd.Tables.Contains(section.SectionName)
+                    || !EDGEFormat.Edd.Tables[section.SectionName].Columns.Contains(SYS_LOC_CODE)
+                    || !EDGEFormat.Edd.Tables[section.SectionName].Columns.Contains(section.BottomDepthField))
+                {
+                    continue;
+                }
                 // Quotes in the location code are doubled so the DataTable filter expression stays
                 // valid.
                 foreach (DataRow dr in EDGEFormat.Edd.Tables[section.SectionName].Select(String.Format("{0} = '{1}'", SYS_LOC_CODE, sysLocCode.Replace("'", "''"))))
@@ -212,18 +218,19 @@ namespace EDGE.CustomForms.Controls
         }
 
         /// <summary>
-        /// Draws nothing unless the table and both depth columns exist.
+        /// Draws nothing unless the table, its location column and both depth columns exist.
         /// </summary>
         private void DrawSection(Control control, Format edgeFormat, FormatSection section, int currentXPosition, int sectionWidth, double maxDepth, string sysLocCode)
         {
             if (maxDepth > 0 && edgeFormat.Edd.Tables.Contains(section.SectionName)
+              && edgeFormat.Edd.Tables[section.SectionName].Columns.Contains(SYS_LOC_CODE)
               && edgeFormat.Edd.Tables[section.SectionName].Columns.Contains(section.TopDepthField)
               && edgeFormat.Edd.Tables[section.SectionName].Columns.Contains(section.BottomDepthField)
               )
             {
                 // Pixels per depth unit: height 502, no padding and depth 4 give (502-22-60)/4 =
                 // 105.
-                var heightUnit = (control.Height - control.Padding.Top - control.Padding.Bottom - HEADER_HEIGHT - FOOTER_HEIGHT) / maxDepth;
+                var heightUnit = (control.Height - control.Padding.Top - control.Padding.Bottom - HEADER_HEIGHT - FOOTER_HEIGHT) / Math.Ceiling(maxDepth);
 
                 var headerLabel = new Label();
                 headerLabel.Location = new System.Drawing.Point(currentXPosition, Padding.Top);

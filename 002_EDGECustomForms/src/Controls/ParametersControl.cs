@@ -154,6 +154,7 @@ namespace EDGE.CustomForms.Controls
         public void Setup()
         {
             this.Controls.Clear();
+            this.proxyControls.Clear();
             if (this.EdgeFormat != null)
             {
                 if (this.ReferenceTableName != null)

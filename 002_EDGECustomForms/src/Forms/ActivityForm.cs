@@ -236,11 +236,10 @@ namespace EDGE.CustomForms.Forms
                                     if (savedSections.Length > 0) savedSections += "|";
                                     savedSections += editor.Activity;
                                     saveOptions.SetValue(GetFullValueName(ACTIVITY_FORM), savedSections);
-
-                                    saveOptions.SetValue(GetFullValueName(ACTIVITY_FORM + "_" + editor.Activity),
-                                        String.Format("{0}|{1}|{2}", editor.Activity, editor.ComplexLayout, editor.CodePlusRemarkTitle));
-
                                 }
+
+                                saveOptions.SetValue(GetFullValueName(ACTIVITY_FORM + "_" + editor.Activity),
+                                    String.Format("{0}|{1}|{2}", editor.Activity, editor.ComplexLayout, editor.CodePlusRemarkTitle));
                                 UpdateForLocation(null, true);
                                 SetupForm(_edgeFormat);
                                 UpdateForLocation(shownLocation, true);
@@ -561,7 +560,7 @@ namespace EDGE.CustomForms.Forms
                     {
                         if (!activityRow.IsNull(COLUMN_MEASURED_DATE))
                         {
-                            if (dateSearch == null || (activityRow[COLUMN_MEASURED_DATE].Equals(dateSearch)))
+                            if (dateSearch == null || (activityRow[COLUMN_MEASURED_DATE].ToString().Equals(dateSearch)))
                             {
                                     if (!String.IsNullOrEmpty(activityRow[COLUMN_STATUS_MESSAGE].ToString()) && !messages.Contains(activityRow[COLUMN_STATUS_MESSAGE].ToString()))
                                     {

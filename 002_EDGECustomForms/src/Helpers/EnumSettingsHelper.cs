@@ -18,14 +18,14 @@ namespace EDGE.CustomForms.Helpers
             foreach (XmlSchemaObject schemaObject in efd.Schema.Includes)
             {
                 var include = schemaObject as XmlSchemaInclude;
-                if (include.SchemaLocation.ToLower().Contains("-enum"))
+                if (include != null && include.SchemaLocation.ToLower().Contains("-enum"))
                 {
                     foreach (XmlSchemaObject includeSchemaObject in include.Schema.Items)
                     {
-                        // Every item of a matching include is cast to a simple type with
-                        // restriction content, so any other item throws here.
-                        var simpleType = ((XmlSchemaSimpleType)includeSchemaObject);
-                        var typeName = simpleType.Name;
+                        // Items of a matching include that are not simple types are skipped;
+                        // the matching type is read as restriction content.
+                        var simpleType = includeSchemaObject as XmlSchemaSimpleType;
+                        var typeName = simpleType != null ? simpleType.Name : null;
                         if (typeName == "coc_groups")
                         {
                             foreach (XmlSchemaObject enumerations in ((XmlSchemaSimpleTypeRestriction)simpleType.Content).Facets)
@@ -61,12 +61,12 @@ namespace EDGE.CustomForms.Helpers
             foreach (XmlSchemaObject schemaObject in efd.Schema.Includes)
             {
                 var include = schemaObject as XmlSchemaInclude;
-                if (include.SchemaLocation.ToLower().Contains("-enum"))
+                if (include != null && include.SchemaLocation.ToLower().Contains("-enum"))
                 {
                     foreach (XmlSchemaObject includeSchemaObject in include.Schema.Items)
                     {
-                        var simpleType = ((XmlSchemaSimpleType)includeSchemaObject);
-                        var typeName = simpleType.Name;
+                        var simpleType = includeSchemaObject as XmlSchemaSimpleType;
+                        var typeName = simpleType != null ? simpleType.Name : null;
                         if (typeName == "coc_members")
                         {
                             foreach (XmlSchemaObject enumerations in ((XmlSchemaSimpleTypeRestriction)simpleType.Content).Facets)

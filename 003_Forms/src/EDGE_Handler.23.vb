@@ -96,12 +96,11 @@ Partial Public Class EDGE_Handler
     ''' </summary>
     Private Sub SetupTypeMapping()
         mappingChemNameToMethod = New Dictionary(Of String, String)
-        For Each _include As System.Xml.Schema.XmlSchemaObject In Efd.Schema.Includes
-            ' Every include is cast to XmlSchemaInclude, and every item in a matching include to
-            ' XmlSchemaSimpleType, so the schema has to be laid out that way.
+        For Each _include As System.Xml.Schema.XmlSchemaObject In Efd.Schema.Includes.OfType(Of System.Xml.Schema.XmlSchemaInclude)()
+            ' Imports, redefines and items that are not simple types are skipped.
             If CType(_include, System.Xml.Schema.XmlSchemaInclude).SchemaLocation.ToLower().Contains("-enum") Then
                 For Each obj In CType(_include, System.Xml.Schema.XmlSchemaInclude).Schema.Items
-                    If (CType(obj, System.Xml.Schema.XmlSchemaSimpleType).Name = "other_analytic_method") Then
+                    If TypeOf obj Is System.Xml.Schema.XmlSchemaSimpleType AndAlso (CType(obj, System.Xml.Schema.XmlSchemaSimpleType).Name = "other_analytic_method") Then
                         For Each facet As System.Xml.Schema.XmlSchemaObject In CType(CType(obj, System.Xml.Schema.XmlSchemaSimpleType).Content, System.Xml.Schema.XmlSchemaSimpleTypeRestriction).Facets
                             If facet.GetType().Name = "XmlSchemaEnumerationFacet" Then
                                 Dim values As String() = CType(facet, System.Xml.Schema.XmlSchemaEnumerationFacet).Value.Trim().Split("|"c)

@@ -265,17 +265,13 @@ Partial Public Class EDGE_Handler
         ' up even when schema or lookup reading fails.
         Try
             Dim isSPMSouthCoast As Boolean = False
-            For Each si As System.Xml.Schema.XmlSchemaInclude In Efd.Schema.Includes
+            For Each si As System.Xml.Schema.XmlSchemaInclude In Efd.Schema.Includes.OfType(Of System.Xml.Schema.XmlSchemaInclude)()
                 ' The "-enum" test ignores case and matches anywhere in the include's location.
                 If si.SchemaLocation.ToLower.Contains("-enum") Then
                     For Each item As XmlSchema.XmlSchemaObject In si.Schema.Items
-                        ' Every item in an include whose location contains "-enum" is cast to a
-                        ' simple type with a restriction. Any other kind of item throws
-                        ' InvalidCastException here. The outer Catch then logs and shows the
-                        ' error, and everything after it in this Try is skipped: the st_config
-                        ' settings, the facility lookups, the BLANK-table handlers and the segment
-                        ' remaps.
-                        Dim eid As String = CType(item, XmlSchema.XmlSchemaSimpleType).Name
+                        ' Items that are not simple types have no name and match no case.
+                        ' A matching simple type is read as a restriction.
+                        Dim eid As String = TryCast(item, XmlSchema.XmlSchemaSimpleType)?.Name
                         Select Case eid
                             Case "action_levels"
                                 ' Facets are matched by type name. Pattern, length and other

@@ -414,10 +414,10 @@ Public Class SignSubmit
             ' Only includes whose location contains "-enum" are read. Every enumeration value of
             ' ss_submit_url becomes a URL choice. ss_filename and sas_filename take their first
             ' non-empty value.
-            For Each visit In m_EFD.Schema.Includes
+            For Each visit In m_EFD.Schema.Includes.OfType(Of XmlSchemaInclude)()
                 If visit.SchemaLocation.ToLower.Contains("-enum") Then
                     For Each item In DirectCast(visit, XmlSchemaInclude).Schema.Items
-                        Select Case DirectCast(item, XmlSchemaSimpleType).Name.ToLower
+                        Select Case TryCast(item, XmlSchemaSimpleType)?.Name.ToLower
                             Case "ss_submit_url"
                                 Dim EnumerateItem As XmlSchemaObject
                                 For Each EnumerateItem In DirectCast(DirectCast(item, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets

@@ -860,16 +860,16 @@ Public Class TabWellConstruction
     ''' <summary>
     ''' Looks through included schemas whose location contains -enum for a simple type named
     ''' well_unit_filter. Its first enumeration value becomes the rt_unit filter, so a facet of
-    ''' length gives unit_type = 'length'. Every item in such a schema is cast to
-    ''' XmlSchemaSimpleType, so any other kind of item there throws. An empty facet leaves the
-    ''' filter empty, and Select with an empty filter returns all rows.
+    ''' length gives unit_type = 'length'. Includes of other kinds and items that are not simple
+    ''' types are skipped. An empty facet leaves the filter empty, and Select with an empty
+    ''' filter returns all rows.
     ''' </summary>
     Private Sub SetupDefaultUnits()
         Dim unitFilterValue As String = String.Empty
-        For Each si As System.Xml.Schema.XmlSchemaInclude In dmFormat.Edd.Schema.Includes
+        For Each si As System.Xml.Schema.XmlSchemaInclude In dmFormat.Edd.Schema.Includes.OfType(Of System.Xml.Schema.XmlSchemaInclude)()
             If si.SchemaLocation.ToLower.Contains("-enum") Then
                 For Each eo As System.Xml.Schema.XmlSchemaObject In si.Schema.Items
-                    If (String.Compare(DirectCast(eo, System.Xml.Schema.XmlSchemaSimpleType).Name, "well_unit_filter", True)) = 0 Then
+                    If TypeOf eo Is System.Xml.Schema.XmlSchemaSimpleType AndAlso (String.Compare(DirectCast(eo, System.Xml.Schema.XmlSchemaSimpleType).Name, "well_unit_filter", True)) = 0 Then
                         For Each eof As System.Xml.Schema.XmlSchemaObject In DirectCast(DirectCast(eo, System.Xml.Schema.XmlSchemaSimpleType).Content, System.Xml.Schema.XmlSchemaSimpleTypeRestriction).Facets
                             If eof.GetType.Name = "XmlSchemaEnumerationFacet" Then
                                 unitFilterValue = DirectCast(eof, System.Xml.Schema.XmlSchemaEnumerationFacet).Value.Trim

@@ -82,12 +82,12 @@ Imports SyreRa.EDP.Helpers
             Static Dim schemaEnumList As New Dictionary(Of String, List(Of String))
             If Not schemaEnumList.ContainsKey(enumKey) Then
                 Dim listOfEnums As New List(Of String)
-                For Each schema As XmlSchemaInclude In Efd.Schema.Includes
+                For Each schema As XmlSchemaInclude In Efd.Schema.Includes.OfType(Of XmlSchemaInclude)()
                     ' Only included schemas whose location contains "-enum", in any case, are
                     ' searched.
                     If schema.SchemaLocation.ToLower.Contains("-enum") Then
                         For Each element As System.Xml.Schema.XmlSchemaObject In schema.Schema.Items
-                            If CType(element, XmlSchemaSimpleType).Name = enumKey Then
+                            If TypeOf element Is XmlSchemaSimpleType AndAlso CType(element, XmlSchemaSimpleType).Name = enumKey Then
                                 For Each obj2 As System.Xml.Schema.XmlSchemaObject In CType(CType(element, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                     If obj2.GetType.Name = "XmlSchemaEnumerationFacet" Then
                                         Dim tmpVal As String = CType(obj2, XmlSchemaEnumerationFacet).Value.Trim

@@ -73,7 +73,7 @@ namespace EDGE_Configuration.Forms
                 {
                     return false;
                 }
-                if (e.Cell.Value.Equals(ec.Lookup.Table.TableName) && dr["lookupcolumn"].Equals(ec.Lookup.TargetColumn) && dr["includecolumn"].Equals(ec.Lookup.IncludeColumns))
+                if (ec.Lookup.Table.TableName.Equals(e.Cell.Value) && dr["lookupcolumn"].Equals(ec.Lookup.TargetColumn) && dr["includecolumn"].Equals(ec.Lookup.IncludeColumns))
                 {
                     return true;
                 }

@@ -33,6 +33,10 @@ public class FormJobTests
             var measuredBy = ProxyControl.GetProxyControls(form).First(p => p.ProxySectionField == "measured_by");
             measuredBy.ProxyFormControl.Text = "JS";
             Assert.Equal("JS", rows[0]["measured_by"]);
+
+            Host.OnDialog<ActivitySectionSelector>(d => Host.All<CheckBox>(d).First(c => c.Text == "Complex layout").Checked = true, DialogResult.OK);
+            Host.Click(form, "Flow");
+            Assert.Equal("Flow|True|False", new SyreRa.EDGE.UserOptions("ActivityForm", SyreRa.Common.CurrentUser.GetCurrentUser()).GetValue("ActivityForm|EDGE|activity_form_Flow"));
         }
     }
 

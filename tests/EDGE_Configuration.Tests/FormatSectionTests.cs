@@ -40,10 +40,13 @@ public class FormatSectionTests
                 Type(tool, "loc_type", "lookup", "_blank");
                 Type(tool, "loc_type", "lookup", "rt_location_type");
                 Host.Click(tool, "_saveUltraButton");
+                Host.Find<UltraTextEditor>(tool, "ultraTextEditor3").Text = "loc_type = 'MW'";
+                Host.Click(tool, "_closeUltraButton");
+                Assert.Equal(DialogResult.None, tool.DialogResult);
                 Type(tool, "loc_type", "lookupcolumn", "location_type_desc");
                 Host.Click(tool, "_saveUltraButton");
             });
-            Assert.Equal(new[] { R.msg_InvalidLookup + "• Location_v1 - loc_type\n" }, host.Messages);
+            Assert.Equal(new[] { R.msg_InvalidLookup + "• Location_v1 - loc_type\n", R.msg_SaveChanges, R.msg_InvalidLookup + "• Location_v1 - loc_type\n" }, host.Messages);
             DataRow saved = host.Main.GetFormat().Config.Tables["Location_v1"].Select("name = 'loc_type'")[0];
             Assert.Equal("rt_location_type", saved["lookup"]);
             Assert.Equal("location_type_desc", saved["lookupcolumn"]);

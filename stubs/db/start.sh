@@ -16,9 +16,9 @@ psql=("$bin/psql" -q -X -v ON_ERROR_STOP=1 -h 127.0.0.1 -p "$port" -U postgres)
 "${psql[@]}" -d postgres -c "DROP DATABASE IF EXISTS edge WITH (FORCE)" -c "CREATE DATABASE edge"
 "${psql[@]}" -d edge -f "$(dirname "$0")/schema.sql"
 # The host database's authorisation function, in the schema that the handler's facility SQL names
-# (003_Forms/src/EDGE_Handler.3.vb): auth(user, level, facility, -1) is the level asked for when the
+# (003_Forms/src/EDGE_Handler.DataHandlerRegistration.vb): auth(user, level, facility, -1) is the level asked for when the
 # user's level on the facility in st_user_facility reaches it, else 0 (the fourth argument is unused).
-schema=$(sed -n 's/.* from dt_facility where \([A-Za-z_]*\)\.auth(.*/\1/p' "$(dirname "$0")/../../003_Forms/src/EDGE_Handler.3.vb" | head -1)
+schema=$(sed -n 's/.* from dt_facility where \([A-Za-z_]*\)\.auth(.*/\1/p' "$(dirname "$0")/../../003_Forms/src/EDGE_Handler.DataHandlerRegistration.vb" | head -1)
 "${psql[@]}" -d edge -v s="$schema" <<'SQL'
 CREATE TABLE st_user_facility (user_id int, facility_id int, auth_level int);
 CREATE SCHEMA :"s";

@@ -748,7 +748,7 @@ Partial Public Class EDGE_Handler
                 depth1 = "00" + depth1
             End If
         End If
-        'Issue 874: Value changed from "Actv" to "F"
+        'Value changed from "Actv" to "F"
         Return String.Format("{0}.{1}.{2}F", locCode, logDate.ToString("yyMMddHHmm"), depth1)
 
     End Function

@@ -8,7 +8,7 @@ using SyreRa.EDGE.FormatConfig;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
 
-/// <summary>C3, C4 and C6: column and document-file settings of an EDD table, and dynamic enumerations.</summary>
+/// <summary>Column and document-file settings of an EDD table, and dynamic enumerations.</summary>
 public class FormatSectionTests
 {
     /// <summary>Types a value into a cell of the format grid, as the user does.</summary>
@@ -25,7 +25,7 @@ public class FormatSectionTests
     }
 
     [Fact]
-    public void InheritedValuesShowAndALookupWithoutColumnBlocksSaving()   // C3
+    public void InheritedValuesShowAndALookupWithoutColumnBlocksSaving()
     {
         using (var host = new Host())
         {
@@ -54,7 +54,7 @@ public class FormatSectionTests
     }
 
     [Fact]
-    public void InheritedValuesShowAtOnceAndDocumentFileOptionsAreSaved()   // C4
+    public void InheritedValuesShowAtOnceAndDocumentFileOptionsAreSaved()
     {
         using (var host = new Host())
         {
@@ -84,7 +84,7 @@ public class FormatSectionTests
     }
 
     [Fact]
-    public void DynamicEnumerationTakesItsValuesFromAReferenceTable()   // C6
+    public void DynamicEnumerationTakesItsValuesFromAReferenceTable()
     {
         using (var host = new Host())
         {

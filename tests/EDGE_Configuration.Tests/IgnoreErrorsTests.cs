@@ -5,7 +5,7 @@ using EDGE_Configuration.Forms;
 using SyreRa.EDGE;
 using Xunit;
 
-/// <summary>C14: errors the user chooses to ignore no longer count for the tabs.</summary>
+/// <summary>Errors the user chooses to ignore no longer count for the tabs.</summary>
 public class IgnoreErrorsTests
 {
     static string[] Listed(ucLocationChooser chooser) { return Enumerable.Range(0, chooser.Items.Count).Select(chooser.ItemText).ToArray(); }

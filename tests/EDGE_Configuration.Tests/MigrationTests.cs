@@ -7,7 +7,7 @@ using SyreRa.EDGE.Forms;
 using Xunit;
 using R = EDGE_Configuration.My.Resources;
 
-/// <summary>C11-C13: files of an older installation brought into the format.</summary>
+/// <summary>Files of an older installation brought into the format.</summary>
 public class MigrationTests
 {
     const string OldEnum = @"<?xml version=""1.0"" encoding=""utf-8""?>
@@ -36,7 +36,7 @@ public class MigrationTests
     }
 
     [Fact]
-    public void AnOldEnumerationFileIsMergedAndTheFormatReopened()   // C11, twice: the second merge reads the first one's file
+    public void AnOldEnumerationFileIsMergedAndTheFormatReopened()   // twice: the second merge reads the first one's file
     {
         using (var host = new Host())
         {
@@ -57,7 +57,7 @@ public class MigrationTests
     }
 
     [Fact]
-    public void AnOldConfigReplacesTheConfigAndIsUpgraded()   // C12
+    public void AnOldConfigReplacesTheConfigAndIsUpgraded()
     {
         using (var host = new Host())
         {
@@ -74,10 +74,10 @@ public class MigrationTests
         }
     }
 
-    /// <summary>C13 writes settings.xml beside the program: the tool runs in the host window that the
+    /// <summary>The migration writes settings.xml beside the program: the tool runs in the host window that the
     /// start (example.exe) opens on a format copy, in an "EDGE" domain whose entry program it is.</summary>
     [Fact]
-    public void AnOlderInstallationIsMigrated()   // C13
+    public void AnOlderInstallationIsMigrated()
     {
         string start = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "example.exe"), home = Path.GetDirectoryName(start);
         AppDomainSetup setup = AppDomain.CurrentDomain.SetupInformation;

@@ -2,7 +2,7 @@ using System.Data;
 using System.Linq;
 using Xunit;
 
-/// <summary>C1: the tool opens from the host on the open format, and refuses when it can't configure it.</summary>
+/// <summary>The tool opens from the host on the open format, and refuses when it can't configure it.</summary>
 public class RunTests
 {
     [Fact]

@@ -15,7 +15,7 @@ public class SectionTests
     Config SavedConfig(Host host) { return new Config(host.File("EDGE_Config.xml")); }
 
     [Fact]
-    public void TabSettingsAreSavedToTheConfig()   // C2, saved in three sessions: the format reopens on each save
+    public void TabSettingsAreSavedToTheConfig()   // saved in three sessions: the format reopens on each save
     {
         using (var host = new Host())
         {
@@ -36,7 +36,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void EnumerationValuesAreAddedAndConvertKeyFieldsToUpperIsRefused()   // C5
+    public void EnumerationValuesAreAddedAndConvertKeyFieldsToUpperIsRefused()
     {
         using (var host = new Host())
         {
@@ -66,7 +66,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void EnumerationValuesAreEditedMovedDeletedAndSeparated()   // C5
+    public void EnumerationValuesAreEditedMovedDeletedAndSeparated()
     {
         using (var host = new Host())
         {
@@ -97,7 +97,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void NewEnumerationTypesAreAddedAndBadOrDuplicateNamesRefused()   // C5
+    public void NewEnumerationTypesAreAddedAndBadOrDuplicateNamesRefused()
     {
         using (var host = new Host())
         {
@@ -117,7 +117,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void CustomCaptionsAreSaved()   // C7
+    public void CustomCaptionsAreSaved()
     {
         using (var host = new Host())
         {
@@ -132,7 +132,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void LocationLoadingIsDisabledAtOnce()   // C8
+    public void LocationLoadingIsDisabledAtOnce()
     {
         using (var host = new Host())
         {
@@ -148,7 +148,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void LiveDataAndUpperCaseKeysAreSwitchedOffOnOk()   // C9
+    public void LiveDataAndUpperCaseKeysAreSwitchedOffOnOk()
     {
         using (var host = new Host())
         {
@@ -167,7 +167,7 @@ public class SectionTests
     }
 
     [Fact]
-    public void CloseAsksToSaveAndYesSaves()   // C10
+    public void CloseAsksToSaveAndYesSaves()
     {
         using (var host = new Host())
         {

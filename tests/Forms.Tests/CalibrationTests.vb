@@ -4,7 +4,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' H9: calibration checks as the host joins them: SmartCheck on Equipment_Parameter_v1 and
+' Calibration checks as the host joins them: SmartCheck on Equipment_Parameter_v1 and
 ' EDGE_CalibrationCalc on Equip_Calibration.
 Public Class CalibrationTests
 

@@ -6,7 +6,7 @@ Imports SyreRa.EDGE.Forms
 Imports SyreRa.EDGE.Probes
 Imports Xunit
 
-' H14: device files imported through the host window's Import (the handler's Open) into a new EDD of
+' Device files imported through the host window's Import (the handler's Open) into a new EDD of
 ' a copy of the format, in the host's "EDGE" AppDomain. Logger tabs record the handler's calls.
 Public Class DeviceImportTests
 

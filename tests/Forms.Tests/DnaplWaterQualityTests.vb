@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H22: DNAPL sampling and water quality rows typed through the host's EDD.
+' DNAPL sampling and water quality rows typed through the host's EDD.
 Public Class DnaplWaterQualityTests
 
     <Fact>

@@ -2,7 +2,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' H24: a value typed into any table of the EDD marks the host window's EDD as modified, and its title
+' A value typed into any table of the EDD marks the host window's EDD as modified, and its title
 ' with " *"; a saved or new EDD is unmodified.
 Public Class EddModifiedTests
 

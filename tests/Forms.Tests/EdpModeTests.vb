@@ -44,7 +44,7 @@ Public Class EdpModeTests
         Return String.Join(",", table.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString))
     End Function
 
-    ' H1: outside EDGE the handler takes the format's st_config settings and the facility, equipment,
+    ' Outside EDGE the handler takes the format's st_config settings and the facility, equipment,
     ' action-level and method-group lookups from the database.
     <Fact>
     Public Sub EdpStartUpReadsSettingsAndLookupsFromTheDatabase()
@@ -63,7 +63,7 @@ Public Class EdpModeTests
             efd.package.Tables("dt_equipment").ExtendedProperties("Lookup").ToString & "|" & handler.GetColumnNumber(Nothing)
     End Function
 
-    ' H15: the host's pre-sampling command fills a new EDD for a task from the database: for the field
+    ' The host's pre-sampling command fills a new EDD for a task from the database: for the field
     ' its planned samples, field tests, task, locations with wells; for the lab its samples and tests;
     ' the facility for both.
     <Theory>
@@ -100,7 +100,7 @@ Public Class EdpModeTests
             String.Concat(main.GetIntelligentBar().Items.Cast(Of String)().Where(Function(l) l.Contains("EddOpen")))
     End Function
 
-    ' H16: COC and sample ids of EDD rows: from the package's tables, from the database, -1 when
+    ' COC and sample ids of EDD rows: from the package's tables, from the database, -1 when
     ' missing, and a new id from the database's sequence when asked to create.
     <Fact>
     Public Sub CocAndSampleIdsFoundInPackageOrDatabaseOrCreated()
@@ -131,7 +131,7 @@ Public Class EdpModeTests
             (createdMag = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY_MAG))
     End Function
 
-    ' H17: the format's remap code and the remaps of the database's rt_remap_detail: a value mapped
+    ' The format's remap code and the remaps of the database's rt_remap_detail: a value mapped
     ' for a target row, the segment types the well-construction load maps to, a map's remap lookup.
     <Fact>
     Public Sub RemapsComeFromTheDatabase()
@@ -153,7 +153,7 @@ Public Class EdpModeTests
             h.GetMethodRemapInternal(result, target, " WQX_MN", "cas_rn ", "PH-X ")
     End Function
 
-    ' H19: the load clean-ups outside EDGE: package files and signatures dropped, ".remove" files
+    ' The load clean-ups outside EDGE: package files and signatures dropped, ".remove" files
     ' back to ".xls", equipment not to update dropped, history emptied, dip the default, activity
     ' header rows dropped, results without value or unit and those of sensor remap errors dropped, a
     ' lithology layer's end depth the next layer's start (none for the deepest without a total depth).
@@ -190,7 +190,7 @@ Public Class EdpModeTests
             Column(efd.Tables("Lithology_v1"), "end_depth")
     End Function
 
-    ' H19: the logger load checks: a Geokon reading whose logger has no constants in the database,
+    ' The logger load checks: a Geokon reading whose logger has no constants in the database,
     ' a field-logger row with no field sample of its location and day, and a live-logger value
     ' whose header qualifier says WARN.
     <Fact>

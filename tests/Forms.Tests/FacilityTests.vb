@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H10: the facility typed into Facility_ReadOnly is filled from the package's dt_facility; a
+' The facility typed into Facility_ReadOnly is filled from the package's dt_facility; a
 ' Facility_Parameter row takes the facility's name and its parameter's standard unit.
 Public Class FacilityTests
 

@@ -2,7 +2,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDP
 Imports Xunit
 
-' H5: field results typed into the EDD as the host joins it (HandlerEdd), checked and calculated
+' Field results typed into the EDD as the host joins it (HandlerEdd), checked and calculated
 ' by the format's handler against the format's reference values.
 Public Class FieldResultsTests
 

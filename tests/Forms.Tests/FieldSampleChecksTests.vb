@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H11: field sample checks as the host joins them (CheckFieldSample_v1 and the before-change
+' Field sample checks as the host joins them (CheckFieldSample_v1 and the before-change
 ' handler on FieldSample_v1).
 Public Class FieldSampleChecksTests
 

@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H21: flow gauging typed through the host's EDD: the rating curve of the location's recent flow,
+' Flow gauging typed through the host's EDD: the rating curve of the location's recent flow,
 ' culvert flow, and velocity-area measures rolled up into the sample's flow row.
 Public Class FlowGaugingTests
 

@@ -5,7 +5,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' V1-V5, V12: the format's FormatInfo as the host window joins it (a copy of the format folder opened
+' The format's FormatInfo as the host window joins it (a copy of the format folder opened
 ' in the host's "EDGE" AppDomain, a new EDD with rows typed in).
 Public Class FormatInfoTabTests
 
@@ -86,7 +86,7 @@ Public Class FormatInfoTabTests
         Return files & "|" & String.Join(",", grids(1).Rows.Cast(Of DataGridViewRow)().Select(Function(r) DirectCast(r.DataBoundItem, DataRowView)("master|Specimen_Field_geo|Smpl_No")))
     End Function
 
-    ' V3: in the lithology tab's grid a depth typed over carries to the location's rows of that depth
+    ' In the lithology tab's grid a depth typed over carries to the location's rows of that depth
     ' (lithology and components); the classification cell of a row without a depth asks for one.
     <Fact>
     Public Sub LithologyGridCarriesDepthEditsAndAsksForADepth()
@@ -135,7 +135,7 @@ Public Class FormatInfoTabTests
         Return DirectCast(main.Format.FormatInfo, IFormatInfoCOCGeneration).GenerateCOCId("mw-1", "LABX", "")
     End Function
 
-    ' V5: the sign-and-submit dialog answered as a user would (choice, ticked entry, OK); the kept
+    ' The sign-and-submit dialog answered as a user would (choice, ticked entry, OK); the kept
     ' samples, locations, COCs, tasks, SPM tasks and species samples: a task keeps its samples and all
     ' COCs; a COC keeps its samples with their locations and tasks and drops the other tables; a
     ' location keeps its rows, empties tables without a location and drops the SPM/COC tables.
@@ -199,7 +199,7 @@ Public Class FormatInfoTabTests
         Return all
     End Function
 
-    ' V12: a configurator column lists the choices for its row: the drill events of the row's
+    ' A configurator column lists the choices for its row: the drill events of the row's
     ' location (Drill Parameter), the matrices of the row's species class (Species Sample).
     <Theory>
     <InlineData("Drill Parameter|DrillParameter|sys_loc_code|B-1|drill_event", "E1,E2")>

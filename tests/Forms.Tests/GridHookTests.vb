@@ -3,7 +3,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' H13: the host window's grids call the handler's Grid_AfterCellUpdate after a cell edit; its
+' The host window's grids call the handler's Grid_AfterCellUpdate after a cell edit; its
 ' refreshers run the checks of the dependent cells again.
 Public Class GridHookTests
 

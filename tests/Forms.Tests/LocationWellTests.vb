@@ -2,7 +2,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDP
 Imports Xunit
 
-' H8: location, well, equipment, drill activity and logger installation rows typed into the EDD
+' Location, well, equipment, drill activity and logger installation rows typed into the EDD
 ' as the host joins it (HandlerEdd), checked and filled by the format's handler.
 Public Class LocationWellTests
 

@@ -5,7 +5,7 @@ Imports SyreRa.EDP
 Imports Xunit
 Imports Edp = EdpModeTests
 
-' H18: the format's map (EDGE-map.xml) run by the host's map runner: RunEDP's commit of an EDD into the
+' The format's map (EDGE-map.xml) run by the host's map runner: RunEDP's commit of an EDD into the
 ' database's tables, and the conversion of a device EDD into the format's tables.
 Public Class MapCallbackTests
 

@@ -4,7 +4,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' H20: a handler plug-in in Plugins/Handlers beside the format, made here at run time, is found by
+' A handler plug-in in Plugins/Handlers beside the format, made here at run time, is found by
 ' the handler's AddDataHandlers: its BeforeAddDataHandlers handler runs ahead of the handler's sample
 ' code generation and its AfterAddDataHandlers one after it; under the edge_customsamplecode schema
 ' its GetCustomSysSampleCode gives the sample code.

@@ -3,7 +3,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' H3: sys_sample_code built by the handler as the host joins it: the host window opens the format
+' sys_sample_code built by the handler as the host joins it: the host window opens the format
 ' folder (a copy whose -enum include sets sampleid_schema), makes a new EDD with the format's handler,
 ' and the sample columns are typed into new FieldSample_v1 rows. Runs in the host's "EDGE" AppDomain.
 Public Class SampleCodeGenerationTests

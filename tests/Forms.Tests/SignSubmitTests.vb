@@ -10,7 +10,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' V6-V8: the host window's Sign & Submit command on an EDD opened in it: the preparation dialog is
+' The host window's Sign & Submit command on an EDD opened in it: the preparation dialog is
 ' accepted, then the SignSubmit dialog is filled in and its Save or Submit button clicked, as a user
 ' does. The submit URL is the format's ss_submit_url (a copy of the format folder pointing at the
 ' submit service stand-in or at a local FTP server on 127.0.0.1). Runs in the host's "EDGE" AppDomain.

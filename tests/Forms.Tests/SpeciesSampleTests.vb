@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H23: species sample checks typed through the host's EDD: matrix description from rt_matrix,
+' Species sample checks typed through the host's EDD: matrix description from rt_matrix,
 ' collection/sample/lab date order, eggs of a male, filet weight not below total weight.
 Public Class SpeciesSampleTests
 

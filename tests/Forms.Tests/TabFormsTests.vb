@@ -4,7 +4,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.Forms
 Imports Xunit
 
-' V9-V11: the 003 tab forms in the host window, driven as a user does: a location chosen, the tab
+' The 003 tab forms in the host window, driven as a user does: a location chosen, the tab
 ' selected, the host's Edit commands, the tabs' own buttons, cells and boxes typed into.
 Public Class TabFormsTests
 
@@ -109,7 +109,7 @@ Public Class TabFormsTests
         Return String.Join(";", export.Tables.Cast(Of DataTable)().Select(Function(t) t.TableName & ":" & String.Join(",", t.Select().Select(Function(r) r(If(t.Columns.Contains("sys_sample_code"), "sys_sample_code", "sys_loc_code"))))))
     End Function
 
-    ' V9: a layout toggle of the field samples tab is kept for the format's tab (a new window shows
+    ' A layout toggle of the field samples tab is kept for the format's tab (a new window shows
     ' the tab as it was left); the lite export takes the samples and the field results of the shown
     ' samples, not the water level/purge rows of the hidden sub-tab.
     <Fact>
@@ -172,7 +172,7 @@ Public Class TabFormsTests
         Return result & "|" & diagram.txtTopOfScreen.Text
     End Function
 
-    ' V11: the default depth unit (of the format's length units) goes into the segment rows typed
+    ' The default depth unit (of the format's length units) goes into the segment rows typed
     ' after it; the ribbon's Print previews the diagram with its signatures; Tools > Snapshot writes
     ' an image of them.
     <Fact>
@@ -207,7 +207,7 @@ Public Class TabFormsTests
         End Using
     End Function
 
-    ' V3: the well tab's Files tool attaches the file the user picks to the shown location (a Files_v1 row).
+    ' The well tab's Files tool attaches the file the user picks to the shown location (a Files_v1 row).
     <Fact>
     Public Sub WellTabAttachesAFileToTheLocation()
         Assert.Equal("photo.jpg:Location_v1:MW-1", EdgeDomain.Run(AddressOf Attach, FormatInfoTabTests.CopyFormat("attach")))
@@ -229,7 +229,7 @@ Public Class TabFormsTests
         Return String.Join(",", main.Edd.Tables("Files_v1").Select().Select(Function(r) r("file_name") & ":" & r("place_type") & ":" & r("place_code")))
     End Function
 
-    ' V9, S1: an EDD made elsewhere (rows without row ids, a comment row) opens with no tab error; its
+    ' An EDD made elsewhere (rows without row ids, a comment row) opens with no tab error; its
     ' rows get row ids and the comment row is no location.
     <Fact>
     Public Sub AnEddWithoutRowIdsOpens()

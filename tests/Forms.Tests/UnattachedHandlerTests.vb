@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H25: handlers AddDataHandlers now attaches to the format's tables, typed through the host's EDD:
+' Handlers AddDataHandlers now attaches to the format's tables, typed through the host's EDD:
 ' lake field observations (name, codes, the field sample they make), well redevelopment times and
 ' rates, multi-location samples, equipment location edits, measurement equipment, YSI pre-trip and
 ' operational checks, filter ids of the samples (CheckFilterIDs).

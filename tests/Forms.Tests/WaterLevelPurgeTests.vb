@@ -2,7 +2,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDP
 Imports Xunit
 
-' H6 water levels and H7 purge: rows typed into the EDD as the host joins it (HandlerEdd), filled
+' Water levels and purge: rows typed into the EDD as the host joins it (HandlerEdd), filled
 ' and checked by the format's handler from the locations, the historical values and the format's
 ' reference values.
 Public Class WaterLevelPurgeTests

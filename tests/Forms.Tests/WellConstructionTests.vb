@@ -1,7 +1,7 @@
 Imports SyreRa.EDGE
 Imports Xunit
 
-' H12: well construction segments, lithology and geo samples typed through the host's EDD.
+' Well construction segments, lithology and geo samples typed through the host's EDD.
 Public Class WellConstructionTests
 
     ' Segments of a well: the riser ends where the screen starts (ERR07), the cap sits on the riser

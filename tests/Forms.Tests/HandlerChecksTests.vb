@@ -93,9 +93,9 @@ Friend Module HandlerEdd
 
 End Module
 
-Public Class HandlerChecksH2H4Tests
+Public Class HandlerChecksTests
 
-    ' H2: the host gives each EDD's handler its error statuses; codes the handler disables never
+    ' The host gives each EDD's handler its error statuses; codes the handler disables never
     ' show, warning codes show as warnings, and the handler's codes read its own messages.
     <Fact>
     Public Sub ErrorStatusesAndMessagesShowOnTheEddCells()
@@ -115,7 +115,7 @@ Public Class HandlerChecksH2H4Tests
         Return String.Join("|", shown)
     End Function
 
-    ' H2: the host checks the keys as rows are typed: a second sample typed with the code of another shows
+    ' The host checks the keys as rows are typed: a second sample typed with the code of another shows
     ' the handler's text for DuplicateEntryError on its code, until another code is typed.
     <Fact>
     Public Sub TypedDuplicateKeyShowsTheHandlersText()
@@ -131,7 +131,7 @@ Public Class HandlerChecksH2H4Tests
         Return shown & "|" & Cell(second, "sys_sample_code")
     End Function
 
-    ' H4: with the host's task code option on, a typed start date gives the task the facility code
+    ' With the host's task code option on, a typed start date gives the task the facility code
     ' and start time; a task holding a scheduled task code keeps it; an opened EDD whose task uses a
     ' scheduled code gets ERR137 on it; with the option off nothing is generated.
     <Fact>

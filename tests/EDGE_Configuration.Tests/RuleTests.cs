@@ -56,10 +56,13 @@ public class RuleTests
             Assert.Equal(new[] { "TabInspection", "TabFieldSamples", "TabWellConstruction", "TabActivitySPM_WaterLevel", "TabActivitySPM_Purge" }, names);
             Assert.Equal("Well Installation", host.Main.GetFormat().Config.GetTabCaption("TabWellConstruction"));
         }
+        var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");   // a comma decimal separator
         using (var host = new Host())
         {
             host.Typed.Enqueue(host.Old("EDGE_Config.xml", "<Config version=\"6.4\"><ITab><name>Activities</name></ITab></Config>"));
-            host.Run(tool => Host.Click(tool, "configReplace"));
+            try { host.Run(tool => Host.Click(tool, "configReplace")); }
+            finally { System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
             var doc = new XmlDocument();
             doc.Load(host.File("EDGE_Config.xml"));
             Assert.Equal("6.6", doc.DocumentElement.GetAttribute("version"));

@@ -252,11 +252,7 @@ namespace EDGE.CustomForms.Controls
                 {
                     oldProxyControl.Dispose();
                 }
-
-                if (Panel.Controls.Contains(_flowLayout))
-                {
-                    _flowLayout.Controls.Add(_navigationControl);
-                }
+                _flowLayout.Controls.Add(_navigationControl);
 
                 // The flow panel, pager and handlers are attached only once. Repeated setup calls
                 // rebuild only the fields and do not add duplicate event subscriptions.
@@ -266,8 +262,6 @@ namespace EDGE.CustomForms.Controls
 
                     _navigationControl.Visible = false;
                     _navigationControl.PageChange += NavigationControl_PageChange;
-
-                    _flowLayout.Controls.Add(_navigationControl);
 
                     _flowLayout.SizeChanged += FlowLayout_SizeChanged;
                 }

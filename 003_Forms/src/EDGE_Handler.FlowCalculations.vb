@@ -199,7 +199,7 @@ Partial Public Class EDGE_Handler
             Dim en = -1.0
             Dim ew = -1.0
             Dim ev = -1.0
-            If (Not row.IsNull("depth")) AndAlso (Not row.IsNull("width")) AndAlso (Double.TryParse(row.Item("depth"), en)) AndAlso (Double.TryParse(row.Item("width"), ew)) AndAlso (Double.TryParse(row.Item("velocity"), ev)) Then
+            If (Not row.IsNull("depth")) AndAlso (Not row.IsNull("width")) AndAlso (Not row.IsNull("velocity")) AndAlso (Double.TryParse(row.Item("depth"), en)) AndAlso (Double.TryParse(row.Item("width"), ew)) AndAlso (Double.TryParse(row.Item("velocity"), ev)) Then
                 ' Width is taken as the culvert diameter and depth as the water depth, so theta is
                 ' the central angle of the wetted circular segment. Example: width 2 and depth 1
                 ' give (1 − 1) / 1 = 0, Acos 0 = π/2, and theta = π, a half-full pipe.
@@ -361,10 +361,11 @@ Partial Public Class EDGE_Handler
 #Region "CalculateFlowRow"
     ''' <summary>
     ''' Rolls all measurement rows of a sample up into one Flow row, with averaged velocity and
-    ''' summed or averaged flow. Messages replace the values when the rows disagree.
+    ''' summed or averaged flow. Messages replace the values when the rows disagree. A
+    ''' measurement without a location or sample code is not rolled up.
     ''' </summary>
     Private Sub CalculateFlowRow(ByVal flowMeasureRow As DataRow)
-        If (Not flowMeasureRow.IsNull("sys_sample_code")) Then
+        If (Not flowMeasureRow.IsNull("sys_sample_code")) AndAlso (Not flowMeasureRow.IsNull("sys_loc_code")) Then
             Dim velocityForFlow As String = Nothing
             Dim instantVelocity As Double
             Dim instantVelocityTotal As Double?
@@ -381,7 +382,7 @@ Partial Public Class EDGE_Handler
 
             ' Gathers every measurement row with the same location and sample, this row included.
             ' Velocity and flow are totalled across these rows.
-            Dim instantSampleFlowMeasures = flowMeasureRow.Table.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", flowMeasureRow.Item("sys_loc_code").Replace("'", "''"), flowMeasureRow.Item("sys_sample_code").Replace("'", "''")))
+            Dim instantSampleFlowMeasures = flowMeasureRow.Table.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", flowMeasureRow.Item("sys_loc_code").ToString.Replace("'", "''"), flowMeasureRow.Item("sys_sample_code").ToString.Replace("'", "''")))
 
             For Each instantSampleFlowMeasureRow In instantSampleFlowMeasures
                 Dim instantFlowMethod As String = instantSampleFlowMeasureRow.Item("flow_method").ToString
@@ -459,7 +460,7 @@ Partial Public Class EDGE_Handler
                 End If
             Next
 
-            Dim flowRows = CType(Flow, DataTable).Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", flowMeasureRow.Item("sys_loc_code").Replace("'", "''"), flowMeasureRow.Item("sys_sample_code").Replace("'", "''")))
+            Dim flowRows = CType(Flow, DataTable).Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", flowMeasureRow.Item("sys_loc_code").ToString.Replace("'", "''"), flowMeasureRow.Item("sys_sample_code").ToString.Replace("'", "''")))
             Dim flowRow As DataRow = Nothing
 
             ' Comment rows are passed over. The first other Flow row for the location and sample

@@ -52,7 +52,7 @@ Partial Public Class EDGE_Handler
             ' This looks for the row's current code, not the new one. An empty current code
             ' becomes the filter sys_sample_code='', so only SampleSPM_v1 rows holding an empty
             ' string count.
-            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr)).Length
+            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr.Replace("'", "''"))).Length
             Dim sampleSPMExist As Boolean = sampleSPMCount > 0
 
             ' The code is regenerated when schemaSPM is "REPLACE" (any case) or when no
@@ -87,7 +87,7 @@ Partial Public Class EDGE_Handler
                     ' update. Rows that have one always take the new code and skip both.
                     If String.IsNullOrEmpty(dr("EDGE_rowID").ToString()) Then
                         ''check for duplicate code
-                        Dim crit As String = String.Format("sys_sample_code='{0}'", syscode)
+                        Dim crit As String = String.Format("sys_sample_code='{0}'", syscode.Replace("'", "''"))
                         ' This counts rows in the edited table that already hold the candidate
                         ' code. The row being edited may be one of them.
                         Dim res_count As Double = Efd.Tables(e.Row.Table.TableName).Select(crit).Count
@@ -122,7 +122,7 @@ Partial Public Class EDGE_Handler
                             Next
 
                             'make changes for related water level purge records
-                            For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString(), sycodevalStr))
+                            For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString().Replace("'", "''"), sycodevalStr.Replace("'", "''")))
                                 ' Purge rows are found by location and the code captured before
                                 ' the change. This keeps them linked to the sample after it is
                                 ' renamed.
@@ -197,7 +197,7 @@ Partial Public Class EDGE_Handler
                 sycodevalStr = dr("sys_sample_code").ToString()
             End If
 
-            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr)).Length
+            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr.Replace("'", "''"))).Length
             Dim sampleSPMExist As Boolean = sampleSPMCount > 0
 
             If ((schemaSPM.ToUpper = "REPLACE") OrElse sampleSPMExist = False) Then
@@ -265,7 +265,7 @@ Partial Public Class EDGE_Handler
                             ' "_02", never "_01", and that "_" is fixed whatever schemaSep is. For
                             ' example, "MW-01_<date>" is followed by "MW-01_<date>_02".
                             syscode = String.Format("{0}{1}{2}", dr("sys_loc_code").ToString, sep, dt.ToString(date_format))
-                            While Efd.Tables(e.Row.Table.TableName).Select(String.Format("sys_sample_code='{0}'", syscode)).Count > 0
+                            While Efd.Tables(e.Row.Table.TableName).Select(String.Format("sys_sample_code='{0}'", syscode.Replace("'", "''"))).Count > 0
                                 'while sample code exists, step up code until find non-existing code
                                 If e.Row("sys_sample_code").ToString = syscode Then
                                     'found the same code, then exit while
@@ -281,7 +281,7 @@ Partial Public Class EDGE_Handler
 
                         If String.IsNullOrEmpty(dr("EDGE_rowID").ToString()) Then
                             ''check for duplicate code
-                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode)
+                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode.Replace("'", "''"))
                             ' After the loop above, the candidate is normally unused or already
                             ' held by this row. So a count at the threshold means other rows share
                             ' the code as well.
@@ -309,7 +309,7 @@ Partial Public Class EDGE_Handler
                                 Next
 
                                 'make changes for related water level purge records
-                                For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString(), sycodevalStr))
+                                For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString().Replace("'", "''"), sycodevalStr.Replace("'", "''")))
                                     sampRow("sys_sample_code") = syscode
                                     sampRow("sample_date") = dt
                                 Next
@@ -373,7 +373,7 @@ Partial Public Class EDGE_Handler
                 sycodevalStr = dr("sys_sample_code").ToString()
             End If
 
-            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr)).Length
+            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr.Replace("'", "''"))).Length
             Dim sampleSPMExist As Boolean = sampleSPMCount > 0
 
             If ((schemaSPM.ToUpper = "REPLACE") OrElse sampleSPMExist = False) Then
@@ -432,7 +432,7 @@ Partial Public Class EDGE_Handler
 
                         If String.IsNullOrEmpty(dr("EDGE_rowID").ToString()) Then
                             ''check for duplicate code
-                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode)
+                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode.Replace("'", "''"))
                             Dim res_count As Double = Efd.Tables(e.Row.Table.TableName).Select(crit).Count
 
                             ''this is for normal rows.  make sure code doesn't already exist, should only be one for normals
@@ -465,7 +465,7 @@ Partial Public Class EDGE_Handler
                                 Next
 
                                 'make changes for related water level purge records
-                                For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("task_code = '{0}' and sys_sample_code = '{1}'", dr("task_code").ToString(), sycodevalStr))
+                                For Each sampRow As DataRow In WaterLevel_Purge.Select(String.Format("task_code = '{0}' and sys_sample_code = '{1}'", dr("task_code").ToString().Replace("'", "''"), sycodevalStr.Replace("'", "''")))
                                     sampRow("sys_sample_code") = syscode
                                     sampRow("sample_date") = dt
                                 Next
@@ -531,7 +531,7 @@ Partial Public Class EDGE_Handler
                 sycodevalStr = dr("sys_sample_code").ToString()
             End If
 
-            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr)).Length
+            Dim sampleSPMCount = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", sycodevalStr.Replace("'", "''"))).Length
             Dim sampleSPMExist As Boolean = sampleSPMCount > 0
 
             If ((schemaSPM.ToUpper = "REPLACE") OrElse sampleSPMExist = False) Then
@@ -602,7 +602,7 @@ Partial Public Class EDGE_Handler
 
                         If String.IsNullOrEmpty(dr("EDGE_rowID").ToString()) Then
                             ''check for duplicate code
-                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode)
+                            Dim crit As String = String.Format("sys_sample_code='{0}'", syscode.Replace("'", "''"))
                             Dim res_count As Double = Efd.Tables(e.Row.Table.TableName).Select(crit).Count
 
                             ''this is for normal rows.  make sure code doesn't already exist, should only be one for normals
@@ -642,8 +642,8 @@ Partial Public Class EDGE_Handler
                                 'make changes for related water level purge records
                                 For Each sampRow As DataRow In WaterLevel_Purge.Select(
                                 String.Format("task_code = '{0}' and sys_sample_code = '{1}' and sys_loc_code='{2}'",
-                                               dr("task_code").ToString(), sycodevalStr,
-                                               dr("sys_loc_code").ToString()))
+                                               dr("task_code").ToString().Replace("'", "''"), sycodevalStr.Replace("'", "''"),
+                                               dr("sys_loc_code").ToString().Replace("'", "''")))
                                     sampRow("sys_sample_code") = syscode
                                     sampRow("sample_date") = dt
                                 Next

@@ -333,13 +333,14 @@ Partial Public Class EDGE_Handler
                             Dim replicateNumber As Double = 0
                             If sampleType.ToUpper() = "FD" Or sampleType.ToUpper() = "FR" Then
                                 Dim suffix As String = String.Empty
-                                ' The +3 skips "FD" or "FR" and one separator character, e.g.
-                                ' "..._FD_2" yields "2". When nothing follows, suffix stays empty
-                                ' and does not parse.
-                                If oldCode.LastIndexOf("F"c) + 3 < oldCode.Length Then
-                                    suffix = oldCode.Substring(oldCode.LastIndexOf("F"c) + 3)
+                                ' The digits after "FD" or "FR" and the separator are taken, with
+                                ' an optional "_F" at the end, e.g. "..._FD_2" yields "2". When
+                                ' nothing follows, suffix stays empty and does not parse.
+                                Dim pattern As String = "(FD|FR)" & Regex.Escape(separator) & "(\d*)(_F)?$"
+                                Dim replicateMatch As Match = Regex.Match(oldCode, pattern)
+                                If replicateMatch.Success Then
+                                    suffix = replicateMatch.Groups(2).Value
                                 End If
-                                Dim pattern As String = "((FD|FR)(" & separator & ")\d*)$"
                                 ' An existing replicate number is kept so that rebuilding a
                                 ' duplicate's code does not renumber it. Otherwise the number is
                                 ' the count of rows with the same sample_type_code plus adder,

@@ -21,7 +21,7 @@ Partial Public Class EDGE_Handler
                 End If
                 ' If the current code already appears in SampleSPM_v1, the code is rebuilt only
                 ' when schemaSPM is "REPLACE", in any case.
-                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code)).Length > 0
+                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code.Replace("'", "''"))).Length > 0
                 If schemaSPM.ToUpper = "REPLACE" OrElse Not SampleSPMset Then
                     Dim newConcat As String = String.Empty
                     Dim sepChar As String = "_"
@@ -96,7 +96,7 @@ Partial Public Class EDGE_Handler
                             End If
                             ' An empty EDGE_rowID marks the row as new.
                             If String.IsNullOrEmpty(myRow.Item("EDGE_rowID").ToString) Then 'New Record
-                                Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", newConcat)
+                                Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", newConcat.Replace("'", "''"))
                                 ' A new row takes the built code only while fewer than (2 -
                                 ' copyCounter) rows in the table already carry it. With
                                 ' copyCounter at 0 the code is accepted when at most one row has
@@ -124,7 +124,7 @@ Partial Public Class EDGE_Handler
                                     ' moved to the new code and date. Only new rows that pass the
                                     ' duplicate check do this; the composite and update branches
                                     ' leave those rows alone.
-                                    For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString, curSample_code))
+                                    For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString.Replace("'", "''"), curSample_code.Replace("'", "''")))
                                         WL_Purge_dr.Item("sys_sample_code") = newConcat
                                         WL_Purge_dr.Item("sample_date") = sdate
                                     Next
@@ -174,7 +174,7 @@ Partial Public Class EDGE_Handler
         Dim countRecords As Integer = 0
         Dim recDate As DateTime = DateTime.MinValue
         For Each dr In tbl.Select(sel)
-            If DateTime.TryParse(dr.Item(dateField), recDate) AndAlso DateTime.Compare(recDate.Date, filterDate.Date) = 0 Then countRecords += 1
+            If DateTime.TryParse(dr.Item(dateField).ToString, recDate) AndAlso DateTime.Compare(recDate.Date, filterDate.Date) = 0 Then countRecords += 1
         Next
         Return countRecords
     End Function
@@ -191,7 +191,7 @@ Partial Public Class EDGE_Handler
                 If Not blankSample_code Then
                     curSample_code = myRow.Item("sys_sample_code").ToString
                 End If
-                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code)).Length > 0
+                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code.Replace("'", "''"))).Length > 0
                 If schemaSPM.ToUpper = "REPLACE" OrElse Not SampleSPMset Then
                     Dim newConcat As String = String.Empty
                     Dim sepChar As String = "_"
@@ -215,7 +215,7 @@ Partial Public Class EDGE_Handler
                     If myRow.Item("sys_loc_code").ToString.Length > 0 AndAlso myRow.Item("sample_type_code").ToString.Length > 0 AndAlso myRow.Item("sample_date").ToString.Length > 0 AndAlso DateTime.TryParse(myRow.Item("sample_date").ToString, sdate) Then
                         Dim recordCounter As Double
                         Dim msgCounter As String
-                        Dim countFilterStr As String = String.Format("sample_type_code = '{0}' AND sys_loc_code = '{1}' ", myRow.Item("sample_type_code"), myRow.Item("sys_loc_code"))
+                        Dim countFilterStr As String = String.Format("sample_type_code = '{0}' AND sys_loc_code = '{1}' ", myRow.Item("sample_type_code"), myRow.Item("sys_loc_code").ToString.Replace("'", "''"))
                         ' Here the count covers only rows with the same type and location whose
                         ' sample_date falls on the same calendar day.
                         recordCounter = CountRecordsByDate(e.Row.Table, countFilterStr, "sample_date", sdate) + adder
@@ -247,7 +247,7 @@ Partial Public Class EDGE_Handler
                             newConcat = String.Format("{0}{1}F", newConcat, sepChar)
                         End If
                         If String.IsNullOrEmpty(myRow.Item("EDGE_rowID").ToString) Then 'New Record
-                            Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", newConcat)
+                            Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", newConcat.Replace("'", "''"))
                             If Efd.Tables(e.Row.Table.TableName).Select(checkSC_FilterStr).Count < (2 - copyCounter) Then
                                 myRow.Item("sys_sample_code") = newConcat
                                 Dim sys_loc_code As String = myRow.Item("sys_loc_code").ToString
@@ -260,7 +260,7 @@ Partial Public Class EDGE_Handler
                                         End If
                                     End If
                                 Next
-                                For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString, curSample_code))
+                                For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString.Replace("'", "''"), curSample_code.Replace("'", "''")))
                                     WL_Purge_dr.Item("sys_sample_code") = newConcat
                                     WL_Purge_dr.Item("sample_date") = sdate
                                 Next
@@ -305,7 +305,7 @@ Partial Public Class EDGE_Handler
                 If Not blankSample_code Then
                     curSample_code = myRow.Item("sys_sample_code").ToString
                 End If
-                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code)).Length > 0
+                Dim SampleSPMset As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", curSample_code.Replace("'", "''"))).Length > 0
                 If schemaSPM.ToUpper = "REPLACE" OrElse Not SampleSPMset Then
                     Dim sys_matrix_code As String = String.Empty
                     Dim sampleType As String = String.Empty
@@ -408,7 +408,7 @@ Partial Public Class EDGE_Handler
 
                             End If
                             If String.IsNullOrEmpty(myRow.Item("EDGE_rowID").ToString) Then 'New Record
-                                Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", depth)
+                                Dim checkSC_FilterStr As String = String.Format("sys_sample_code='{0}'", depth.Replace("'", "''"))
                                 If Efd.Tables(e.Row.Table.TableName).Select(checkSC_FilterStr).Count < (2 - copyCounter) Then
                                     myRow.Item("sys_sample_code") = depth
                                     Dim sys_loc_code As String = myRow.Item("sys_loc_code").ToString
@@ -424,7 +424,7 @@ Partial Public Class EDGE_Handler
                                             End If
                                         End If
                                     Next
-                                    For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString, curSample_code))
+                                    For Each WL_Purge_dr As System.Data.DataRow In WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", myRow.Item("sys_loc_code").ToString.Replace("'", "''"), curSample_code.Replace("'", "''")))
                                         WL_Purge_dr.Item("sys_sample_code") = depth
                                         WL_Purge_dr.Item("sample_date") = sdate
                                     Next

@@ -124,7 +124,7 @@ Partial Public Class EDGE_Handler
 
                     ' Only the text between "(" and ")" counts as the index. A "(" at the very
                     ' start is ignored because IndexOf must be above 0. "Task(3)" gives "3".
-                    If dr.Item("task_code").ToString.IndexOf("(") > 0 AndAlso dr.Item("task_code").ToString.IndexOf(")") > 0 Then
+                    If dr.Item("task_code").ToString.IndexOf("(") > 0 AndAlso dr.Item("task_code").ToString.IndexOf(")") > dr.Item("task_code").ToString.IndexOf("(") Then
                         sampleIndex = dr.Item("task_code").ToString.Substring(dr.Item("task_code").ToString.IndexOf("(") + 1, dr.Item("task_code").ToString.IndexOf(")") - dr.Item("task_code").ToString.IndexOf("(") - 1)
                     Else
                         sampleIndex = ""
@@ -461,16 +461,15 @@ Partial Public Class EDGE_Handler
                                 'Get duplicate index from sample value instead of number of FD or FR samples currently in view
                                 'EX: Instead of FD2 being renamed to FD3 because there was already an FD1, keep sample code as FD2 and use that value to rename sys_sample_code
                                 Dim str_indexFromSampleCode As String = String.Empty
-                                ' The offset of 3 skips the two letters FD or FR and one separator
-                                ' character, so "SW_FD_2" yields "2". When nothing follows, the
-                                ' string stays empty and the parse below fails.
-                                If CurrentCode.LastIndexOf("F"c) + 3 < CurrentCode.Length Then
-                                    str_indexFromSampleCode = CurrentCode.Substring(CurrentCode.LastIndexOf("F"c) + 3)
+                                ' The digits after FD or FR and the separator are taken, with an
+                                ' optional "_F" at the end, so "SW_FD_2" and "SW_FD_2_F" yield
+                                ' "2". When no digits follow, the string stays empty and the
+                                ' parse below fails, so the index is recounted below.
+                                Dim regIndex As String = "(FD|FR)" + Regex.Escape(separator) + "(\d*)(_F)?$"
+                                Dim indexMatch As Match = Regex.Match(CurrentCode, regIndex)
+                                If indexMatch.Success Then
+                                    str_indexFromSampleCode = indexMatch.Groups(2).Value
                                 End If
-                                ' The code keeps its own index only if it ends in FD or FR, then
-                                ' the separator, then digits. Otherwise the index is recounted
-                                ' below.
-                                Dim regIndex As String = "((FD|FR)(" + separator + ")\d*)$"
 
                                 'EX: if sample_type_code is "FD", we check to see if sys_sample_code is "FDSample, FD_Sample, FDX, FD-Sample, etc."
                                 'in which case we get the value of the number written at the end of sys_sample_code to set dbl_indexFromSampleCode

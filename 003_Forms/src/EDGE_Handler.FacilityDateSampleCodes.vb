@@ -21,7 +21,7 @@ Partial Public Class EDGE_Handler
             If Not noSampleCode Then
                 oldSampleCode = row("sys_sample_code").ToString
             End If
-            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode)).Length > 0
+            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode.Replace("'", "''"))).Length > 0
             ' A code that matches a SampleSPM_v1 row is kept unless the schema says REPLACE.
             If schemaSPM.ToUpper = "REPLACE" OrElse Not inSpm Then
                 Dim sampleCode As String = String.Empty
@@ -77,7 +77,7 @@ Partial Public Class EDGE_Handler
                         sampleCode &= "_F"
                     End If
                     If String.IsNullOrEmpty(row("EDGE_rowID").ToString) Then
-                        Dim codeFilter As String = String.Format("sys_sample_code='{0}'", sampleCode)
+                        Dim codeFilter As String = String.Format("sys_sample_code='{0}'", sampleCode.Replace("'", "''"))
                         ' The duplicate allowance alternates between 2 and 1 through copyCounter.
                         ' A generated code may already sit on up to one row (or on none) before
                         ' the collision branch below takes over.
@@ -99,7 +99,7 @@ Partial Public Class EDGE_Handler
                             Next
                             ' Purge rows still carrying the old code at this location are renamed
                             ' and redated, so they stay tied to the sample.
-                            Dim purgeRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString, oldSampleCode))
+                            Dim purgeRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString.Replace("'", "''"), oldSampleCode.Replace("'", "''")))
                             For Each purgeRow As DataRow In purgeRows
                                 purgeRow("sys_sample_code") = sampleCode
                                 purgeRow("sample_date") = sampleDate
@@ -145,7 +145,7 @@ Partial Public Class EDGE_Handler
             If Not noSampleCode Then
                 oldSampleCode = row("sys_sample_code").ToString
             End If
-            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode)).Length > 0
+            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" OrElse Not inSpm Then
                 Dim sampleCode As String = String.Empty
                 Dim separator As String = "_"
@@ -171,7 +171,7 @@ Partial Public Class EDGE_Handler
                     End If
                     ' The duplicate, parent and purge handling matches EDGE_FacLocDateType.
                     If String.IsNullOrEmpty(row("EDGE_rowID").ToString) Then
-                        Dim codeFilter As String = String.Format("sys_sample_code='{0}'", sampleCode)
+                        Dim codeFilter As String = String.Format("sys_sample_code='{0}'", sampleCode.Replace("'", "''"))
                         If Efd.Tables(e.Row.Table.TableName).Select(codeFilter).Count < 2 - copyCounter Then
                             row("sys_sample_code") = sampleCode
                             Dim locCode As String = row("sys_loc_code").ToString
@@ -185,7 +185,7 @@ Partial Public Class EDGE_Handler
                                     End If
                                 End If
                             Next
-                            Dim purgeRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString, oldSampleCode))
+                            Dim purgeRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString.Replace("'", "''"), oldSampleCode.Replace("'", "''")))
                             For Each purgeRow As DataRow In purgeRows
                                 purgeRow("sys_sample_code") = sampleCode
                                 purgeRow("sample_date") = sampleDate
@@ -225,7 +225,7 @@ Partial Public Class EDGE_Handler
             If Not noSampleCode Then
                 oldSampleCode = row("sys_sample_code").ToString
             End If
-            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode)).Length > 0
+            Dim inSpm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSampleCode.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" OrElse Not inSpm Then
                 ' This generator defaults to "-" where the others use "_".
                 Dim separator As String = "-"
@@ -450,12 +450,12 @@ Partial Public Class EDGE_Handler
         ' Only NST samples, in any case, have batch partners removed.
         If row("sample_type_code").ToString.ToLower.Equals("nst") Then
             ' These are the groups this sample's location belongs to, matched as member_code.
-            Dim nsts As DataRow() = Efd.package.Tables("rt_group_member").Select(String.Format("member_code='{0}'", row("sys_loc_code").ToString))
+            Dim nsts As DataRow() = Efd.package.Tables("rt_group_member").Select(String.Format("member_code='{0}'", row("sys_loc_code").ToString.Replace("'", "''")))
             Dim locs As New List(Of String)
             For Each nst As DataRow In nsts
                 locs.Add(CStr(nst("group_code")))
             Next
-            Dim batchRows As DataRow() = Efd.Tables("FieldBatchPartner").Select(String.Format("sys_sample_code='{0}'", row("sys_sample_code").ToString))
+            Dim batchRows As DataRow() = Efd.Tables("FieldBatchPartner").Select(String.Format("sys_sample_code='{0}'", row("sys_sample_code").ToString.Replace("'", "''")))
             For Each batchRow As DataRow In batchRows
                 Dim parentRows As DataRow() = Efd.Tables("FieldSample_v1").Select(String.Format("EDGE_rowID='{0}'", batchRow("EDGE_parent_rowID").ToString))
                 For Each parentRow As DataRow In parentRows

@@ -77,24 +77,29 @@ Partial Public Class EDGE_Handler
                                 BOC_DRY = Not boc_row.IsNull("dry_indicator_yn") AndAlso boc_row("dry_indicator_yn").ToString.ToUpper.Equals("Y")
                                 If BOC_DRY Then
                                     Dim well_MW As Double = IIf(boc_row.IsNull("measured_depth_of_well"), 0, boc_row("measured_depth_of_well"))
-                                    Dim location_row As DataRow = Me.Location_v1.Select(String.Format("sys_loc_code = '{0}'", BOC_WL_LOC.Replace("'", "''")))(0)
-                                    Dim well_BOS As Double = IIf(location_row.IsNull("depth_to_bottom_of_screen"), 0, location_row("depth_to_bottom_of_screen"))
-                                    Dim well_elev As Double = IIf(location_row.IsNull("RefElev"), 0, location_row("RefElev"))
-                                    ' Fallback order for a dry bottom well: measured depth if it
-                                    ' is positive and shallower than the screen bottom, else the
-                                    ' screen bottom, else measured depth. With RefElev 100, depth
-                                    ' 30 and screen bottom 40 the result is 70. With depth 45 it
-                                    ' is 60.
-                                    If well_MW > 0 AndAlso well_MW < well_BOS Then
-                                        BOCWLElevation = well_elev - well_MW
-                                    ElseIf well_BOS > 0 Then
-                                        BOCWLElevation = well_elev - well_BOS
-                                    ElseIf well_MW > 0 Then
-                                        BOCWLElevation = well_elev - well_MW
-                                    Else
-                                        ' The gradient cannot be computed when no depth is known
-                                        ' for a dry bottom well.
+                                    Dim location_rows() As DataRow = Me.Location_v1.Select(String.Format("sys_loc_code = '{0}'", BOC_WL_LOC.Replace("'", "''")))
+                                    If location_rows.Length = 0 Then
                                         NotCalcWD = True
+                                    Else
+                                        Dim location_row As DataRow = location_rows(0)
+                                        Dim well_BOS As Double = IIf(location_row.IsNull("depth_to_bottom_of_screen"), 0, location_row("depth_to_bottom_of_screen"))
+                                        Dim well_elev As Double = IIf(location_row.IsNull("RefElev"), 0, location_row("RefElev"))
+                                        ' Fallback order for a dry bottom well: measured depth if it
+                                        ' is positive and shallower than the screen bottom, else the
+                                        ' screen bottom, else measured depth. With RefElev 100, depth
+                                        ' 30 and screen bottom 40 the result is 70. With depth 45 it
+                                        ' is 60.
+                                        If well_MW > 0 AndAlso well_MW < well_BOS Then
+                                            BOCWLElevation = well_elev - well_MW
+                                        ElseIf well_BOS > 0 Then
+                                            BOCWLElevation = well_elev - well_BOS
+                                        ElseIf well_MW > 0 Then
+                                            BOCWLElevation = well_elev - well_MW
+                                        Else
+                                            ' The gradient cannot be computed when no depth is known
+                                            ' for a dry bottom well.
+                                            NotCalcWD = True
+                                        End If
                                     End If
                                 Else
                                     'if the well is not dry take that WL value
@@ -114,9 +119,9 @@ Partial Public Class EDGE_Handler
 
         End If
 
-        ' A gradient is skipped when the pair could not be resolved or both wells are dry. In that
+        ' A gradient is skipped when the pair could not be resolved or the top well is dry. In that
         ' case only the 109 error is cleared, and any gradient stored earlier stays on the row.
-        If NotCalcWD OrElse (BOC_DRY AndAlso TOC_DRY <> False) Then
+        If NotCalcWD OrElse TOC_DRY Then
             RemoveError(row, row.Table.Columns("hydraulic_gradient"), EddErrors.HydraulicGradientError_109)
         Else
             ' Worked example: a top well at 95.2 and a bottom well at 94.9 give 0.3. With a remark
@@ -153,7 +158,7 @@ Partial Public Class EDGE_Handler
                 row.Item("water_level_elev") = headerRefElev - wDepth
             End If
         ElseIf waterLevelElevationClear Then
-            row.Item("water_level_elev") = String.Empty
+            row.Item("water_level_elev") = DBNull.Value
         End If
         row = Nothing
     End Sub
@@ -389,11 +394,9 @@ Partial Public Class EDGE_Handler
                 ' valueColumn is compared with value_parameter. It is not used as a column name.
                 Dim locFieldResultRange() As DataRow = Me.EDGE_Historical.Select(String.Format("sys_loc_code='{0}' and value_parameter = '{1}'", e.Row.Item("sys_loc_code").ToString.Replace("'", "''"), valueColumn))
                 If locFieldResultRange.Count > 0 Then
-                    ' With these seeds the computed max is never below 0 and the min never above
-                    ' 100000. For example, history 6.8 and 7.2 give the range 6.8–7.2, so 7.5 is
-                    ' flagged.
-                    Dim historicalMin As Double = 100000
-                    Dim historicalMax As Double = 0
+                    ' For example, history 6.8 and 7.2 give the range 6.8–7.2, so 7.5 is flagged.
+                    Dim historicalMin As Double = Double.MaxValue
+                    Dim historicalMax As Double = Double.MinValue
                     ' Cycles thru the all the values and returns the max and min if the max and min are the same we will still
                     ' use the show the error because there is probably a rounding difference.
                     GetMinMaxFieldResult(locFieldResultRange, historicalMin, historicalMax)

@@ -156,8 +156,8 @@ Partial Public Class EDGE_Handler
 				Return
 			End If
 
-			Dim resultValue As Double
-			If Not Double.TryParse(row("result_value").ToString(), resultValue) Then
+			Dim parsedResultValue As Double
+			If Not Double.TryParse(row("result_value").ToString(), parsedResultValue) Then
 				RemoveError(e.Row, e.Row.Table.Columns("result_value"), 13)
 				Return
 			End If
@@ -168,6 +168,7 @@ Partial Public Class EDGE_Handler
 			' clears the warning and returns overrides a warning added by an earlier layer, so the
 			' final state depends on this order.
 			For Each al As ActionLevel In Me.actionLevelsList
+				Dim resultValue As Double = parsedResultValue
 				' A layer with no location applies to every location. The location match ignores
 				' case.
 				If String.IsNullOrEmpty(al.Location) OrElse String.Compare(al.Location, locationCode, True) = 0 Then
@@ -321,7 +322,8 @@ Partial Public Class EDGE_Handler
 										' only the text up to "(" is parsed. For example,
 										' "MW-1-e2(0-5ft)" gives 2. Soil and non-soil rows keep
 										' separate maxima.
-										If Integer.TryParse(newSampleCode.Substring(uStart, newSampleCode.IndexOf("(", uStart) - uStart), parsedInt) Then
+										Dim parenIndex As Integer = newSampleCode.IndexOf("(", uStart)
+										If parenIndex >= 0 AndAlso Integer.TryParse(newSampleCode.Substring(uStart, parenIndex - uStart), parsedInt) Then
 											If parsedInt > newValueDepth Then
 												newValueDepth = parsedInt
 											End If
@@ -532,7 +534,7 @@ Partial Public Class EDGE_Handler
 
 				Dim loc_code As String = row("sys_loc_code").ToString()
 
-				Dim filt As DataRow() = row.Table.Select(String.Format("segment_type like '*_CAP' or segment_type like 'SOLID_WELL_RISER' or segment_type like 'PROTECTIVE_COVER' or segment_type like 'SCREEN'  and sys_loc_code='{0}'", loc_code.Replace("'", "''")))
+				Dim filt As DataRow() = row.Table.Select(String.Format("(segment_type like '*_CAP' or segment_type like 'SOLID_WELL_RISER' or segment_type like 'PROTECTIVE_COVER' or segment_type like 'SCREEN')  and sys_loc_code='{0}'", loc_code.Replace("'", "''")))
 				For Each dr1 As DataRow In filt
 
 					If Not dr1.Equals(e.Row) Then

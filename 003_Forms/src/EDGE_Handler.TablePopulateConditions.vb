@@ -485,7 +485,7 @@ ReturnDBNull:
         ElseIf targetRow.Table.Columns.Contains("sys_sample_code") Then
             targetRow.Item("sys_sample_code") = eddRow.Item("geo_sample_code")
         End If
-        Return eddRow.Item("liquid_limit")
+        Return eddRow.Item("liquid_limit").ToString
     End Function
     Function activ(eddRow As DataRow) As Boolean
         Return UpdateYNPopulate(eddRow)
@@ -495,7 +495,7 @@ ReturnDBNull:
         If Not eddRow.IsNull("file_name") Then
             ' The ".remove" check ignores case. A null file_name gives an empty string.
             If eddRow.Item("file_name").ToString.ToLower.Contains(".remove") Then
-                temp = Replace(eddRow.Item("file_name").ToString, ".remove", "")
+                temp = Replace(eddRow.Item("file_name").ToString, ".remove", "", 1, -1, CompareMethod.Text)
             Else
                 temp = eddRow.Item("file_name").ToString
             End If

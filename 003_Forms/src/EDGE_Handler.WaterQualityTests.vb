@@ -143,7 +143,7 @@ Partial Public Class EDGE_Handler
         If Not eddRow.IsNull("method_other1") AndAlso Not String.IsNullOrEmpty(eddRow("method_other1").ToString()) Then
             Return eddRow("method_other1").ToString()
         Else
-            eddRow("method_other1") = GetMethod(CStr(eddRow("name_other1")))
+            eddRow("method_other1") = GetMethod(eddRow("name_other1").ToString())
             Return eddRow("method_other1").ToString()
         End If
     End Function
@@ -155,7 +155,7 @@ Partial Public Class EDGE_Handler
         If Not eddRow.IsNull("method_other5") AndAlso Not String.IsNullOrEmpty(eddRow("method_other5").ToString()) Then
             Return eddRow("method_other5").ToString()
         Else
-            eddRow("method_other5") = GetMethod(CStr(eddRow("name_other5")))
+            eddRow("method_other5") = GetMethod(eddRow("name_other5").ToString())
             Return eddRow("method_other5").ToString()
         End If
     End Function
@@ -229,7 +229,7 @@ Partial Public Class EDGE_Handler
     ''' calibration dated day A becomes day B, while one dated on another day is kept.
     ''' </summary>
     Private Sub UpdateCalibrationDates(ByVal e As System.Data.DataColumnChangeEventArgs)
-        If (e.ProposedValue IsNot Nothing OrElse e.ProposedValue IsNot DBNull.Value) Then
+        If (e.ProposedValue IsNot Nothing AndAlso e.ProposedValue IsNot DBNull.Value) Then
             Dim sampleDate As DateTime
             ' If the current sample date is empty or does not parse, sampleDate keeps its default
             ' value, so in practice only empty calibration fields are filled.
@@ -479,6 +479,7 @@ Partial Public Class EDGE_Handler
                 dv.RowFilter = rowFilter
             End Try
         End If
+        dv.RowFilter = rowFilter
         Return -1
     End Function
 

@@ -249,8 +249,8 @@ Partial Public Class EDGE_Handler
     End Function
 
     ''' <summary>
-    ''' This returns the sys_loc_code of the dt_location row that matches the edd row's
-    ''' parent_loc_code. It returns Nothing when the edd row has no sys_loc_code, when dt_location
+    ''' This returns the sys_loc_code of the dt_location row that matches the parent_loc_code of
+    ''' the edd row's location. It returns Nothing when the edd row has no sys_loc_code, when dt_location
     ''' is not loaded, when the edd row's own location is missing or has no parent, or when the
     ''' parent row is missing.
     ''' </summary>
@@ -261,14 +261,13 @@ Partial Public Class EDGE_Handler
 
         ' The code is put inside single quotes in a DataTable.Select filter. Only the first
         ' matching location row is used.
-        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code")))
+        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString.Replace("'", "''")))
         If Not locs.Count > 0 OrElse locs(0).IsNull("parent_loc_code") Then
             Return Nothing
         End If
 
-        ' The second lookup uses the edd row's parent_loc_code value. It does not use the value
-        ' read from the location row found above.
-        Dim propLocs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("parent_loc_code")))
+        ' The second lookup uses the parent_loc_code read from the location row found above.
+        Dim propLocs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", locs(0)("parent_loc_code").ToString.Replace("'", "''")))
         If Not propLocs.Count > 0 Then
             Return Nothing
         End If
@@ -285,11 +284,12 @@ Partial Public Class EDGE_Handler
             Return Nothing
         End If
 
-        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code")))
+        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString.Replace("'", "''")))
         If Not locs.Count > 0 Then
             Return Nothing
         End If
 
+        If locs(0).IsNull("inspector") Then Return Nothing
         Return CStr(locs(0)("inspector"))
     End Function
 
@@ -302,11 +302,12 @@ Partial Public Class EDGE_Handler
             Return Nothing
         End If
 
-        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code")))
+        Dim locs() As DataRow = targetRow.Table.DataSet.Tables("dt_location").Select(String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString.Replace("'", "''")))
         If Not locs.Count > 0 Then
             Return Nothing
         End If
 
+        If locs(0).IsNull("start_date") Then Return Nothing
         Return CStr(locs(0)("start_date"))
     End Function
 
@@ -318,7 +319,7 @@ Partial Public Class EDGE_Handler
     Private Sub NewTankRecord(ByVal sender As Object, ByVal e As DataTableNewRowEventArgs)
         Dim _SiteInspectionSysLocCode As String = String.Empty
         ' If there is no site inspection row yet, nothing is filled in and no location row is
-        ' created.
+        ' created. Without a property_id only the tank total is updated.
         If SiteInspectionTable.Rows.Count > 0 Then
             If Not IsDBNull(SiteInspectionTable(0).Item("property_id")) Then
                 _SiteInspectionSysLocCode = CStr(SiteInspectionTable(0).Item("property_id"))
@@ -335,18 +336,18 @@ Partial Public Class EDGE_Handler
                 ' the new tank becomes "P12_AST_2".
                 _SiteInspectionSysLocCode += e.Row.Table.Rows.Count.ToString
 
+                e.Row.Item("sys_loc_code") = _SiteInspectionSysLocCode
+
+                Dim _LocationRow As DataRow
+                ' The tank code must also exist as a location, so a Location_v1 row is added with the
+                ' same code.
+                _LocationRow = Location_v1.NewRow
+                _LocationRow("sys_loc_code") = _SiteInspectionSysLocCode
+                ' Tank locations are flagged as not being wells.
+                _LocationRow("Is_Well_YN") = "N"
+
+                Location_v1.Rows.Add(_LocationRow)
             End If
-            e.Row.Item("sys_loc_code") = _SiteInspectionSysLocCode
-
-            Dim _LocationRow As DataRow
-            ' The tank code must also exist as a location, so a Location_v1 row is added with the
-            ' same code.
-            _LocationRow = Location_v1.NewRow
-            _LocationRow("sys_loc_code") = _SiteInspectionSysLocCode
-            ' Tank locations are flagged as not being wells.
-            _LocationRow("Is_Well_YN") = "N"
-
-            Location_v1.Rows.Add(_LocationRow)
 
             If e.Row.Table.TableName.Contains("AST") Then
                 ' The +1 counts the row being created. For two existing rows plus the new one,
@@ -435,23 +436,23 @@ Partial Public Class EDGE_Handler
             End If
         End If
 
-        MessageBox.Show("HI----" & _PropertyIDCode)
+        System.Diagnostics.Debug.WriteLine("HI----" & _PropertyIDCode)
 
         If _PropertyIDCode IsNot "UNKNOWN" Then
             ' Single quotes are doubled so that the property code stays inside the SQL string
             ' literal.
             Dim sql As String = String.Format("SELECT facility_id FROM dt_facility WHERE facility_code = '{0}'", _PropertyIDCode.Replace("'", "''"))
             Dim ds As DataSet = New DataSet()
-            MessageBox.Show("HI2")
+            System.Diagnostics.Debug.WriteLine("HI2")
             Efd.Package.Connection.Fill(ds, "dt_facility", New SyreRa.Common.Data.SafeSqlString(sql))
-            MessageBox.Show("HI3")
+            System.Diagnostics.Debug.WriteLine("HI3")
             ' If more than one facility has this code, the first row returned is used.
             If ds.Tables("dt_facility").Rows.Count > 0 Then
-                MessageBox.Show("HI4")
+                System.Diagnostics.Debug.WriteLine("HI4")
                 siteInspectionFacilityId = CInt(ds.Tables("dt_facility").Rows(0).Item(0))
             Else
                 'create record
-                MessageBox.Show("HI5")
+                System.Diagnostics.Debug.WriteLine("HI5")
                 ' NewId only reserves an id; no dt_facility row is written here. The id is cached
                 ' as a string so that rows mapped afterwards get the same facility.
                 siteInspectionFacilityId = Efd.Package.Connection.NewId(SyreRa.Common.Data.Connection.Ids.FACILITY_ID)
@@ -498,9 +499,9 @@ Partial Public Class EDGE_Handler
             Dim ds As DataSet = New DataSet()
             Efd.Package.Connection.Fill(ds, "dt_facility", New SyreRa.Common.Data.SafeSqlString(sql))
             ' The query result is read from the table name passed to Fill, "dt_facility".
-            MessageBox.Show("HI3")
+            System.Diagnostics.Debug.WriteLine("HI3")
             If ds.Tables("dt_facility").Rows.Count > 0 Then
-                MessageBox.Show("HI4")
+                System.Diagnostics.Debug.WriteLine("HI4")
                 siteInspectionFacilityId = CInt(ds.Tables("dt_facility").Rows(0).Item(0))
 
             End If

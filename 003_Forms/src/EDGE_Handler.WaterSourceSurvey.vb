@@ -851,10 +851,11 @@ Partial Public Class EDGE_Handler
 
             ' Without a subfacility type, the target table's current row count becomes the suffix,
             ' and the parcel is cut to 19 minus that count. Example: 3 rows and the 22-character
-            ' parcel "PARCEL-0001-ABCDEFGHIJ" give "PARCEL-0001-ABCD-3".
+            ' parcel "PARCEL-0001-ABCDEFGHIJ" give "PARCEL-0001-ABCD-3". From 19 rows on the parcel
+            ' is left out, so 20 rows give "-20".
             Dim rowCount As Integer = targetRow.Table.Rows.Count
-            If subfacilityCode.Length > 19 - rowCount Then
-                subfacilityCode = subfacilityCode.Substring(0, 19 - rowCount)
+            If subfacilityCode.Length > Math.Max(0, 19 - rowCount) Then
+                subfacilityCode = subfacilityCode.Substring(0, Math.Max(0, 19 - rowCount))
             End If
             subfacilityCode += "-" + rowCount.ToString
 
@@ -1102,6 +1103,8 @@ Partial Public Class EDGE_Handler
             If safetyRows.Count > 1 Then
                 If Efd.IsCommentRow(safetyRows(0)) Then
                     facRow = safetyRows(1)
+                Else
+                    facRow = safetyRows(0)
                 End If
             ElseIf safetyRows.Count > 0 Then
                 If Not Efd.IsCommentRow(safetyRows(0)) Then

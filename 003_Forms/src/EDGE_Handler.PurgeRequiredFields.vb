@@ -188,14 +188,15 @@ Partial Public Class EDGE_Handler
 
     Friend Sub EDGE_PurgeRequiredFields(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        ' Or does not short-circuit and sits outside the parentheses, so any non-empty
-        ' calc_vol_purge_method runs the checks even outside EDGE or while loading. An empty but
+        ' The checks run only in EDGE and not while loading, for any non-null
+        ' calc_vol_purge_method. An empty but
         ' non-null method, with EDGE on and not loading, falls to Case Else.
-        If (Me.IsEdge = True AndAlso Me.IsLoading = False AndAlso row.IsNull("calc_vol_purge_method") = False) Or row("calc_vol_purge_method").ToString.Length > 0 Then
+        If Me.IsEdge = True AndAlso Me.IsLoading = False AndAlso (row.IsNull("calc_vol_purge_method") = False Or row("calc_vol_purge_method").ToString.Length > 0) Then
             Dim calcvolpurgemethod As String = row("calc_vol_purge_method").ToString.ToLower
             ' The method is lower-cased but not trimmed, so a value with surrounding spaces lands
             ' in Case Else. Each case clears the RequiredField flags of columns its method does
             ' not use, so a row switched from another method loses those stale flags.
+            Me.RemoveError(e.Row, e.Row.Table.Columns("purge_vol_calc"), SyreRa.EDP.EddErrors.RequiredField)
             Select Case calcvolpurgemethod
                 Case "pump+tubing"
                     Me.RemoveError(e.Row, e.Row.Table.Columns("flowcell_vol"), SyreRa.EDP.EddErrors.RequiredField)
@@ -297,9 +298,9 @@ Partial Public Class EDGE_Handler
                     Else
                         Me.RemoveError(e.Row, e.Row.Table.Columns("measured_depth_of_well"), SyreRa.EDP.EddErrors.RequiredField)
                     End If
-                ' Same as well, except diameter_unit is not required and its flag is left as it
-                ' is.
+                ' Same as well, except diameter_unit is not required and its flag is cleared.
                 Case "well_l/f"
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), SyreRa.EDP.EddErrors.RequiredField)
                     Me.RemoveError(e.Row, e.Row.Table.Columns("flowcell_vol"), SyreRa.EDP.EddErrors.RequiredField)
 
                     Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam"), SyreRa.EDP.EddErrors.RequiredField)
@@ -324,9 +325,10 @@ Partial Public Class EDGE_Handler
                     Else
                         Me.RemoveError(e.Row, e.Row.Table.Columns("measured_depth_of_well"), SyreRa.EDP.EddErrors.RequiredField)
                     End If
-                ' Historical needs only purge_vol_calc; the water_level_depth and diameter_unit
-                ' flags are left as they are.
+                ' Historical needs only purge_vol_calc.
                 Case "historical"
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("water_level_depth"), SyreRa.EDP.EddErrors.RequiredField)
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), SyreRa.EDP.EddErrors.RequiredField)
                     Me.RemoveError(e.Row, e.Row.Table.Columns("flowcell_vol"), SyreRa.EDP.EddErrors.RequiredField)
 
                     Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam"), SyreRa.EDP.EddErrors.RequiredField)
@@ -345,6 +347,7 @@ Partial Public Class EDGE_Handler
                 ' Any other method, including an empty one, needs well_diameter, water_level_depth
                 ' and measured_depth_of_well.
                 Case Else
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), SyreRa.EDP.EddErrors.RequiredField)
                     Me.RemoveError(e.Row, e.Row.Table.Columns("flowcell_vol"), SyreRa.EDP.EddErrors.RequiredField)
                     Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam"), SyreRa.EDP.EddErrors.RequiredField)
                     Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam_unit"), SyreRa.EDP.EddErrors.RequiredField)
@@ -373,7 +376,7 @@ Partial Public Class EDGE_Handler
 
             End Select
         Else
-            ' With no method at all, every purge RequiredField flag is cleared.
+            ' With no method, outside EDGE or while loading, every purge RequiredField flag is cleared.
             Me.RemoveError(e.Row, e.Row.Table.Columns("flowcell_vol"), SyreRa.EDP.EddErrors.RequiredField)
             Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam"), SyreRa.EDP.EddErrors.RequiredField)
             Me.RemoveError(e.Row, e.Row.Table.Columns("tubing_diam_unit"), SyreRa.EDP.EddErrors.RequiredField)
@@ -401,7 +404,7 @@ Partial Public Class EDGE_Handler
 
     Friend Sub CompositeCheck(ByVal e As System.Data.DataColumnChangeEventArgs)
         ' Unlike the other checks this one does not skip while loading. A null composite_yn
-        ' changes no flags.
+        ' only clears the RequiredField flags of the dates.
         If Me.IsEdge = True AndAlso Me.Comp_Check.ToLower = "y" Then
             Dim r As DataRow = e.Row
             If r("composite_yn") Is DBNull.Value = False Then
@@ -424,6 +427,8 @@ Partial Public Class EDGE_Handler
                     Me.RemoveError(e.Row, e.Row.Table.Columns("sample_end_date"), SyreRa.EDP.EddErrors.Date01)
 
                 Else
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("sample_start_date"), SyreRa.EDP.EddErrors.RequiredField)
+                    Me.RemoveError(e.Row, e.Row.Table.Columns("sample_end_date"), SyreRa.EDP.EddErrors.RequiredField)
 
 
                     ' Any non-null composite_yn other than "y" flags both dates with Date01
@@ -431,6 +436,9 @@ Partial Public Class EDGE_Handler
                     Me.AddError(e.Row, e.Row.Table.Columns("sample_start_date"), SyreRa.EDP.EddErrors.Date01)
                     Me.AddError(e.Row, e.Row.Table.Columns("sample_end_date"), SyreRa.EDP.EddErrors.Date01)
                 End If
+            Else
+                Me.RemoveError(e.Row, e.Row.Table.Columns("sample_start_date"), SyreRa.EDP.EddErrors.RequiredField)
+                Me.RemoveError(e.Row, e.Row.Table.Columns("sample_end_date"), SyreRa.EDP.EddErrors.RequiredField)
             End If
 
             r = Nothing
@@ -509,9 +517,9 @@ Partial Public Class EDGE_Handler
                                              " and cas_rn='" & casrn & "' ", "result_date DESC")
         If rows.Length > 0 Then
             For Each row As DataRow In rows
-                ' sdvalue and resultavg grow to one slot per row. Rows are newest first, and
-                ' sdvalue(i) is filled while reading row i+1.
-                ReDim Preserve sdvalue(count)
+                ' resultavg grows to one slot per row and sdvalue to one fewer. Rows are newest
+                ' first, and sdvalue(i) is filled while reading row i+1.
+                ReDim Preserve sdvalue(count - 1)
                 ReDim Preserve resultavg(count)
                 resultavg(count) = Double.Parse(row("result_value").ToString())
                 If count > 0 Then
@@ -532,7 +540,7 @@ Partial Public Class EDGE_Handler
             Next
 
 
-            ' At least three rows are needed, and only the three most recent slots are tested.
+            ' At least four rows are needed, and only the three most recent slots are tested.
             ' Fewer rows, or a percent outside 0 to 3, return False.
             If sdvalue.Length > 2 Then
                 Select Case percent

@@ -100,6 +100,7 @@ Partial Public Class EDGE_Handler
             ' Levels whose type contains "purge" are excluded here. Those are handled by
             ' GetPurgeCalcMethodRef.
             Dim drActionLevel() As DataRow = Efd.package.Tables("dt_action_level").Select(String.Format("action_level_desc like '%{0}%' and not action_level_type like '%{1}%'", cas_purge, "purge"))
+            Dim parsed_result As Double = dr
             Dim seasondt As DateTime
             ' An unparsable date throws and is handled by the Catch below.
             seasondt = DateTime.Parse(dateValue)
@@ -168,12 +169,13 @@ Partial Public Class EDGE_Handler
                             ' result into the limit's unit. For example, 0.5 with a factor of 1000
                             ' gives 500. With no conversion row, the error is cleared and
                             ' validation of this result stops.
+                            dr = parsed_result
                             If unit.ToLower <> drp("unit").ToString.ToLower Then
                                 reported_unit = String.Format("reported_unit='{0}' and target_unit='{1}'", unit.Replace("'", "''"), drp("unit").ToString.Replace("'", "''"))
                                 Dim drUnit() As DataRow = Efd.package.Tables("rt_unit_conversion_factor").Select(reported_unit)
                                 If drUnit.Length > 0 Then
                                     unit_factor = Double.Parse(drUnit(0)("conversion_factor").ToString)
-                                    dr = dr * unit_factor
+                                    dr = parsed_result * unit_factor
                                 Else
                                     RemoveError(e.Row, e.Row.Table.Columns(columnName), EddErrors.UnexpectedValue)
                                     Exit Sub

@@ -105,7 +105,7 @@ Partial Public Class EDGE_Handler
                             Not e.Row.IsNull("parameter_code") AndAlso e.Row("parameter_code") = "ACTIVITY_HEADER_ROW" Then
                             ' Looks for the equipment marked in use at this location. When several
                             ' rows match, the first one wins.
-                            Dim eddRows As DataRow() = eddEquipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode, operationStatus))
+                            Dim eddRows As DataRow() = eddEquipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode.Replace("'", "''"), operationStatus))
                             If eddRows.Count > 0 Then
                                 e.Row("equipment_code") = eddRows(0).Item("equipment_code").ToString
                             End If
@@ -142,7 +142,7 @@ Partial Public Class EDGE_Handler
                 End If
 
                 If Not eddEquipmentTable Is Nothing Then
-                    Dim eddRows As DataRow() = eddEquipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode, OPERATION_STATUS))
+                    Dim eddRows As DataRow() = eddEquipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode.Replace("'", "''"), OPERATION_STATUS))
                     If eddRows.Count > 0 Then
                         DataLoggerStat = "Yes"
                         e.Row("datalogger_specific") = eddRows(0).Item("equipment_code").ToString
@@ -180,7 +180,7 @@ Partial Public Class EDGE_Handler
             sysLocCode = eddRow("sys_loc_code").ToString
             equipmentCode = eddRow("equipment_code").ToString
             Dim results As DataRow() = LocationParameter_v1.Select(String.Format("sys_loc_code = '{0}' AND parameter_code = '{1}' AND equipment_code = '{2}'", _
-                                                                                  sysLocCode, lpInstalledParamCode, equipmentCode))
+                                                                                  sysLocCode.Replace("'", "''"), lpInstalledParamCode, equipmentCode.Replace("'", "''")))
             If results.Count > 0 Then
                 If lpInstalledParamCode = equipmentActivityInstalledDate Then
                     ' The flag is compared exactly with "Y" or "N", with case counting. Any other
@@ -261,8 +261,8 @@ Partial Public Class EDGE_Handler
                         DtEquipment = Efd.package.Tables("dt_equipment")
                     End If
 
-                    If Not DtEquipment Is Nothing Then
-                        Dim locRows As DataRow() = DtMeasEquipmentData.Select(String.Format("sys_loc_code = '{0}'", sysLocCode))
+                    If Not DtEquipment Is Nothing AndAlso Not DtMeasEquipmentData Is Nothing Then
+                        Dim locRows As DataRow() = DtMeasEquipmentData.Select(String.Format("sys_loc_code = '{0}'", sysLocCode.Replace("'", "''")))
                         If locRows.Count > 0 Then
 
                             ' Every column value of the location's measurement_equipment row,
@@ -270,7 +270,7 @@ Partial Public Class EDGE_Handler
                             ' more than one dt_equipment row is skipped, and the first single
                             ' match of the required type wins.
                             For Each value As Object In locRows(0).ItemArray
-                                Dim eqRows As DataRow() = DtEquipment.Select(String.Format("equipment_code = '{0}'", value))
+                                Dim eqRows As DataRow() = DtEquipment.Select(String.Format("equipment_code = '{0}'", value.ToString.Replace("'", "''")))
                                 If eqRows.Count = 1 AndAlso eqRows(0).Item("equipment_type").ToString.Equals(equipmentType) Then
                                     resultCode = value
                                     Exit For

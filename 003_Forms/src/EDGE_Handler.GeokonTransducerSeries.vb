@@ -125,7 +125,7 @@ Partial Public Class EDGE_Handler
                                 If headerArray.Count > 0 Then
                                     Dim start As DateTime = DateTime.Now
 
-                                    If DateTime.TryParse(currentLineArray(startTimeColumn), start) Then
+                                    If DateTime.TryParse(currentLineArray(startTimeColumn).Trim(qualify), start) Then
                                         Dim dataEntry As New SyreRa.EDGE.Probes.SensorDataEntry(probeModel, start)
                                         'add serial number to samples
                                         currentLineArray(samplerSerialColumn) = currentLineArray(samplerSerialColumn).Trim(qualify)
@@ -481,7 +481,7 @@ Partial Public Class EDGE_Handler
     Public Function GetGeokonDate(ByVal timeValue As String) As String
         If timeValue IsNot Nothing AndAlso Not timeValue.Equals(String.Empty) Then
             Dim value As Double
-            Double.TryParse(timeValue, value)
+            If Not Double.TryParse(timeValue, value) Then Return String.Empty
             value = value + 2415019.0#
             Return DateTime.FromOADate(value - 2415019.0#).ToString("G")
         End If

@@ -49,13 +49,13 @@ Partial Public Class EDGE_Handler
                         ' All four calibration constants must parse, or this source is treated as
                         ' not found and the next source is tried. Field 1 is G, 2 is K, 3 is R and
                         ' 4 is T.
-                        If Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_1")), c.constandG) AndAlso
-                            Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_2")), c.constandK) AndAlso
-                            Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_3")), c.constandR) AndAlso
-                            Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_4")), c.constandT) Then
+                        If Double.TryParse(dr.GetValue(dr.GetOrdinal("custom_field_1")).ToString(), c.constandG) AndAlso
+                            Double.TryParse(dr.GetValue(dr.GetOrdinal("custom_field_2")).ToString(), c.constandK) AndAlso
+                            Double.TryParse(dr.GetValue(dr.GetOrdinal("custom_field_3")).ToString(), c.constandR) AndAlso
+                            Double.TryParse(dr.GetValue(dr.GetOrdinal("custom_field_4")).ToString(), c.constandT) Then
                             ' An empty or unparseable custom_field_5 falls back to a conversion
                             ' ratio of 2.31. A bad field 5 never rejects the row.
-                            If Not Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_5")), c.conversionRatio) Then
+                            If Not Double.TryParse(dr.GetValue(dr.GetOrdinal("custom_field_5")).ToString(), c.conversionRatio) Then
                                 c.conversionRatio = 2.31
                             End If
                             transducerDepth = dr.GetValue(dr.GetOrdinal("depth")).ToString()
@@ -72,8 +72,8 @@ Partial Public Class EDGE_Handler
                     Dim drs = Me.Efd.package.Tables("dt_logger_series").Select(String.Format("series_name='{0}' and logger_id= '{1}'", transducer, dataloggerId))
                     If drs.Length > 0 Then
                         c = New EDGE_Handler.ConstanValues
-                        If Double.TryParse(drs(0)("custom_field_1"), c.constandG) AndAlso Double.TryParse(drs(0)("custom_field_2"), c.constandK) AndAlso Double.TryParse(drs(0)("custom_field_3"), c.constandR) AndAlso Double.TryParse(drs(0)("custom_field_4"), c.constandT) Then
-                            If Not Double.TryParse(drs(0)("custom_field_5"), c.conversionRatio) Then
+                        If Double.TryParse(drs(0)("custom_field_1").ToString(), c.constandG) AndAlso Double.TryParse(drs(0)("custom_field_2").ToString(), c.constandK) AndAlso Double.TryParse(drs(0)("custom_field_3").ToString(), c.constandR) AndAlso Double.TryParse(drs(0)("custom_field_4").ToString(), c.constandT) Then
+                            If Not Double.TryParse(drs(0)("custom_field_5").ToString(), c.conversionRatio) Then
                                 c.conversionRatio = 2.31
                             End If
                             transducerDepth = drs(0)("depth").ToString()
@@ -87,8 +87,8 @@ Partial Public Class EDGE_Handler
                         Dim drs = Me.Efd.Tables("dt_logger_series").Select(String.Format("series_name='{0}' and logger_code= '{1}'", transducer, dataloggerCode))
                         If drs.Length > 0 Then
                             c = New EDGE_Handler.ConstanValues
-                            If Double.TryParse(drs(0)("custom_field_1"), c.constandG) AndAlso Double.TryParse(drs(0)("custom_field_2"), c.constandK) AndAlso Double.TryParse(drs(0)("custom_field_3"), c.constandR) AndAlso Double.TryParse(drs(0)("custom_field_4"), c.constandT) Then
-                                If Not Double.TryParse(drs(0)("custom_field_5"), c.conversionRatio) Then
+                            If Double.TryParse(drs(0)("custom_field_1").ToString(), c.constandG) AndAlso Double.TryParse(drs(0)("custom_field_2").ToString(), c.constandK) AndAlso Double.TryParse(drs(0)("custom_field_3").ToString(), c.constandR) AndAlso Double.TryParse(drs(0)("custom_field_4").ToString(), c.constandT) Then
+                                If Not Double.TryParse(drs(0)("custom_field_5").ToString(), c.conversionRatio) Then
                                     c.conversionRatio = 2.31
                                 End If
                                 transducerDepth = drs(0)("depth").ToString()
@@ -106,7 +106,6 @@ Partial Public Class EDGE_Handler
                 ' available for the transducer.
                 If c IsNot Nothing AndAlso Not String.IsNullOrEmpty(siteLoc) Then
                     c.waterConstFound = False
-                    Me.Efd.package.Connection.Open()
                     Dim cmd = Me.Efd.package.Connection.CreateCommand()
                     ' ExecuteScalar takes the first row, so ordering by start_date selects the
                     ' earliest datum for the location.
@@ -116,7 +115,7 @@ Partial Public Class EDGE_Handler
                     prm.ParameterName = "@sysloccode"
                     prm.Value = siteLoc
                     cmd.Parameters.Add(prm)
-                    Dim datumValue As String = CStr(cmd.ExecuteScalar())
+                    Dim datumValue As String = Convert.ToString(cmd.ExecuteScalar())
                     ' Both the transducer depth and the datum must parse. If either fails, the
                     ' package table and then the format table are tried with the same rule.
                     If Double.TryParse(transducerDepth, c.depthOfTransducer) AndAlso Double.TryParse(datumValue, c.collarElev) Then

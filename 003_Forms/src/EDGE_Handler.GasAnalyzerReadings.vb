@@ -26,7 +26,8 @@ Partial Public Class EDGE_Handler
         ' A reading counts only when all four tests pass, left to right with short-circuit.
         ' "CHOSEN 1" must be null, the "PEAKCH4" column must not be DBNull, its text must be
         ' non-empty, and GetParamCode must return a non-empty code. Any value at all in "CHOSEN 1"
-        ' makes this and every other Has method here report no reading for that row.
+        ' makes this and every other Has method here except HasCHOSEN1Reading report no reading for
+        ' that row.
         ' Whitespace-only text passes the length test while an empty string fails it. GetParamCode
         ' is called only for rows that already carry a value.
         Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("PEAKCH4") = False AndAlso eddRow("PEAKCH4").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "PEAKCH4").Length > 0
@@ -286,7 +287,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>Does the selected row have a HCN reading?</summary>
     Public Function HasHCNReading(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As Boolean
         If units.ContainsKey("HCN") = False Then StoreUnit(eddRow, "HCN")
-        ' "HCN" follows the same four-part test as every other item. Only the column name differs.
+        ' "HCN" follows the same four-part test as the other items. Only the column name differs.
         Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("HCN") = False AndAlso eddRow("HCN").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "HCN").Length > 0
     End Function
 
@@ -372,7 +373,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>Does the selected row have a NO2 POD reading?</summary>
     Public Function HasNO2PODReading(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As Boolean
         If units.ContainsKey("NO2 POD") = False Then StoreUnit(eddRow, "NO2 POD")
-        ' "NO2 POD" reports no reading whenever "CHOSEN 1" holds any value, like every other item.
+        ' "NO2 POD" reports no reading whenever "CHOSEN 1" holds any value, like the other items.
         Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("NO2 POD") = False AndAlso eddRow("NO2 POD").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "NO2 POD").Length > 0
     End Function
 
@@ -545,7 +546,7 @@ Partial Public Class EDGE_Handler
     ''' <summary>Does the selected row have a ADJ-FLOW reading?</summary>
     Public Function HasADJFLOWReading(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As Boolean
         If units.ContainsKey("ADJ-FLOW") = False Then StoreUnit(eddRow, "ADJ-FLOW")
-        ' "ADJ-FLOW" is gated like every other item, with its own column, unit entry and parameter
+        ' "ADJ-FLOW" is gated like the other items, with its own column, unit entry and parameter
         ' code.
         Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("ADJ-FLOW") = False AndAlso eddRow("ADJ-FLOW").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "ADJ-FLOW").Length > 0
     End Function
@@ -669,7 +670,7 @@ Partial Public Class EDGE_Handler
         ' "CHOSEN 1" is both this item's key and the column every Has method tests, so its unit is
         ' cached under the same name as the gate column.
         If units.ContainsKey("CHOSEN 1") = False Then StoreUnit(eddRow, "CHOSEN 1")
-        Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("CHOSEN 1") = False AndAlso eddRow("CHOSEN 1").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "CHOSEN 1").Length > 0
+        Return eddRow.IsNull("CHOSEN 1") = False AndAlso eddRow("CHOSEN 1").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "CHOSEN 1").Length > 0
     End Function
 
     ''' <summary>Gets the parameter code for the CHOSEN 1 reading</summary>
@@ -689,8 +690,8 @@ Partial Public Class EDGE_Handler
     ''' <summary>Does the selected row have a CHOSEN 2 reading?</summary>
     Public Function HasCHOSEN2Reading(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As Boolean
         If units.ContainsKey("CHOSEN 2") = False Then StoreUnit(eddRow, "CHOSEN 2")
-        ' "CHOSEN 2" is considered only when "CHOSEN 1" is null, through the same gate every item
-        ' here uses, so a row can never report both.
+        ' "CHOSEN 2" is considered only when "CHOSEN 1" is null, through the same gate the other
+        ' items here use, so a row can never report both.
         Return eddRow.IsNull("CHOSEN 1") AndAlso eddRow.IsNull("CHOSEN 2") = False AndAlso eddRow("CHOSEN 2").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "CHOSEN 2").Length > 0
     End Function
 

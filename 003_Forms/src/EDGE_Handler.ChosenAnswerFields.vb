@@ -439,7 +439,7 @@ Partial Public Class EDGE_Handler
                 ' reading at 14:30 matches samples from 14:30 until 00:00 of the next day. Single
                 ' quotes are doubled so a location containing an apostrophe still forms a valid
                 ' filter literal.
-                Dim s = String.Format("sys_loc_code = '{0}' and sample_date >= #{1}# and sample_date < #{2}#", eddRow("sys_loc_code").ToString.Replace("'", "''"), d.ToString("g"), d.AddDays(1).ToString("MM/dd/yy"))
+                Dim s = String.Format("sys_loc_code = '{0}' and sample_date >= #{1}# and sample_date < #{2}#", eddRow("sys_loc_code").ToString.Replace("'", "''"), d.ToString("g", System.Globalization.CultureInfo.InvariantCulture), d.AddDays(1).ToString("MM/dd/yy", System.Globalization.CultureInfo.InvariantCulture))
                 ' Sorted by sample_date so that the earliest sample in the window is the one used.
                 Dim a = sampleDt.Select(s, "sample_date")
                 If a.Length > 0 Then
@@ -477,20 +477,23 @@ Partial Public Class EDGE_Handler
         Return _LastSampleId
     End Function
     ''' <summary>
-    ''' The cache is keyed only by the formatted test date, and the sample id is looked up only when
-    ''' that date changes. Consecutive rows with the same date text therefore reuse the earlier test
-    ''' id. -1 is returned when no dt_test row matches.
+    ''' The cache is keyed by the formatted test date and the sample id, and the lookup runs only when
+    ''' either changes. Consecutive rows with the same date text and sample id therefore reuse the
+    ''' earlier test id. -1 is returned when no dt_test row matches.
     ''' </summary>
     Public Function GetInsituTestId(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As String
         Static _LastAnalysisDate As String = String.Empty
+        Static _LastTestSampleId As String = String.Empty
         Static _LastTestId As Integer
 
         Dim analysisDate = GetInsituTestDate(eddRow, targetRow)
-        If _LastAnalysisDate Is Nothing OrElse Not _LastAnalysisDate.Equals(analysisDate) Then
+        Dim sampleId = GetInsituSampleId(eddRow, targetRow)
+        If _LastAnalysisDate Is Nothing OrElse Not _LastAnalysisDate.Equals(analysisDate) OrElse Not String.Equals(_LastTestSampleId, sampleId) Then
             _LastAnalysisDate = analysisDate
+            _LastTestSampleId = sampleId
             ' Both sample_id and analysis_date are compared as quoted text, so analysis_date must
             ' hold the same short date and time format that GetInsituTestDate produces.
-            Dim v = targetRow.Table.DataSet.Tables("dt_test").Select(String.Format("sample_id = '{0}' and analysis_date = '{1}'", GetInsituSampleId(eddRow, targetRow).Replace("'", "''"), _LastAnalysisDate))
+            Dim v = targetRow.Table.DataSet.Tables("dt_test").Select(String.Format("sample_id = '{0}' and analysis_date = '{1}'", sampleId.Replace("'", "''"), _LastAnalysisDate))
             If v.Length > 0 Then
                 _LastTestId = v(0)("test_id")
             Else

@@ -3,6 +3,7 @@ Imports SyreRa.EDGE
 Imports SyreRa.EDGE.DataUtility
 Imports SyreRa.EDP.EddLookupCode
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports SyreRa.EDGE.Extra
 
 Partial Public Class EDGE_Handler
@@ -158,7 +159,7 @@ Partial Public Class EDGE_Handler
         ' its first match has a null or empty internal_value. Only the first matching row is
         ' considered.
         If targetDataset.Tables.Contains("rt_remap_detail") Then
-            Dim filter As String = String.Format("remap_code = '{0}' and external_field = 'unit' and external_value = '{1}'", sectionName, unit)
+            Dim filter As String = String.Format("remap_code = '{0}' and external_field = 'unit' and external_value = '{1}'", sectionName, unit.Replace("'", "''"))
             Dim rows As DataRow() = targetDataset.Tables("rt_remap_detail").Select(filter)
 
             If rows.Length > 0 Then
@@ -588,9 +589,9 @@ Partial Public Class EDGE_Handler
                     ' The date window runs from the reading's date to the next day, both
                     ' inclusive. ToString("d") drops the time of day, so a reading on day D
                     ' matches samples from midnight of D through midnight of D+1.
-                    filter = String.Format("sys_loc_code = '{0}' and start_depth ={1} and sample_date >= #{2}# and sample_date <= #{3}#", eddRow("sys_loc_code"), depth, sampleDate.ToString("d"), sampleDate.AddDays(1).ToString("d"))
+                    filter = String.Format("sys_loc_code = '{0}' and start_depth ={1} and sample_date >= #{2}# and sample_date <= #{3}#", eddRow("sys_loc_code").ToString.Replace("'", "''"), depth.ToString(CultureInfo.InvariantCulture), sampleDate.ToString("d", CultureInfo.InvariantCulture), sampleDate.AddDays(1).ToString("d", CultureInfo.InvariantCulture))
                 Else
-                    filter = String.Format("sys_loc_code = '{0}' and start_depth > {1} and start_depth < {2} and sample_date >= #{3}# and sample_date <= #{4}#", eddRow("sys_loc_code"), (depth - Double.Parse(depthTolerance)).ToString(), (depth + Double.Parse(depthTolerance)).ToString(), sampleDate.ToString("d"), sampleDate.AddDays(1).ToString("d"))
+                    filter = String.Format("sys_loc_code = '{0}' and start_depth > {1} and start_depth < {2} and sample_date >= #{3}# and sample_date <= #{4}#", eddRow("sys_loc_code").ToString.Replace("'", "''"), (depth - Double.Parse(depthTolerance)).ToString(CultureInfo.InvariantCulture), (depth + Double.Parse(depthTolerance)).ToString(CultureInfo.InvariantCulture), sampleDate.ToString("d", CultureInfo.InvariantCulture), sampleDate.AddDays(1).ToString("d", CultureInfo.InvariantCulture))
                 End If
 
                 ' Rows come back ordered by sample_date, so with exactly one hit that row is used
@@ -602,7 +603,7 @@ Partial Public Class EDGE_Handler
                 ElseIf sampleRows.Length > 1 Then
                     LastSampleRowFound = DateAndDepthSearch(sampleTable, filter, depth, sampleDate, depthADCP)
                 Else 'adding option for when the import files don't have a depth 
-                    filter = String.Format("sys_loc_code = '{0}'", eddRow("sys_loc_code"))
+                    filter = String.Format("sys_loc_code = '{0}'", eddRow("sys_loc_code").ToString.Replace("'", "''"))
                     LastSampleRowFound = DateAndDepthSearch(sampleTable, filter, depth, sampleDate, depthADCP)
                 End If
 

@@ -1,6 +1,7 @@
 Imports System.Data.SqlClient
 Imports SyreRa.EDGE.Extra
 Imports System.Text.RegularExpressions 'EQE-307
+Imports System.Globalization
 
 
 Partial Public Class EDGE_Handler
@@ -10,7 +11,7 @@ Partial Public Class EDGE_Handler
     Private Function DateAndDepthSearch(ByVal sampleTable As DataTable, ByVal defaultSearchString As String, ByVal sampleDepth As Double, ByVal testDateTime As DateTime, ByVal currentDepth As Double) As DataRow
         Dim sampleRow As DataRow = Nothing
         'First, find sample_date by sample_date
-        Dim searchString As String = String.Format("{0} and sample_date = '#{1}#' ", defaultSearchString, testDateTime.ToString("g"))
+        Dim searchString As String = String.Format("{0} and sample_date = '{1}' ", defaultSearchString, testDateTime.ToString("g"))
         ' The "g" format drops seconds, so the exact match works at minute precision. The format
         ' follows the current culture.
         Dim rows = sampleTable.Select(searchString, "sample_date")
@@ -23,7 +24,7 @@ Partial Public Class EDGE_Handler
             End If
         Else
             'Next, look for sample dates from testDateTime up to the next day
-            searchString = String.Format("{0} and sample_date >= '#{1}#' and sample_date < '#{2}#'", defaultSearchString, testDateTime.ToString("g"), testDateTime.AddDays(1).ToString("d"))
+            searchString = String.Format("{0} and sample_date >= '{1}' and sample_date < '{2}'", defaultSearchString, testDateTime.ToString("g"), testDateTime.AddDays(1).ToString("d"))
             ' The window runs from testDateTime up to midnight of the next day, so later samples
             ' on the same day are tried before earlier ones.
             rows = sampleTable.Select(searchString, "sample_date")
@@ -35,14 +36,14 @@ Partial Public Class EDGE_Handler
             End If
 
             'Then look for intervals with dates BEFORE testDateTime on the same day
-            searchString = String.Format("{0} and sample_date <= '#{1}#' and sample_date >= '#{2}#'", defaultSearchString, testDateTime.ToString("g"), testDateTime.ToString("d"))
+            searchString = String.Format("{0} and sample_date <= '{1}' and sample_date >= '{2}'", defaultSearchString, testDateTime.ToString("g"), testDateTime.ToString("d"))
             rows = sampleTable.Select(searchString, "sample_date")
 
             If rows.Length > 0 Then
-                ' A single same-day earlier row keeps the row found by the forward window, if any.
-                ' Otherwise the latest earlier row, last in ascending sample_date order, is the
-                ' fallback.
-                If rows.Length > 1 Then
+                ' A row found by the forward window is kept. Otherwise, of several earlier rows the
+                ' one closest in depth is taken, else the latest earlier row, last in ascending
+                ' sample_date order.
+                If sampleRow Is Nothing AndAlso rows.Length > 1 Then
                     sampleRow = DepthSearch(rows, sampleDepth, currentDepth)
                 End If
 
@@ -128,7 +129,7 @@ Partial Public Class EDGE_Handler
 
 
         Dim forward As String = Nothing
-        forward = GetFieldLoggerDataHeaderValue(eddRow, $"{columnName}_casrn")
+        forward = GetLiveLoggerDataHeaderValue(eddRow, $"{columnName}_casrn")
 
         If Not String.IsNullOrEmpty(forward) Then
             forward = GetRemapInternal(targetRow.Table.TableName, "cas_rn", forward, Efd.package)
@@ -141,7 +142,7 @@ Partial Public Class EDGE_Handler
 
 
         Dim forward As String = Nothing
-        forward = GetFieldLoggerDataHeaderValue(eddRow, $"{columnName}_unit")
+        forward = GetLiveLoggerDataHeaderValue(eddRow, $"{columnName}_unit")
 
         If Not String.IsNullOrEmpty(forward) Then
             forward = GetRemapInternal(targetRow.Table.TableName, "unit", forward, Efd.package)
@@ -214,6 +215,7 @@ Partial Public Class EDGE_Handler
         For Each row As DataRow In eddTable.Rows
 
             If Efd.IsCommentRow(row) = False Then
+                found = False
                 If row.IsNull("Date") = False AndAlso DateTime.TryParse(row("Date").ToString, parseDateTime) Then
                     hasDepthValue = row.IsNull("depth") = False AndAlso Double.TryParse(row("depth").ToString, depthValue)
                     ' The key groups rows by location, calendar day and depth when present, so
@@ -233,19 +235,19 @@ Partial Public Class EDGE_Handler
                         found = False
 
                         'search fieldSample_V1
-                        Dim searchString As String = String.Format("sys_loc_code = '{0}'", row("sys_loc_code"))
+                        Dim searchString As String = String.Format("sys_loc_code = '{0}'", row("sys_loc_code").ToString.Replace("'", "''"))
                         ' With no tolerance or a zero tolerance, depth must equal start_depth
                         ' exactly. Otherwise start_depth must lie strictly inside depth ±
                         ' tolerance, so depth 5 with tolerance 0.5 accepts 4.5 < start_depth <
                         ' 5.5. Without a depth, only the location is matched.
-                        If String.IsNullOrEmpty(depthTolerance) OrElse Double.Parse(depthTolerance) = 0 Then
+                        If String.IsNullOrEmpty(depthTolerance) OrElse (IsNumeric(depthTolerance) AndAlso Double.Parse(depthTolerance) = 0) Then
                             If hasDepthValue Then
-                                searchString = String.Format("{0} and start_depth = {1}", searchString, depthValue.ToString)
+                                searchString = String.Format("{0} and start_depth = {1}", searchString, depthValue.ToString(CultureInfo.InvariantCulture))
                             End If
                         ElseIf hasDepthValue AndAlso IsNumeric(depthTolerance) Then
                             ' start_depth is converted to Decimal so the range compares numbers
                             ' rather than text.
-                            searchString = String.Format("{0} and Convert(start_depth, 'System.Decimal') > {1} and Convert(start_depth, 'System.Decimal') < {2}", searchString, depthValue - Decimal.Parse(depthTolerance), depthValue + Decimal.Parse(depthTolerance))
+                            searchString = String.Format(CultureInfo.InvariantCulture, "{0} and Convert(start_depth, 'System.Decimal') > {1} and Convert(start_depth, 'System.Decimal') < {2}", searchString, depthValue - Decimal.Parse(depthTolerance), depthValue + Decimal.Parse(depthTolerance))
                         End If
 
                         Dim fsRows As DataRow() = fieldSampleTable.Select(searchString)

@@ -78,7 +78,7 @@ Partial Public Class EDGE_Handler
                 If dupDs.Tables.Contains("dt_logger_datum") AndAlso dupDs.Tables("dt_logger_datum").Rows.Count > 0 Then
                     returnValue = InterpolatedValue(dupDs.Tables("dt_logger_datum").Select(), mydate).Value
                 Else
-                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, mydate.AddHours(3).ToString("yyyy-MM-dd"), mydate.Subtract(TimeSpan.FromHours(3)).ToString("yyyy-MM-dd"))
+                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, mydate.Subtract(TimeSpan.FromHours(3)).ToString("s"), mydate.AddHours(3).ToString("s"))
                     If Efd.package.Tables.Contains("dt_logger_datum") Then
                         Dim rows As DataRow() = Efd.package.Tables("dt_logger_datum").Select(filter)
                         If rows.Length > 0 Then
@@ -148,7 +148,7 @@ Partial Public Class EDGE_Handler
                 If dupDs.Tables.Contains("dt_logger_datum") AndAlso dupDs.Tables("dt_logger_datum").Rows.Count > 0 Then
                     returnValue = True
                 Else
-                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, mydate.AddHours(3).ToString("yyyy-MM-dd"), mydate.Subtract(TimeSpan.FromHours(3)).ToString("yyyy-MM-dd"))
+                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, mydate.Subtract(TimeSpan.FromHours(3)).ToString("s"), mydate.AddHours(3).ToString("s"))
                     If Efd.package.Tables.Contains("dt_logger_datum") Then
                         Dim rows As DataRow() = Efd.package.Tables("dt_logger_datum").Select(filter)
                         If rows.Length > 0 Then
@@ -239,7 +239,7 @@ Partial Public Class EDGE_Handler
     Public Function GetOffset(eddRow As DataRow) As Single?
         Dim returnValue As Single? = Nothing
         Dim myFloat As Single
-        If Single.TryParse(eddRow("offset"), myFloat) Then
+        If Single.TryParse(eddRow("offset").ToString(), myFloat) Then
             returnValue = myFloat
         End If
         Return returnValue

@@ -222,6 +222,7 @@ Partial Public Class EDGE_Handler
                         End If
                     End If
                     If SampleDepthShort = String.Empty Then SampleDepthShort = "000"
+                    If SampleDepthShortFS = String.Empty Then SampleDepthShortFS = "000"
                     SampleFieldParameters = IsPopulatedFIELD_PARAMETERS(e.Row)
                 Else
                     ' Stream rows have no depth, so both codes always use "000".
@@ -324,7 +325,7 @@ Partial Public Class EDGE_Handler
                 ' The depth defaults apply only when the interval actually changes; choosing the
                 ' value already in the cell keeps any depths the user typed.
                 If rowDepth("SampleInterval").Equals(e.ProposedValue) = False Then
-                    Select Case e.ProposedValue
+                    Select Case e.ProposedValue.ToString
                         Case "Surface Grab Sample"
                             ' 0.5 is the surface grab depth that maps to the "005" code and to
                             ' depth 0 in GetFieldSampleDepth.
@@ -583,8 +584,10 @@ Partial Public Class EDGE_Handler
             Dim lDate As String = String.Empty
             If Date.TryParse(eddRow("DateTaken").ToString, sampleDate) Then
                 ' The date is reformatted as MMddyy to match Reading_Date. An unparsable DateTaken
-                ' leaves the date part of the filter empty.
+                ' has no logger match.
                 lDate = sampleDate.ToString("MMddyy")
+            Else
+                Return Nothing
             End If
             Dim depth As String = eddRow("SampleDepthTop").ToString
             ' The date and depth are placed into the filter without quotes. The first logger row
@@ -642,7 +645,7 @@ Partial Public Class EDGE_Handler
     Public Function IsPopulatedLDOpercent(eddRow As DataRow) As Boolean
         Return Not eddRow.Item("LDO_percent") Is DBNull.Value
     End Function
-    Public Function GetDOpercent(eddRow As DataRow) As Double
+    Public Function GetDOpercent(eddRow As DataRow) As Object
         If eddRow.Table.TableName = "Hydrolab_MS5" Then
             Return eddRow.Item("LDO_percent")
         Else
@@ -650,6 +653,7 @@ Partial Public Class EDGE_Handler
             If Not dataValue Is Nothing Then
                 Return dataValue("LDO_percent")
             Else
+                ' Empty text: the map writes no value.
                 Return String.Empty
             End If
         End If
@@ -709,7 +713,7 @@ Partial Public Class EDGE_Handler
         'This is a derived field and always recalculated.
         Return False
     End Function
-    Public Function GetBPSvr4(eddRow As DataRow) As Double
+    Public Function GetBPSvr4(eddRow As DataRow) As Object
         If eddRow.Table.TableName = "Hydrolab_MS5" Then
             Return eddRow.Item("BPSvr4")
         Else
@@ -717,6 +721,7 @@ Partial Public Class EDGE_Handler
             If Not dataValue Is Nothing Then
                 Return dataValue("BPSvr4")
             Else
+                ' Empty text: the map writes no value.
                 Return String.Empty
             End If
 

@@ -102,7 +102,7 @@ Partial Public Class EDGE_Handler
                 ' Writing Cost raises another column change on that row. Where this handler
                 ' receives changes from that table, that change regrades the row through the Cost
                 ' branch.
-                paramCalibration.Item("Cost") = SmartCalculateExpectedPH(paramList(i), row("Value"))
+                paramCalibration.Item("Cost") = SmartCalculateExpectedPH(paramList(i), If(row.IsNull("Value"), Nothing, row("Value")))
             Next
         ElseIf strcal = "cal_ORP_Temp" OrElse strcal = "cal_ORP_method" Then
             Dim paramORPMethCalRow As DataRow = EquipmentParameter_v1.Select("Param_Code = 'cal_ORP_method' AND EDGE_parent_rowID = '" & EDGE_parent_rowID & "'")(0)
@@ -353,7 +353,7 @@ Partial Public Class EDGE_Handler
         If strcal = "cal_pH_bufTemp" OrElse strcal = "cal_pH_bufTemp" Then
             For i As Short = 1 To paramList.Count - 1
                 Dim paramCalibration As DataRow = EquipmentParameter_v1.Select("Param_Code = '" & paramList(i) & "' AND EDGE_parent_rowID = '" & EDGE_parent_rowID & "'")(0)
-                paramCalibration.Item("Cost") = Elrezo_Calculate_Expected_PH(paramList(i), row("Value"))
+                paramCalibration.Item("Cost") = Elrezo_Calculate_Expected_PH(paramList(i), If(row.IsNull("Value"), Nothing, row("Value")))
             Next
         ElseIf strcal = "cal_ORP_Temp" OrElse strcal = "cal_ORP_method" Then
             Dim paramORPMethCalRow As DataRow = EquipmentParameter_v1.Select("Param_Code = 'cal_ORP_method' AND EDGE_parent_rowID = '" & EDGE_parent_rowID & "'")(0)
@@ -427,7 +427,7 @@ Partial Public Class EDGE_Handler
 
             Dim tempVal As Double = 25
             Dim tv As Short = 25
-            If Double.TryParse(temperature, tempVal) Then
+            If Not IsDBNull(temperature) AndAlso Double.TryParse(temperature, tempVal) Then
                 tv = CShort(tempVal)
             End If
 

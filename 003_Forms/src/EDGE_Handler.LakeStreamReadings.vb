@@ -42,7 +42,7 @@ Partial Public Class EDGE_Handler
             Dim sampleTime As String = eddRow("Reading_Time").ToString
             ' Drops the last two characters of Reading_Time and keeps hours and minutes, e.g.
             ' "143000" becomes "1430" and "93015" becomes "930".
-            eddTime = Left(sampleTime, sampleTime.Length - 2)
+            eddTime = Left(sampleTime, Math.Max(0, sampleTime.Length - 2))
 
             ' Pads the time to HH:mm: "930" becomes "09:30" and "1430" becomes "14:30". Lengths 1,
             ' 2 or more than 4 pass through unchanged.
@@ -290,9 +290,9 @@ Partial Public Class EDGE_Handler
         Dim isPopulated As Boolean = True
 
         Dim sampleDate As Date = GetActivityStartDateField(eddRow)
-        ' Quotes are doubled here although the value is compared directly, not placed in a filter
+        ' Quotes are kept as they are, since the value is compared directly, not placed in a filter
         ' expression.
-        Dim locationID As String = eddRow("sys_loc_code").ToString.Replace("'", "''")
+        Dim locationID As String = eddRow("sys_loc_code").ToString
         Dim value As String = eddRow("DepthAtSite").ToString
         Dim dataView As DataView = targetRow.Table.DataSet.Tables("dt_location_parameter").DefaultView
         For Each dataRowView As DataRowView In dataView
@@ -451,7 +451,7 @@ Partial Public Class EDGE_Handler
         ' when the code changes, so a sample added to dt_sample between rows with the same code is
         ' not seen, and a cached -1 persists.
         Static fieldsamplecode As String = String.Empty
-        Static sampleid As Integer
+        Static sampleid As Integer = -1
 
         Dim dv As DataView
         Dim fsc As String
@@ -486,7 +486,7 @@ Partial Public Class EDGE_Handler
     Public Function GetSampleIDfield(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As Integer
 
         Static fieldsamplecode As String = String.Empty
-        Static sampleid As Integer
+        Static sampleid As Integer = -1
 
         Dim dv As DataView
         Dim fsc As String
@@ -594,7 +594,7 @@ Partial Public Class EDGE_Handler
                 filter.Append("sample_id = '" & .sample_id & "' AND analytic_method = '" & .analytic_method.Replace("'", "''") & "' ")
                 ' The date literal uses a fixed yyyy/MM/dd HH:mm:ss form inside # so the filter
                 ' does not depend on culture. The condition is omitted when the date is MinValue.
-                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss") & "# ")
+                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# ")
                 ' Empty members are left out of the filter, which widens the match; the first
                 ' matching test is taken.
                 If .fraction.Length > 0 Then filter.Append(" AND fraction = '" & .fraction.Replace("'", "''") & "' ")
@@ -647,7 +647,7 @@ Partial Public Class EDGE_Handler
             Dim filter As StringBuilder = New StringBuilder(255)
             With thisAlternateKey
                 filter.Append("sample_id = '" & .sample_id & "' AND analytic_method = '" & .analytic_method.Replace("'", "''") & "' ")
-                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss") & "# ")
+                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# ")
                 If .fraction.Length > 0 Then filter.Append(" AND fraction = '" & .fraction.Replace("'", "''") & "' ")
                 If .column_number.Length > 0 Then filter.Append(" AND column_number = '" & .column_number.Replace("'", "''") & "' ")
                 If .test_type.Length > 0 Then filter.Append(" AND test_type = '" & .test_type.Replace("'", "''") & "' ")
@@ -696,7 +696,7 @@ Partial Public Class EDGE_Handler
             Dim filter As StringBuilder = New StringBuilder(255)
             With thisAlternateKey
                 filter.Append("sample_id = '" & .sample_id & "' AND analytic_method = '" & .analytic_method.Replace("'", "''") & "' ")
-                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss") & "# ")
+                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# ")
                 If .fraction.Length > 0 Then filter.Append(" AND fraction = '" & .fraction.Replace("'", "''") & "' ")
                 If .column_number.Length > 0 Then filter.Append(" AND column_number = '" & .column_number.Replace("'", "''") & "' ")
                 If .test_type.Length > 0 Then filter.Append(" AND test_type = '" & .test_type.Replace("'", "''") & "' ")
@@ -744,7 +744,7 @@ Partial Public Class EDGE_Handler
             Dim filter As StringBuilder = New StringBuilder(255)
             With thisAlternateKey
                 filter.Append("sample_id = '" & .sample_id & "' AND analytic_method = '" & .analytic_method.Replace("'", "''") & "' ")
-                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss") & "# ")
+                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# ")
                 If .fraction.Length > 0 Then filter.Append(" AND fraction = '" & .fraction.Replace("'", "''") & "' ")
                 If .column_number.Length > 0 Then filter.Append(" AND column_number = '" & .column_number.Replace("'", "''") & "' ")
                 If .test_type.Length > 0 Then filter.Append(" AND test_type = '" & .test_type.Replace("'", "''") & "' ")
@@ -792,7 +792,7 @@ Partial Public Class EDGE_Handler
             Dim filter As StringBuilder = New StringBuilder(255)
             With thisAlternateKey
                 filter.Append("sample_id = '" & .sample_id & "' AND analytic_method = '" & .analytic_method.Replace("'", "''") & "' ")
-                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss") & "# ")
+                If Not .analysis_date.Equals(DateTime.MinValue) Then filter.Append(" AND analysis_date = #" & .analysis_date.ToString("yyyy/MM/dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# ")
                 If .fraction.Length > 0 Then filter.Append(" AND fraction = '" & .fraction.Replace("'", "''") & "' ")
                 If .column_number.Length > 0 Then filter.Append(" AND column_number = '" & .column_number.Replace("'", "''") & "' ")
                 If .test_type.Length > 0 Then filter.Append(" AND test_type = '" & .test_type.Replace("'", "''") & "' ")

@@ -38,9 +38,11 @@ Partial Public Class EDGE_Handler
             If len = 4 Then
                 Return TimeString.Insert(2, ":")
             ElseIf len = 3 Then
-                Return TimeString.Insert(2, ":")
+                Return TimeString.Insert(1, ":")
             ElseIf len = 2 Then
                 Return TimeString.Insert(1, ":")
+            Else
+                Return TimeString
             End If
 
         Else

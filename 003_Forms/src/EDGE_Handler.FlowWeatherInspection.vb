@@ -162,13 +162,13 @@ Partial Public Class EDGE_Handler
                                 calcFlowFailureMsg = String.Format("Could not calculate flow total because one or more values is not numeric: '{0}'", row("interval_flow").ToString)
                             End If
                         End If
-                    End If
-                Else
-                    ' A culvert group with no interval_flow counted yet does not set the
-                    ' missing-interval_flow failure.
-                    If (Not flowMethod.ToLower.Contains("culvert")) OrElse calcFlow Then
-                        calcFlowFailure = True
-                        calcFlowFailureMsg = "Could not calculate flow total because one or more rows are missing interval_flow"
+                    Else
+                        ' A culvert group with no interval_flow counted yet does not set the
+                        ' missing-interval_flow failure.
+                        If (Not flowMethod.ToLower.Contains("culvert")) OrElse calcFlow Then
+                            calcFlowFailure = True
+                            calcFlowFailureMsg = "Could not calculate flow total because one or more rows are missing interval_flow"
+                        End If
                     End If
                 End If
             Next
@@ -206,16 +206,20 @@ Partial Public Class EDGE_Handler
                     If flowRow.IsNull("flow_method") Then
                         flowRow("flow_method") = flowMethod
                     End If
-                    If calcFlow Then
+                    If calcFlow AndAlso Not calcFlowFailure Then
                         flowRow("instant_flow") = Math.Round(instantFlow, 3)
-                        flowRow("instant_flow_unit") = flowUnit
+                        If flowMethod.ToLower.Contains("volumetric") Then
+                            flowRow("instant_flow_unit") = flowUnit & "/" & rows(0)("interval_unit").ToString
+                        Else
+                            flowRow("instant_flow_unit") = flowUnit
+                        End If
                         If flowRemark.Length > 0 Then
                             flowRemark &= "; EDP populated instant_flow"
                         Else
                             flowRemark &= "EDP populated instant_flow"
                         End If
                     End If
-                    If calcVelocity Then
+                    If calcVelocity AndAlso Not calcVelocityFailure Then
                         Dim depthVal As Double
                         Dim widthVal As Double
                         ' For culverts with parseable depth and width, this replaces any
@@ -596,7 +600,7 @@ Partial Public Class EDGE_Handler
     ''' </summary>
     Private Sub WellRedevelopment_RowDeleting(sender As Object, e As DataRowChangeEventArgs)
         If IsEdge AndAlso Not IsLoading Then
-            VALUE_WELL_REDEV_SYSLOCCODE = CStr(e.Row("sys_loc_code"))
+            VALUE_WELL_REDEV_SYSLOCCODE = e.Row("sys_loc_code").ToString
             VALUE_WELL_REDEV_DEVTYPE = e.Row(COLUMN_WELL_DEV_TYPE).ToString
         End If
     End Sub
@@ -656,9 +660,9 @@ Partial Public Class EDGE_Handler
         For Each row As DataRow In table.Rows
             ' A null or empty development type returns an empty list. Deleted rows are left out so
             ' that their values are not read.
-            If row.RowState <> DataRowState.Deleted AndAlso row("sys_loc_code") = sysLocCode AndAlso Not String.IsNullOrEmpty(devType) AndAlso row(COLUMN_WELL_DEV_TYPE) = devType Then
+            If row.RowState <> DataRowState.Deleted AndAlso row("sys_loc_code").ToString = sysLocCode AndAlso Not String.IsNullOrEmpty(devType) AndAlso row(COLUMN_WELL_DEV_TYPE).ToString = devType Then
                 ' An empty date matches every date in the location and type group.
-                If String.IsNullOrEmpty(devDate) OrElse row(COLUMN_WELL_DEV_DATE) = devDate Then
+                If String.IsNullOrEmpty(devDate) OrElse row(COLUMN_WELL_DEV_DATE).ToString = devDate Then
                     rows.Add(row)
                 End If
             End If

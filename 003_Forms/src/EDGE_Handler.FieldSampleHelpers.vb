@@ -251,12 +251,11 @@ Partial Public Class EDGE_Handler
         If e.Row("activity_type").ToString.Equals(equipmentActivityType) AndAlso Not e.ProposedValue.ToString.Equals(String.Empty) AndAlso e.Row("parameter_code").ToString.Equals(equipmentActivityTestname) _
             AndAlso Not e.Row("sys_loc_code").ToString.Equals(String.Empty) Then
             Dim facility_code As String, sampleLoc As String, datetoInsert As DateTime
-            ' The facility row is taken only in two cases: a comment row followed by at least one
-            ' more row, or a single non-comment row. In any other layout the code omits the
-            ' facility prefix.
+            ' The facility row is the second row when the first is a comment row, else the first
+            ' row. Without a facility row the code omits the facility prefix.
             If Facility_ReadOnly.Rows.Count > 1 AndAlso Efd.IsCommentRow(Facility_ReadOnly.Rows(0)) Then
                 schedule = Facility_ReadOnly.Rows(1)
-            ElseIf Facility_ReadOnly.Rows.Count = 1 AndAlso Not Efd.IsCommentRow(Facility_ReadOnly.Rows(0)) Then
+            ElseIf Facility_ReadOnly.Rows.Count > 0 AndAlso Not Efd.IsCommentRow(Facility_ReadOnly.Rows(0)) Then
                 schedule = Facility_ReadOnly.Rows(0)
             End If
 
@@ -496,7 +495,7 @@ Partial Public Class EDGE_Handler
                                                                                      Efd.package.Connection.FacilityId,
                                                                                      coc.ToString.Replace("'", "''")))
                 If row.Length > 0 Then
-                    _cocIdCache.Add(coc, row(0)(cc2.Trim))
+                    _cocIdCache.Add(coc, row(0)("chain_of_custody_id"))
                 End If
             End If
             If Not _cocIdCache.ContainsKey(coc) Then
@@ -553,7 +552,7 @@ Partial Public Class EDGE_Handler
             If row.Length > 0 Then
                 mag_id = CInt(row(0)("chain_of_custody_mag_id"))
             Else
-                Dim magQuery As String = String.Format("select chain_of_custody_mag_id from dt_chain_of_custody_mag where facility_id={0} and sample_id={2} and (method_analyte_group_code='{3}'{4})",
+                Dim magQuery As String = String.Format("select chain_of_custody_mag_id from dt_chain_of_custody_mag where facility_id={0} and chain_of_custody_id={1} and sample_id={2} and (method_analyte_group_code='{3}'{4})",
                            Efd.package.Connection.FacilityId,
                            coc_id,
                            sample_id,

@@ -88,7 +88,7 @@ Partial Public Class EDGE_Handler
     rows = Efd.Tables.Item("FieldBatchPartner").
             Select(String.Format("EDGE_parent_rowID = '{0}' and qc_sys_sample_code = '{1}'",
                                   row("EDGE_rowID").ToString,
-                                  row("sys_sample_code").ToString))
+                                  row("sys_sample_code").ToString.Replace("'", "''")))
 
     'do not want to create a row for NST samples
     If (row("sample_type_code").ToString.ToLower.Equals("nst") = False) Then
@@ -98,7 +98,7 @@ Partial Public Class EDGE_Handler
         ' location in no group yields no partners.
         groupMembers = Efd.package.Tables("rt_group_member").
                        Select(String.Format("member_code='{0}'",
-                                             row("sys_loc_code").ToString))
+                                             row("sys_loc_code").ToString.Replace("'", "''")))
 
         Dim group As New List(Of String)
         For Each group_member In groupMembers
@@ -125,7 +125,7 @@ Partial Public Class EDGE_Handler
               Dim foundARow As DataRow()
               ' This three-key lookup stops the same pairing being added twice under one parent.
               foundARow = Efd.Tables("FieldBatchPartner").
-              Select(String.Format("EDGE_parent_rowID = '{0}' and qc_sys_sample_code = '{1}' and sys_sample_code = '{2}'", member("EDGE_parent_rowID").ToString, group_member("sys_sample_code").ToString, row("sys_sample_code")))
+              Select(String.Format("EDGE_parent_rowID = '{0}' and qc_sys_sample_code = '{1}' and sys_sample_code = '{2}'", member("EDGE_parent_rowID").ToString, group_member("sys_sample_code").ToString.Replace("'", "''"), row("sys_sample_code").ToString.Replace("'", "''")))
               If (0 >= foundARow.Length) Then
                 Dim r As DataRow = Efd.Tables("FieldBatchPartner").NewRow()
                 r("EDGE_parent_rowID") = member("EDGE_parent_rowID").ToString
@@ -196,8 +196,8 @@ Partial Public Class EDGE_Handler
     If currentRow.IsNull("param_code") Then
       Return
     End If
-    If String.IsNullOrEmpty(currentRow("param_code").ToString) AndAlso _
-        (paramCodeNames.Contains(currentRow("param_code").ToString.ToUpper) OrElse currentRow("param_code").ToString.ToUpper).Equals(checkParamCode) Then
+    If String.IsNullOrEmpty(currentRow("param_code").ToString) OrElse _
+        Not (paramCodeNames.Contains(currentRow("param_code").ToString.ToUpper) OrElse currentRow("param_code").ToString.ToUpper.Equals(checkParamCode)) Then
       Return
     End If
 

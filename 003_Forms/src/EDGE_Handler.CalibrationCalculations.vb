@@ -675,12 +675,13 @@ Partial Public Class EDGE_Handler
                 ' 760 the result comes out at about 8.26.
                 dBp = 0.01 * Math.Exp(dbA - (dCsnrm * dbC))
                 dCsnrm = Math.Round(dBpnrm * dBp, 3)
+                sreturn = CStr(dCsnrm)
 
             End If
 
         End If
 
-        Return dCsnrm
+        Return sreturn
     End Function
 #End Region
 #Region "Calculation periodic"
@@ -926,7 +927,7 @@ Partial Public Class EDGE_Handler
             If Efd.package.Tables.Contains("dt_facility") Then
                 Dim rows() As DataRow = Efd.package.Tables("dt_facility").Select(String.Format("facility_code like '%%'"))
                 For Each row As DataRow In rows
-                    facilityCode = Efd.package.Tables("dt_facility").Rows(0)("facility_code")
+                    facilityCode = row("facility_code")
                 Next
             End If
         End If

@@ -440,6 +440,7 @@ Partial Public Class EDGE_Handler
                 ' 50, and pH 10 allows -227 to -127. Any other buffer gets no mV range check.
                 Dim buffer As Object
                 buffer = e.Row.Item("buffer_ph")
+                If IsDBNull(buffer) Then buffer = String.Empty
 
                 If buffer = "4" Then
                     CheckRangeField(e, "mv", "127", "227")

@@ -283,18 +283,21 @@ Partial Public Class EDGE_Handler
 
         'If there's a database connection then query the database for the Data provider - EQULS-212
         Efd.package.Connection.Open()
+        Dim val As Object
+        Try
+            Dim cmd As IDbCommand = Efd.package.Connection.CreateCommand
+            cmd.CommandText = "select company_code from rt_company where company_code=@company_code"
 
-        Dim cmd As IDbCommand = Efd.package.Connection.CreateCommand
-        cmd.CommandText = "select company_code from rt_company where company_code=@company_code"
+            Dim pparam As IDbDataParameter = cmd.CreateParameter
+            pparam.DbType = DbType.String
+            pparam.ParameterName = "@company_code"
+            pparam.Value = providerCode
+            cmd.Parameters.Add(pparam)
 
-        Dim pparam As IDbDataParameter = cmd.CreateParameter
-        pparam.DbType = DbType.String
-        pparam.ParameterName = "@company_code"
-        pparam.Value = providerCode
-        cmd.Parameters.Add(pparam)
-
-        Dim val As Object = cmd.ExecuteScalar()
-        Efd.package.Connection.Close()
+            val = cmd.ExecuteScalar()
+        Finally
+            Efd.package.Connection.Close()
+        End Try
 
         ' ExecuteScalar returns Nothing when no row matches, which is the not-found case.
         If val Is Nothing Then
@@ -526,7 +529,7 @@ Partial Public Class EDGE_Handler
 
                     binStr = String.Format("sys_sample_code='{0}'", newVal.Replace("'", "''"))
 
-                    xComp = (xComp = Efd.Tables(e.Row.Table.TableName).Select(binStr).Count)
+                    xComp = Efd.Tables(e.Row.Table.TableName).Select(binStr).Count
 
                     If (xComp < (2 - copyCounter)) Then
                         'If the column has changed BUT as long as the sys_sample_code is NOT a dupe,

@@ -398,7 +398,7 @@ Partial Public Class EDGE_Handler
                 End If
 
                 cmd.CommandText = String.Format("select chain_of_custody_mag_id from dt_chain_of_custody_mag " & _
-                    "where facility_id=@facility_id and sample_id=@sample_id and (method_analyte_group_code=@group_code{0}){1}", MagCodeString, contractMagString2)
+                    "where facility_id=@facility_id and sample_id=@sample_id and chain_of_custody_id=@chain_of_custody_id and (method_analyte_group_code=@group_code{0}){1}", MagCodeString, contractMagString2)
                 Dim p As IDbDataParameter = cmd.CreateParameter
                 p.DbType = DbType.Int64
                 p.ParameterName = "@facility_id"
@@ -408,6 +408,11 @@ Partial Public Class EDGE_Handler
                 p.DbType = DbType.Int64
                 p.ParameterName = "@sample_id"
                 p.Value = sampleid
+                cmd.Parameters.Add(p)
+                p = cmd.CreateParameter
+                p.DbType = DbType.Int64
+                p.ParameterName = "@chain_of_custody_id"
+                p.Value = cocid
                 cmd.Parameters.Add(p)
                 p = cmd.CreateParameter
                 p.DbType = DbType.String

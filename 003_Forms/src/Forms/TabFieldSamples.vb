@@ -401,20 +401,17 @@ Namespace Forms
 
     End Sub
     ''' <summary>
-    ''' Applies task filtering to the sample rows only while task dependence is checked. With no
-    ''' current task code, IsTaskDependant is False even when the tool is checked, and that False is
-    ''' what reaches ShowHideGridRow.
+    ''' Applies task filtering to the sample rows. With the tool unchecked, or with no current task
+    ''' code, IsTaskDependant is False, and that False is what reaches ShowHideGridRow.
     ''' </summary>
     Private Sub ShowHideRows()
       Dim mainTask As String = Main.GetNormalizedTaskCode
       Dim taskDependent As Boolean = IsTaskDependant
 
-      If (dmToolIsTaskDependent.Checked) Then
-        Dim list As RowEnumerator = gridSamples.Rows.GetEnumerator
-        While list.MoveNext
-          DataRowHelper.ShowHideGridRow(list.Current, taskDependent, mainTask, String.Empty)
-        End While
-      End If
+      Dim list As RowEnumerator = gridSamples.Rows.GetEnumerator
+      While list.MoveNext
+        DataRowHelper.ShowHideGridRow(list.Current, taskDependent, mainTask, String.Empty)
+      End While
     End Sub
     Private Sub Handler_GridMenu1_GridMenuAction(sender As Object, action As BaseFormMenu.MenuActions)
       Select Case action
@@ -536,6 +533,7 @@ Namespace Forms
         dmProxySamples.SetColumnCaption_Master_RefValue("sys_loc_code", "Location Name")
 
         ' Re-evaluates the hidden sample rows whenever the user picks another task.
+        RemoveHandler DirectCast(Main.GetInstance.GetTaskChooser(), ucTaskChooserMini).AfterTaskSelected, AddressOf Me.taskChooser_AfterTaskSelected
         AddHandler DirectCast(Main.GetInstance.GetTaskChooser(), ucTaskChooserMini).AfterTaskSelected, AddressOf Me.taskChooser_AfterTaskSelected
 
         dmFormatOpened = True
@@ -1302,9 +1300,10 @@ Namespace Forms
       Try
         Dim main_ As Main = CType(Main.GetInstance, Main)
         ' True only when at least one row was added. Any exception, including one from the
-        ' choosers, returns False and is not logged.
+        ' choosers, is logged and returns False.
         Return dmProxySamples.AddRows(main_.GetLocationChooser.GetSelectedLocations, main_.GetTaskChooser.GetTaskCode, "location", True, Nothing, 1).Count > 0
       Catch ex As Exception
+        _Log.Error(ex.Message, ex)
         Return False
       End Try
 

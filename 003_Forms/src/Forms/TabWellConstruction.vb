@@ -164,9 +164,9 @@ Public Class TabWellConstruction
 
 
     ''' <summary>
-    ''' Built once, then cached. Bound fields come from dmControlBinders as it is at the first call,
-    ''' so a call before a format is opened leaves them out for good. The two default unit combos
-    ''' are added as plain input fields because no binder covers them.
+    ''' Built once, then cached until the next format is opened, which drops the list along with
+    ''' the binders. Bound fields come from dmControlBinders as it is at the first call. The two
+    ''' default unit combos are added as plain input fields because no binder covers them.
     ''' </summary>
     Public Function GetUserInputFields() As List(Of IUserInputField) Implements ITabFormTouchUI.GetUserInputFields
         If dmUserInputFields Is Nothing Then
@@ -218,6 +218,11 @@ Public Class TabWellConstruction
     ''' </summary>
     Public Sub Handler_AfterFormatOpened(sender As Object, e As EventArgsFormat) Implements ITabForm.Handler_AfterFormatOpened
         dmFormat = e.Format
+        ' The old binders stay hooked to the controls; they are set to ignore them before they
+        ' are dropped, so they no longer write into rows the new binders show.
+        BindersIgnoreEvents(True)
+        dmControlBinders.Clear()
+        dmUserInputFields = Nothing
         SetupControlBinders()
         SetupDefaultUnits()
     End Sub
@@ -498,7 +503,7 @@ Public Class TabWellConstruction
         row("diameter_unit") = dmRowLocation("hole_diameter_unit")
         ' Single quotes in the location code are doubled for the Select literal, so MW'1 becomes
         ' 'MW''1'.
-        Dim rows() = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), "FILTER_PACK"))
+        Dim rows() = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), GetClientSegmentType("FILTER_PACK").Replace("'", "''")))
         If (rows.Length > 0) Then
             row("start_depth") = rows(0)("end_depth")
         End If
@@ -517,13 +522,13 @@ Public Class TabWellConstruction
         Dim tblWellConstruction As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = tblWellConstruction.NewRow()
         row(dmFormat.FormatInfo.GetLocationColKey) = dmRowLocation(dmFormat.FormatInfo.GetLocationColKey)
-        Dim rows() = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), "SCREEN"))
+        Dim rows() = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), GetClientSegmentType("SCREEN").Replace("'", "''")))
         If (rows.Length > 0) Then
             row("start_depth") = rows(0)("end_depth")
             row("inner_diameter") = rows(0)("inner_diameter")
             row("diameter_unit") = rows(0)("diameter_unit")
         End If
-        rows = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), "END_CAP"))
+        rows = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").Replace("'", "''"), GetClientSegmentType("END_CAP").Replace("'", "''")))
         If (rows.Length > 0) Then
             row("end_depth") = rows(0)("start_depth")
             row("depth_unit") = rows(0)("depth_unit")
@@ -902,6 +907,8 @@ Public Class TabWellConstruction
         ' Handlers are attached before the saved values are restored. Restoring therefore raises
         ' ValueChanged, which pushes the default units into the binders and back into the tab
         ' settings.
+        RemoveHandler ucImage.cbDefaultUnitDepth.ValueChanged, AddressOf Handler_DefaultUnitDepth_ValueChanged
+        RemoveHandler ucImage.cbDefaultUnitDiameter.ValueChanged, AddressOf Handler_DefaultUnitDiameter_ValueChanged
         AddHandler ucImage.cbDefaultUnitDepth.ValueChanged, AddressOf Handler_DefaultUnitDepth_ValueChanged
         AddHandler ucImage.cbDefaultUnitDiameter.ValueChanged, AddressOf Handler_DefaultUnitDiameter_ValueChanged
 
@@ -1020,8 +1027,13 @@ Public Class TabWellConstruction
             Exit Sub
         End If
 
+        If selectedLocation Is Nothing OrElse selectedLocation.Count = 0 Then
+            MessageBox.Show(My.Resources.msg_SelectLocation, My.Resources.Title_NoLocationSelected, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+
         ' Rows.Contains looks up the well table's primary key, which must be sys_loc_code; without
-        ' a primary key it throws. selectedLocation must hold at least one row. If no well row
+        ' a primary key it throws. The first selected location is the paste target. If no well row
         ' exists, one is added first and the overwrite prompt is skipped.
         If Not wellTable.Rows.Contains(selectedLocation(0).Item("sys_loc_code")) Then
             Dim locations As List(Of DataRow) = m.GetLocationChooser().GetSelectedLocations()
@@ -1077,8 +1089,8 @@ Public Class TabWellConstruction
                 pasteLocationInfo(backfillColumn) = copyLocationInfo(backfillColumn)
             Next
         End If
-        ' Redraws the displayed location, which is expected to be the paste target.
-        UpdateForLocation(dmRowLocation)
+        ' Redraws the displayed location, if one is shown (none is while several are selected).
+        If dmRowLocation IsNot Nothing Then UpdateForLocation(dmRowLocation)
         MessageBox.Show(My.Resources.msg_PasteSuccess, My.Resources.Title_Success, MessageBoxButtons.OK)
     End Sub
 

@@ -43,7 +43,7 @@ Public Class ProxyColumnConfigurator_MatrixClass
         ' be DataRowViews over rt_matrix.
         Dim ddmatrix As UltraDropDown = DirectCast(e.Cell.ValueListResolved, UltraDropDown)
 
-        'If there is not SPECIES_MATRIX_CLASS OR it is invalid, return
+        'If there is not SPECIES_MATRIX_CLASS, every matrix is shown
         If spco_matrix_class <> Nothing Then
 
             ' Quotes are doubled so a class containing an apostrophe stays a valid filter literal.
@@ -61,6 +61,10 @@ Public Class ProxyColumnConfigurator_MatrixClass
                 ugrow.Hidden = br
             Next
 
+        Else
+            For Each ugrow As UltraGridRow In ddmatrix.Rows
+                ugrow.Hidden = False
+            Next
         End If
 
     End Sub

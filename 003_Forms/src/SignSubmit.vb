@@ -238,7 +238,7 @@ Public Class SignSubmit
 
         ' if the submission is not FTP based, then create an instance of the EDP web service and try to 
         ' authenticate the user
-        If (Not SubmitURL.StartsWith("ftp")) Then
+        If (Not SubmitURL.StartsWith("ftp", StringComparison.OrdinalIgnoreCase)) Then
             If BackgroundWorker1.CancellationPending Then
                 Return
             End If
@@ -281,7 +281,7 @@ Public Class SignSubmit
         End If
         BackgroundWorker1.ReportProgress(0, "Sending EDD ...")
 
-        If SubmitURL.StartsWith("ftp") Then
+        If SubmitURL.StartsWith("ftp", StringComparison.OrdinalIgnoreCase) Then
             Try
                 ' Rewound so the upload reads the package from its start.
                 memStream.Position = 0

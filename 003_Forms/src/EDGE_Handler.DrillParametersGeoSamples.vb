@@ -29,7 +29,7 @@ Imports SyreRa.EDP.Helpers
                 'last option will use the data provided in the package itself
                 filteredrows = Efd.package.Tables("dt_facility").Select(String.Format("facility_code like '%%'"))
                 For Each row As DataRow In filteredrows
-                    GetFacilityName = " - " & Efd.package.Tables("dt_facility").Rows(0)("facility_name")
+                    GetFacilityName = " - " & row("facility_name")
                 Next
             End If
         End Function
@@ -371,9 +371,9 @@ Imports SyreRa.EDP.Helpers
             Dim startdepth As Decimal
             Dim enddepth As Decimal
             Dim recoveryLength As Decimal
-            ' Runs only when top, bottom and recovery length are all present and parse as Decimal;
-            ' otherwise percent_recovery keeps its value.
-            If Not row.IsNull("sample_top") AndAlso Decimal.TryParse(row("sample_top").ToString, startdepth) AndAlso Not row.IsNull("sample_bottom") AndAlso Decimal.TryParse(row("sample_bottom").ToString, enddepth) AndAlso Not row.IsNull("recovery_length") AndAlso Decimal.TryParse(row("recovery_length").ToString, recoveryLength) Then
+            ' Runs only when top, bottom and recovery length are all present and parse as Decimal,
+            ' and top and bottom differ; otherwise percent_recovery keeps its value.
+            If Not row.IsNull("sample_top") AndAlso Decimal.TryParse(row("sample_top").ToString, startdepth) AndAlso Not row.IsNull("sample_bottom") AndAlso Decimal.TryParse(row("sample_bottom").ToString, enddepth) AndAlso Not row.IsNull("recovery_length") AndAlso Decimal.TryParse(row("recovery_length").ToString, recoveryLength) AndAlso enddepth <> startdepth Then
                 ' Percent of the sampled interval that was recovered, e.g. top 2, bottom 7,
                 ' recovery 4 gives 4 / 5 * 100 = 80.
                 row("percent_recovery") = (recoveryLength / (enddepth - startdepth)) * 100

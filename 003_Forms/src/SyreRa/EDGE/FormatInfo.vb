@@ -141,7 +141,7 @@ Partial Public Class FormatInfo
             For Each row As DataRow In Format.Edd.Tables(TABLE_Task).Select()
                 ' ignore comment line
                 If Format.Edd.IsCommentRow(row) Then Continue For
-                ' Task rows with no code are skipped. SPM rows below have no such check.
+                ' Task rows with no code are skipped, and so are SPM rows below.
                 If row.IsNull(GetTaskCodeKey) Then Continue For
                 'ignore duplicates
                 If taskCodes.Contains(row(GetTaskCodeKey)) Then Continue For
@@ -159,6 +159,7 @@ Partial Public Class FormatInfo
                     ' ignore comment line
                     If Format.Edd.IsCommentRow(dr) Then Continue For
 
+                    If dr.IsNull(GetSPMTaskColKey) Then Continue For
                     Dim code As Object = dr(GetSPMTaskColKey)
                     'ignore duplicates
                     If taskCodes.Contains(code) Then Continue For
@@ -198,6 +199,7 @@ Partial Public Class FormatInfo
         ' Cancelling returns False before anything in the EDD is touched. loadEDP is only assigned
         ' after the dialog is accepted.
         If prepareForm.ShowDialog(SyreRa.EDGE.Forms.Main.GetInstance) = DialogResult.Cancel Then
+            prepareForm.Dispose()
             Return False
         End If
         loadEDP = prepareForm.LoadEDP
@@ -206,8 +208,8 @@ Partial Public Class FormatInfo
         ' always dropped. A null value also counts as empty here, because DBNull.ToString()
         ' returns an empty string. Walking backwards keeps the indexes valid: Delete on a row that
         ' was added and never accepted takes it out of the collection at once.
-        For i = edd.Tables("ContractMagSPM_Bottles").Rows.Count - 1 To 1 Step -1
-            If edd.Tables("ContractMagSPM_Bottles").Rows(i).Item("chain_of_custody").ToString().Equals(String.Empty) Then
+        For i = edd.Tables("ContractMagSPM_Bottles").Rows.Count - 1 To 0 Step -1
+            If edd.Tables("ContractMagSPM_Bottles").Rows(i).Item("chain_of_custody").ToString().Equals(String.Empty) AndAlso Not edd.IsCommentRow(edd.Tables("ContractMagSPM_Bottles").Rows(i)) Then
                 edd.Tables("ContractMagSPM_Bottles").Rows(i).Delete()
             End If
         Next
@@ -254,9 +256,9 @@ Partial Public Class FormatInfo
                 End If
             Next
 
-            For i = edd.Tables("FieldSample_v1").Rows.Count - 1 To 1 Step -1
+            For i = edd.Tables("FieldSample_v1").Rows.Count - 1 To 0 Step -1
                 Dim id As Object = edd.Tables("FieldSample_v1").Rows(i).Item("sys_sample_code")
-                If Not id.Equals(DBNull.Value) Then
+                If Not id.Equals(DBNull.Value) AndAlso Not edd.IsCommentRow(edd.Tables("FieldSample_v1").Rows(i)) Then
                     If Not coc_sampleid.Contains(id.ToUpper) Then
                         edd.Tables("FieldSample_v1").Rows(i).Delete()
                     Else
@@ -281,9 +283,9 @@ Partial Public Class FormatInfo
                     End If
                 End If
             Next
-            For i = edd.Tables("FieldResults_v1").Rows.Count - 1 To 1 Step -1
+            For i = edd.Tables("FieldResults_v1").Rows.Count - 1 To 0 Step -1
                 Dim id As Object = edd.Tables("FieldResults_v1").Rows(i).Item("sys_sample_code")
-                If Not id.Equals(DBNull.Value) Then
+                If Not id.Equals(DBNull.Value) AndAlso Not edd.IsCommentRow(edd.Tables("FieldResults_v1").Rows(i)) Then
                     If Not coc_sampleid.Contains(id.ToUpper) Then
                         edd.Tables("FieldResults_v1").Rows(i).Delete()
                     End If
@@ -291,8 +293,9 @@ Partial Public Class FormatInfo
             Next
 
 
-            For i = edd.Tables("Location_v1").Rows.Count - 1 To 1 Step -1
-                If Not coc_location.Contains(edd.Tables("Location_v1").Rows(i).Item("sys_loc_code").ToString()) Then
+            For i = edd.Tables("Location_v1").Rows.Count - 1 To 0 Step -1
+                If edd.IsCommentRow(edd.Tables("Location_v1").Rows(i)) Then Continue For
+                If Not coc_location.Contains(edd.Tables("Location_v1").Rows(i).Item("sys_loc_code").ToString().ToUpper()) Then
                     edd.Tables("Location_v1").Rows(i).Delete()
                 Else
                     ' photo modifications, copy snapshot
@@ -307,8 +310,9 @@ Partial Public Class FormatInfo
                     End If
                 End If
             Next
-            For i = edd.Tables("Task_v1").Rows.Count - 1 To 1 Step -1
-                If Not coc_task.Contains(edd.Tables("Task_v1").Rows(i).Item("task_code").ToString()) Then
+            For i = edd.Tables("Task_v1").Rows.Count - 1 To 0 Step -1
+                If edd.IsCommentRow(edd.Tables("Task_v1").Rows(i)) Then Continue For
+                If Not coc_task.Contains(edd.Tables("Task_v1").Rows(i).Item("task_code").ToString().ToUpper()) Then
                     edd.Tables("Task_v1").Rows.Item(i).Delete()
                 Else
                     ' photo modifications, copy snapshot
@@ -329,7 +333,7 @@ Partial Public Class FormatInfo
             ' sample, location and task rows kept above. Comment rows are never deleted. Rows
             ' already marked Deleted or Detached are skipped, because reading Item on a deleted
             ' row throws.
-            For i = edd.Tables("Files_v1").Rows.Count - 1 To 1 Step -1
+            For i = edd.Tables("Files_v1").Rows.Count - 1 To 0 Step -1
                 Dim paren As Boolean = True
                 For Each row As DataRow In fileTemp
                     ' The state checks come first on purpose: reading Item on a Deleted row
@@ -395,9 +399,9 @@ Partial Public Class FormatInfo
 
             For Each table As String In tablestodelete
                 If Not table.Equals("Files_v1") Then
-                    For i = edd.Tables(table).Rows.Count - 1 To 1 Step -1
+                    For i = edd.Tables(table).Rows.Count - 1 To 0 Step -1
                         Dim id As Object = edd.Tables(table).Rows(i).Item("sys_loc_code")
-                        If Not id.Equals(DBNull.Value) Then
+                        If Not id.Equals(DBNull.Value) AndAlso Not edd.IsCommentRow(edd.Tables(table).Rows(i)) Then
                             ' Filtering is case-sensitive here, unlike the COC branch, which
                             ' compares upper-cased values.
                             If Not filteredLocations.Contains(id) Then
@@ -419,7 +423,7 @@ Partial Public Class FormatInfo
                 End If
             Next
 
-            For i = edd.Tables("Files_v1").Rows.Count - 1 To 1 Step -1
+            For i = edd.Tables("Files_v1").Rows.Count - 1 To 0 Step -1
                 Dim paren As Boolean = True
                 For Each row As DataRow In fileTemp
                     If Not edd.Tables("Files_v1").Rows(i).RowState = DataRowState.Deleted AndAlso Not edd.Tables("Files_v1").Rows(i).RowState = DataRowState.Detached AndAlso
@@ -559,6 +563,9 @@ Partial Public Class FormatInfo
             edd.Tables.Remove("SampleCOCSPM_v1")
 
 
+        End If
+        If Not prepareForm Is Nothing Then
+            prepareForm.Dispose()
         End If
         Return True
     End Function
@@ -1164,6 +1171,7 @@ Partial Public Class FormatInfo
                                                                      ByRef proxy As DataTableProxyMulti)
 
         Dim col As DataColumn = proxy.GetColumnEdd(e.Cell.Column)
+        If col Is Nothing Then Exit Sub
         Dim dataRow As DataRow = proxy.GetEddMasterRow(proxy.GetProxyRow(e.Cell))
         ' The Case labels are compared against the lower-cased column name.
         Select Case col.ColumnName.ToLower

@@ -89,7 +89,7 @@ Partial Public Class EDGE_Handler
                 If ds.Tables.Contains("dt_logger_datum") AndAlso ds.Tables("dt_logger_datum").Rows.Count > 0 Then
                     valueResult = InterpolatedValue(ds.Tables("dt_logger_datum").Select(), dateutdt).Value
                 Else
-                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, dateutdt.AddHours(timeOffset).ToString("yyyy-MM-dd"), dateutdt.Subtract(TimeSpan.FromHours(timeOffset)).ToString("yyyy-MM-dd"))
+                    filter = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", seriesId, dateutdt.Subtract(TimeSpan.FromHours(timeOffset)).ToString("s"), dateutdt.AddHours(timeOffset).ToString("s"))
                     If Efd.package.Tables.Contains("dt_logger_datum") Then
                         Dim rowArr As DataRow() = Efd.package.Tables("dt_logger_datum").Select(filter)
                         If rowArr.Length > 0 Then

@@ -10,7 +10,7 @@ Public Class CalibrationTests
 
     <Fact>
     Public Sub SmartCalibrationGradesReadingsAgainstExpectedValues()
-        Assert.Equal("7.02 4 PASS FAIL 295 FAIL!ExpectedValueMismatch CAT-100 Comment!DateNotWithinRange", EdgeDomain.Run(AddressOf SmartCalibration, Format("calibration")))
+        Assert.Equal("7.02 4 PASS FAIL 295 FAIL!ExpectedValueMismatch CAT-100 Comment!DateNotWithinRange 7", EdgeDomain.Run(AddressOf SmartCalibration, Format("calibration")))
     End Sub
 
     Private Shared Function SmartCalibration(folder As String) As String
@@ -32,7 +32,10 @@ Public Class CalibrationTests
         orpAf("Value") = "480"
         Dim serial As DataRow = Typed(p, "param_code", "general_inserial", "Equipment_Code", "PUMP-1")
         Dim lot As DataRow = Typed(p, "param_code", "buffer_lotexp", "Comment", "2001-01-31")
-        Return String.Join(" ", ph7("Cost"), ph4("Cost"), ph7("fld_qualifier_note"), ph4("fld_qualifier_note"), orpAf("Cost"), Cell(orpAf, "fld_qualifier_note"), serial("Value"), "Comment!" & lot.GetColumnError("Comment"))
+        Dim graded As String = String.Join(" ", ph7("Cost"), ph4("Cost"), ph7("fld_qualifier_note"), ph4("fld_qualifier_note"), orpAf("Cost"), Cell(orpAf, "fld_qualifier_note"), serial("Value"), "Comment!" & lot.GetColumnError("Comment"))
+        ' The buffer temperature cleared: the expected pH falls back to 25 °C.
+        p.Select("param_code = 'cal_pH_bufTemp'")(0)("Value") = DBNull.Value
+        Return graded & " " & ph7("Cost").ToString
     End Function
 
     ' The calibration value against the equipment type's action level of the parameter: "+-" around

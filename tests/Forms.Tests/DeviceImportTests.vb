@@ -112,17 +112,17 @@ Public Class DeviceImportTests
     End Function
 
     ' Geokon 4500: lines before the header are skipped, columns are found by their caption, the date is
-    ' the file's day number; a file without the logger id column is refused.
+    ' the file's day number (none when it is no number); a file without the logger id column is refused.
     <Fact>
     Public Sub GeokonReadingsFillGeokon4500()
-        Assert.Equal("4500-7," & New DateTime(2024, 3, 15, 12, 0, 0).ToString("G") & ",12.6,8123.4,20.1, 4500-7," & New DateTime(2024, 3, 16).ToString("G") & ",12.5,,20,|False",
+        Assert.Equal("4500-7," & New DateTime(2024, 3, 15, 12, 0, 0).ToString("G") & ",12.6,8123.4,20.1, 4500-7," & New DateTime(2024, 3, 16).ToString("G") & ",12.5,,20, 4500-7,,12.4,,,|False",
                      EdgeDomain.Run(AddressOf ImportGeokon, FormatCopy("geokon")))
     End Sub
 
     Private Shared Function ImportGeokon(folder As String) As String
         Dim main As Main = NewMain(folder)
         Dim f As String = DeviceFile(folder, "geokon.csv", "Geokon 4500 export", "Data Logger ID,Date and Time,Battery Voltage (V),Pressure Transducer A Digit Reading,Pressure Transducer A Temperature,Pressure Transducer B Digit Reading",
-                                     "4500-7,45366.5,12.6,8123.4,20.1,", "4500-7,45367,12.5,n/a,20,")
+                                     "4500-7,45366.5,12.6,8123.4,20.1,", "4500-7,45367,12.5,n/a,20,", "4500-7,n/a,12.4,,,")
         Assert.True(main.Import(f, "Geokon_4500"))
         Dim noId As String = DeviceFile(folder, "noid.csv", "Date and Time,Battery Voltage", "45366.5,12.6")
         Return Cells(main.Edd.Tables("Geokon_4500"), "datalogger_id", "date", "battery_voltage", "pressure_transducer_a", "pressure_transducer_a_temp", "pressure_transducer_b") &
@@ -147,13 +147,13 @@ Public Class DeviceImportTests
             String.Join(" ", x.Readings.Select(Function(r) r.Name & "=" & r.Value).Concat(x.MetaData.Select(Function(m) m.Name & "=" & m.Value & ":" & m.SampleParam)))))
     End Function
 
-    ' A RASS file of two days, the Partisol probe model beside it.
+    ' A RASS file of two days (the second start time in quotes), the Partisol probe model beside it.
     Private Shared Function RassFile(folder As String) As String
         ProbeManager.ProbesFolder = Path.Combine(folder, "Probes")
         Directory.CreateDirectory(Path.Combine(ProbeManager.ProbesFolder, "Field Results"))
         File.WriteAllText(Path.Combine(ProbeManager.ProbesFolder, "Field Results", "Field Results_Partisol"), "")
         Return DeviceFile(folder, "rass.txt", "!,1,1,""Partisol""", "!,1,2,""Filter ID"",""Actual Start"",""Volume"",""Set Start"",""Average Flow Rate""",
-                          "!,1,3,""F123"",2024-03-15 10:00,""24.0"",2024-03-15 09:00,16.7", "!,1,3,""F124"",2024-03-16 10:00,""23.5"",2024-03-16 09:00,16.6", "!,1,4,end")
+                          "!,1,3,""F123"",2024-03-15 10:00,""24.0"",2024-03-15 09:00,16.7", "!,1,3,""F124"",""2024-03-16 10:00"",""23.5"",2024-03-16 09:00,16.6", "!,1,4,end")
     End Function
 
     ' RASS imported on the Field Samples tab: its field chemistry adds the readings as field results of

@@ -20,6 +20,7 @@ Public Class DnaplWaterQualityTests
         d("rest_period_required") = "Y"
         Dim q As DataRow = Typed(edd.Tables("WaterQuality_v1"), "temp_meter_type", "T-1", "ph_meter_type", "YSI", "ph_meter_calib", "2024-03-01", "sample_date", "2024-03-15")
         q("sample_date") = "2024-03-16"
+        q("sample_date") = DBNull.Value
         Return before & " " & d("acc_sediment_measure") & " " & d("rest_period") & " " & String.Join(" ", {"temp_meter_type", "d_o_meter_type", "conduct_meter_type", "ph_meter_calib", "turbidity_meter_calib"}.Select(Function(c) q(c)))
     End Function
 End Class

@@ -106,7 +106,7 @@ Public Class EdpModeTests
     Public Sub CocAndSampleIdsFoundInPackageOrDatabaseOrCreated()
         Db("delete from dt_chain_of_custody where facility_id = 74; delete from dt_sample where facility_id = 74; delete from dt_chain_of_custody_mag where facility_id = 74")
         Db("insert into dt_chain_of_custody values (74, 7401, 'COC-A'); insert into dt_sample (facility_id, sample_id, sys_sample_code) values (74, 7402, 'S-74')")
-        Assert.Equal("7401|7403|-1|7402|True|7404|True", EdgeDomain.Run(AddressOf CocIds, FormatWith()))
+        Assert.Equal("7401|7403|-1|7402|True|7404|True|-1", EdgeDomain.Run(AddressOf CocIds, FormatWith()))
     End Sub
 
     Private Shared Function CocIds(folder As String) As String
@@ -121,14 +121,16 @@ Public Class EdpModeTests
         Dim h As Object = efd.CustomHandler
         Dim rows As DataRowCollection = efd.Tables("COC_Analysis_v1").Rows
         Dim created As Integer = h.GetCreateCOCId(Typed(efd.Tables("COC_Analysis_v1"), "chain_of_custody", "COC-NEW"))
-        ' a bottle's COC-MAG id: a new one from the sequence, then one the database holds
+        ' a bottle's COC-MAG id: a new one from the sequence, then one the database holds, none for
+        ' the same sample and group under another COC
         Dim bottles As DataTable = efd.Tables("ContractMagSPM_Bottles")
         Dim createdMag As Integer = h.GetCreateCOCMagId(Typed(bottles, "chain_of_custody", "COC-B", "sys_sample_code", "S-74", "method_analyte_group_code", "MAG2", "spm_contract_mag_id", "6"))
         Db("insert into dt_chain_of_custody_mag values (74, 7404, 7401, 7402, 'MAG1', 5)")
         Return h.GetCOCId(rows(0)) & "|" & h.GetCOCId(rows(1)) & "|" & h.GetCOCId(rows(2)) & "|" & h.FindSampleId(efd.Tables("FieldSample_v1").Rows(0)) & "|" &
             (created = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY) AndAlso created > 0) & "|" &
             h.GetCOCMagId(Typed(bottles, "chain_of_custody", "COC-A", "sys_sample_code", "S-74", "method_analyte_group_code", "MAG1", "spm_contract_mag_id", "5")) & "|" &
-            (createdMag = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY_MAG))
+            (createdMag = main.Connection.CurrentId(Connection.Ids.CHAIN_OF_CUSTODY_MAG)) & "|" &
+            h.GetCOCMagId(Typed(bottles, "chain_of_custody", "COC-B", "sys_sample_code", "S-74", "method_analyte_group_code", "MAG1", "spm_contract_mag_id", "5"))
     End Function
 
     ' The format's remap code and the remaps of the database's rt_remap_detail: a value mapped
@@ -190,21 +192,21 @@ Public Class EdpModeTests
             Column(efd.Tables("Lithology_v1"), "end_depth")
     End Function
 
-    ' The logger load checks: a Geokon reading whose logger has no constants in the database,
-    ' a field-logger row with no field sample of its location and day, and a live-logger value
-    ' whose header qualifier says WARN.
+    ' The logger load checks: a Geokon reading whose logger has no constants in the database (a null
+    ' conversion ratio is none missing), a field-logger row with no field sample of its location and
+    ' day, and a live-logger value whose header qualifier says WARN.
     <Fact>
     Public Sub LoggerLoadsAreChecked()
         Db("delete from dt_logger where facility_id = 79; delete from dt_logger_series where logger_id = '7901'; delete from dt_measure_datum where sys_loc_code = 'MW-79'")
         Db("insert into dt_logger values (79, 7901, 'GK-1', 'MW-79')")
-        Db("insert into dt_logger_series (logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values ('7901', 'TRANSDUCER_A', 12, 'MW-79', '1', '2', '3', '4', '')")
+        Db("insert into dt_logger_series (logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values ('7901', 'TRANSDUCER_A', 12, 'MW-79', '1', '2', '3', '4', ''), ('7901', 'TRANSDUCER_B', 12, 'MW-79', '1', '2', '3', '4', null)")
         Db("insert into dt_measure_datum values (79, 'MW-79', '2024-01-01', 100)")
-        Assert.Equal("|DataLoggerMissingWaterConstantValues||DateSampleDateDumbFail|1,", EdgeDomain.Run(AddressOf LoggerChecks, FormatWith()))
+        Assert.Equal("|DataLoggerMissingWaterConstantValues||DateSampleDateDumbFail|1,|", EdgeDomain.Run(AddressOf LoggerChecks, FormatWith()))
     End Sub
 
     Private Shared Function LoggerChecks(folder As String) As String
         Dim main As Main = Host(folder, 79)
-        Typed(main.Edd.Tables("Geokon_4500"), "datalogger_id", "GK-1", "pressure_transducer_a", 5.1)
+        Typed(main.Edd.Tables("Geokon_4500"), "datalogger_id", "GK-1", "pressure_transducer_a", 5.1, "pressure_transducer_b", 6.1)
         Typed(main.Edd.Tables("Geokon_4500"), "datalogger_id", "GK-2", "pressure_transducer_a", 5.2)
         Typed(main.Edd.Tables("FieldSample_v1"), "sys_loc_code", "MW-1", "sample_date", #3/15/2024 10:00#)
         Typed(main.Edd.Tables("field_logger_data"), "sys_loc_code", "MW-1", "Date", "2024-03-15 12:00")
@@ -216,7 +218,8 @@ Public Class EdpModeTests
         Dim geokon As DataTable = efd.Tables("Geokon_4500")
         Dim logger As DataTable = efd.Tables("field_logger_data")
         Return geokon.Rows(0).GetColumnError("pressure_transducer_a") & "|" & geokon.Rows(1).GetColumnError("pressure_transducer_a") & "|" &
-            logger.Rows(0).RowError & "|" & logger.Rows(1).RowError & "|" & Column(efd.Tables("Live_Logger_Data"), "field1")
+            logger.Rows(0).RowError & "|" & logger.Rows(1).RowError & "|" & Column(efd.Tables("Live_Logger_Data"), "field1") & "|" &
+            geokon.Rows(0).GetColumnError("pressure_transducer_b")
     End Function
 
     ' The facility list and lookups by security mode: facility security and the admin with no facility

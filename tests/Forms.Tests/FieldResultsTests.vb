@@ -52,6 +52,7 @@ Public Class FieldResultsTests
     <InlineData("h5-adv", "UseAdvancedActionLevels=Y", "Location_v1:sys_loc_code=MW-1,alert_purge_criteria=P1&FieldResults_v1:sys_loc_code=MW-1,cas_rn=TURB,result_date=2024-06-15 10:00,result_unit=NTU,result_value=12", "12!UnexpectedValue")>
     <InlineData("h5-hist", "", "EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=6.8&EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=7.2&FieldResults_v1:sys_loc_code=MW-1,cas_rn=PH,result_value=7.5", "7.5!ValueOutsideOfRange_13")>
     <InlineData("h5-hist", "", "EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=6.8&EDGE_Historical:sys_loc_code=MW-1,value_parameter=PH,value=7.2&FieldResults_v1:sys_loc_code=MW-1,cas_rn=PH,result_value=7.0", "7.0")>
+    <InlineData("h5-hist", "", "EDGE_Historical:sys_loc_code=MW-1,value_parameter=ORP,value=-120&EDGE_Historical:sys_loc_code=MW-1,value_parameter=ORP,value=-80&FieldResults_v1:sys_loc_code=MW-1,cas_rn=ORP,result_value=-50", "-50!ValueOutsideOfRange_13")>
     Public Sub ResultValueChecked(name As String, settings As String, rows As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, name & "|" & settings & "|" & rows & "|result_value"))
     End Sub

@@ -65,6 +65,7 @@ Public Class FieldSampleChecksTests
         Dim nst As DataRow = Typed(s, "sys_loc_code", "MW-1", "sampler", "JD", "sample_date", "2024-03-15", "sample_type_code", "NST", "sampling_method", "GRAB")
         Dim ph As DataRow = Typed(edd.Tables("FieldResults_v1"), "sys_loc_code", "MP001A", "cas_rn", "PH")
         Dim p As DataTable = edd.Tables("SampleParameter_v1")
+        Typed(p, "EDGE_parent_rowID", "1", "param_code", "")
         Dim tds As DataRow = Typed(p, "EDGE_parent_rowID", "1", "param_code", "TDS_SAMPLETAKEN")
         Dim comments As DataRow = Typed(p, "EDGE_parent_rowID", "1", "param_code", "OF_INSP_ADDCOMMENTS")
         Typed(p, "EDGE_parent_rowID", "1", "param_code", "OF_INSP_COLOR", "param_value", "Y")

@@ -42,6 +42,7 @@ Public Class LocationWellTests
     <InlineData("DrillActivity_v1:sys_loc_code=MW-1", "drill_event", "INITIAL")>
     <InlineData("DrillActivity_v1:drill_event=REDRILL,sys_loc_code=MW-1", "drill_event", "REDRILL")>
     <InlineData("LocationParameter_v1:activity_type=LOGGER,sys_loc_code=MW-1", "equipment_code", "LOGGER-1")>
+    <InlineData("LocationParameter_v1:activity_type=LOGGER,sys_loc_code=O'Brien,equipment_code=LOGGER-1,parameter_code=INSTALLED,parameter_value=Y", "parameter_value", "Y")>
     <InlineData("LocationParameter_v1:activity_type=LOGGER,parameter_code=TEST_NAME,measurement_date=2024-03-15,sys_loc_code=MW-1", "parameter_value", "MW-1-03152024")>
     <InlineData("Facility_ReadOnly:facility_code=FAC1&LocationParameter_v1:activity_type=LOGGER,parameter_code=TEST_NAME,measurement_date=2024-03-15,sys_loc_code=MW-1", "parameter_value", "FAC1-MW-1-03152024")>
     Public Sub LocationRowChecked(rows As String, column As String, expected As String)

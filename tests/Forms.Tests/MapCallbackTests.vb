@@ -46,7 +46,8 @@ Public Class MapCallbackTests
     ' inspection code is the column name and form id; the species COLLECTED_BY row needs a sampler; a
     ' bottle's COC is committed once, under the database's id or a new one from its sequence; a
     ' well row carries its location and needs it loaded (none for one not to update, edge_update_yn N);
-    ' a field result's test takes the format's st_config method and column number.
+    ' a field result's test takes the format's st_config method and column number; in-situ readings of two
+    ' locations at one time go under the tests of their own samples.
     <Theory>
     <InlineData(82, "map_drill_parameters=dt_downhole_point_data", "", "DrillParameter", "sys_loc_code=MW-1;blowcount4=12", "dt_downhole_point_data", "param_code,param_value", "blowcount4,12")>
     <InlineData(83, "map_drill_parameters=dt_sample_parameter", "", "DrillParameter", "sys_loc_code=MW-1;downforce=5", "dt_sample_parameter", "param_value", "5")>
@@ -54,6 +55,12 @@ Public Class MapCallbackTests
     <InlineData(94, "", "", "SoilGas", "sys_loc_code=#Unit_Row;CH4=%|sys_loc_code=SG-1;CH4=1.5;CHOSEN 1=Y", "FieldResults_v1", "sys_loc_code,cas_rn,result_value,result_unit", "SG-1,METHANE,,%/SG-1,,,")>
     <InlineData(85, "", "", "FieldSample_v1", "sys_loc_code=MW-1;air_temp=20;sampler=JS", "dt_field_result", "facility_id", "85")>
     <InlineData(86, "", "", "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
+    <InlineData(3101, "", "delete from dt_location where facility_id = 3101; insert into dt_location (facility_id, sys_loc_code) values (3101, 'MW-1')",
+        "LocationParameter_v1", "sys_loc_code=MW-1;Inspection_No=7;EDGE_Form_ID=F1", "dt_inspection", "param_code", "Inspection_NoF1")>
+    <InlineData(3102, "", "delete from dt_location where facility_id = 3102; insert into dt_location (facility_id, sys_loc_code, parent_loc_code) values (3102, 'O''Brien', 'PROP-1'), (3102, 'PROP-1', null)",
+        "LocationParameter_v1", "sys_loc_code=O'Brien;x_coord=1;y_coord=2", "dt_location_parameter", "parent_loc_code", "PROP-1")>
+    <InlineData(3103, "map_location_parameters=dt_location_parameter", "insert into dt_location_parameter (facility_id) select 3103 from generate_series(1, 20)",
+        "LocationParameter_v1", "sys_loc_code=MW-1;parcel_number=P-1", "dt_location_parameter", "max(subfacility_code)", "-20")>
     <InlineData(87, "", "", "FieldSample_v1", "sys_loc_code=MW-1;sampler=JS", "dt_sample_parameter", "param_value", "JS")>
     <InlineData(88, "", "", "ContractMagSPM_Bottles", "chain_of_custody=COC-88;sys_sample_code=S-88", "dt_chain_of_custody", "chain_of_custody", "COC-88")>
     <InlineData(89, "", "", "Well_Redevelopment", "sys_loc_code=MW-1;redevelopment_date=2024-03-15;StopTime=14:30", "dt_well_redevelopment", "development_date", "03/15/2024 14:30")>
@@ -65,6 +72,10 @@ Public Class MapCallbackTests
         "insert into dt_sample (facility_id, sample_id, sys_sample_code, sys_loc_code, sample_date, start_depth) values (95, 9501, 'S-95', 'MW-95', '2024-03-15 08:00', 2); " &
         "insert into dt_test (facility_id, test_id, sample_id, analysis_date) values (95, 9502, 9501, '2024-03-15 08:00')",
         "field_logger_data", "sys_loc_code=MW-95;Date=2024-03-15 08:00;depth=2", "dt_result", "data_logger_test_id", "9502")>
+    <InlineData(192, "", "delete from dt_sample where facility_id = 192; delete from dt_test where facility_id = 192; " &
+        "insert into dt_sample (facility_id, sys_sample_code, sys_loc_code, sample_date) values (192, 'S-192A', 'MW-192A', '2024-03-15 08:00'), (192, 'S-192B', 'MW-192B', '2024-03-15 08:00')",
+        "field_logger_data", "sys_loc_code=MW-192A;Date=2024-03-15;Time=08:00;ph=7.1|sys_loc_code=MW-192B;Date=2024-03-15;Time=08:00;ph=6.5", "dt_result",
+        "sys_sample_code, result_value, test_id in (select t.test_id from dt_test t join dt_sample s on s.sample_id = t.sample_id where s.sys_sample_code = dt_result.sys_sample_code)", "S-192A,7.1,True/S-192B,6.5,True")>
     <InlineData(97, "", "", "FieldResults_v1", "sys_loc_code=MW-97;cas_rn=PH;result_value=6.9;Calibration_Date=2024-05-01;Calibration_Time=08:00", "dt_field_result",
         "result_value,result_numeric,calibration_date", "6.9,6.9,2024-05-01 08:00:00")>
     <InlineData(98, "", "delete from dt_location where facility_id = 98", "Location_v1", "sys_loc_code=MW-1;Is_Well_YN=Y;top_casing_elev=212.5|sys_loc_code=MW-2;Is_Well_YN=Y;top_casing_elev=205.75;edge_update_yn=N|sys_loc_code=MW-3;top_casing_elev=208.25",
@@ -79,6 +90,7 @@ Public Class MapCallbackTests
         "insert into dt_logger values (93, 9301, 'GK-93', 'MW-93'); insert into dt_measure_datum values (93, 'MW-93', '2024-01-01', 100); " &
         "insert into dt_logger_series (facility_id, logger_id, series_name, depth, sys_loc_code, custom_field_1, custom_field_2, custom_field_3, custom_field_4, custom_field_5) values (93, '9301', 'TRANSDUCER_A', 12, 'MW-93', '1', '2', '3', '4', '5')",
         "Geokon_4500", "datalogger_id=GK-93;date=2024-03-15 08:00;pressure_transducer_a=5.1;pressure_transducer_a_temp=20", "dt_logger_datum", "count(*)", "1")>
+    <InlineData(69, "", "", "FieldResults_v1", "sys_loc_code=MW-69;cas_other1=TDS;result_other1=5", "dt_field_result", "method_other1,result_other1_numeric", ",5")>
     Public Sub FamilyMapsItsRows(facility As Integer, setting As String, fixture As String, table As String, rows As String, target As String, columns As String, expected As String)
         If target.StartsWith("dt_") Then Edp.Db("delete from " & target & Where(target, facility))
         If fixture <> "" Then Edp.Db(fixture)

@@ -33,7 +33,7 @@ namespace Site.Plugin.Handler {
         Directory.CreateDirectory(Path.GetDirectoryName(dll))
         Dim refs() As String = {"System.dll", "System.Data.dll", "System.Xml.dll", GetType(SyreRa.EDP.EddFormatDefinition).Assembly.Location}
         Assert.False(CodeDomProvider.CreateProvider("CSharp").CompileAssemblyFromSource(New CompilerParameters(refs, dll), Plugin).Errors.HasErrors)
-        Assert.Equal("before= after=MW-1-N|MW-1-N", EdgeDomain.Run(AddressOf TypeSample, folder))
+        Assert.Equal("before= after=MW-1-N|MW-1-N|MW-1-N-4", EdgeDomain.Run(AddressOf TypeSample, folder))
     End Sub
 
     Private Shared Function TypeSample(folder As String) As String
@@ -44,7 +44,16 @@ namespace Site.Plugin.Handler {
         samples.Rows.Add(row)
         row("sys_loc_code") = "MW-1"
         row("sample_type_code") = "N"
-        Return main.Edd.ExtendedProperties("plugin").ToString().Trim() & "|" & row("sys_sample_code").ToString()
+        Dim log As String = main.Edd.ExtendedProperties("plugin").ToString().Trim()
+        ' a third sample of the same location and type is a duplicate and gets a suffix
+        Dim dup As DataRow = Nothing
+        For i As Integer = 1 To 2
+            dup = samples.NewRow()
+            samples.Rows.Add(dup)
+            dup("sys_loc_code") = "MW-1"
+            dup("sample_type_code") = "N"
+        Next
+        Return log & "|" & row("sys_sample_code").ToString() & "|" & dup("sys_sample_code").ToString()
     End Function
 
 End Class

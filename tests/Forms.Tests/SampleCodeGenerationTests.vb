@@ -45,9 +45,30 @@ Public Class SampleCodeGenerationTests
                 "FAC1_MW-1_20240315_F FAC1_MW-1_20240315>FAC1_MW-1_20240315_F")>
     <InlineData("edge_taskdatedepth", "sample_type_code=N,task_code=T1,sample_date=2024-03-15,start_depth=5/task_code=T1,sample_date=2024-03-15/sample_type_code=FD,task_code=T1,start_depth=5,sample_date=2024-03-15",
                 "T1_20240315_5 T1_20240315 T1_20240315_5>T1_20240315_5")>
+    <InlineData("edge_locdate", "sys_loc_code=O'Brien,sample_date=2024-03-15 10:30,sample_date=2024-03-16", "O'Brien_20240316")>
+    <InlineData("edge_faclocdate", "sys_loc_code=O'Brien,sample_date=2024-03-15", "FAC1_O'Brien_20240315")>
+    <InlineData("edge_locmatrixdatetype", "sample_type_code=N,sample_matrix_code=WG,sys_loc_code=O'Brien,sample_date=2024-03-15,sample_date=2024-03-16", "O'Brien_WG_20240316_N_1")>
+    <InlineData("edge_locdatetype", "sample_type_code=N,sys_loc_code=O'Brien,sample_date=2024-03-15,sample_date=2024-03-16", "O'Brien_20240316_N")>
+    <InlineData("edge_locdatetype", "sys_loc_code=MW-1,sample_type_code=N/sys_loc_code=MW-1,sample_type_code=N,sample_date=2024-03-15", " MW-1_20240315_N")>
     Public Sub SchemaBuildsTheCodeFromItsColumns(schema As String, rows As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, Format("h3-" & schema, "sampleid_schema=" & schema) & "|" & rows))
     End Sub
+
+    ' A filtered duplicate ("_F" after its number) keeps its number when a later edit rebuilds its code.
+    <Theory>
+    <InlineData("edge_locdatematrixdepth_type")>
+    <InlineData("edge_locdatematrixdepth_type2")>
+    Public Sub FilteredDuplicateKeepsItsNumberWhenRebuilt(schema As String)
+        Assert.Equal("20240315_WG_5_FD_1_F 20240315_WG_FD_2_F", EdgeDomain.Run(AddressOf FilteredDuplicates, Format("h3-" & schema, "sampleid_schema=" & schema)))
+    End Sub
+
+    Private Shared Function FilteredDuplicates(folder As String) As String
+        Dim samples As DataTable = Opened(folder).Edd.Tables("FieldSample_v1")
+        Dim first As DataRow = Typed(samples, "sample_type_code=FD", "filtered_screened=Filtered", "sample_matrix_code=WG", "sys_loc_code=MW-1", "sample_date=2024-03-15")
+        Typed(samples, "sample_type_code=FD", "filtered_screened=Filtered", "sample_matrix_code=WG", "sys_loc_code=MW-2", "sample_date=2024-03-15")
+        first("start_depth") = 5
+        Return Codes(samples)
+    End Function
 
     ' The survey id: operator-state-county-MMddyy-HHmm-frequency-sampler of the typed Survey_Info_v2
     ' columns; none for a survey whose sample was not taken.

@@ -44,8 +44,15 @@ Public Class WaterLevelPurgeTests
     <InlineData("WaterLevel_v1:sys_loc_code=MW-3", "lnapl_cas_rn", "LNAPL-A")>
     <InlineData("WaterLevel_v1:sys_loc_code=MW-1,measurement_date=2024-03-15 10:00,historical_reference_elev=100,water_level_depth=5&WaterLevel_v1:sys_loc_code=MW-2,measurement_date=2024-03-15 11:00,historical_reference_elev=100,water_level_depth=4.8", "hydraulic_gradient", "0.200!HydraulicGradientError_109")>
     <InlineData("WaterLevel_v1:sys_loc_code=MW-1,measurement_date=2024-03-15 10:00,historical_reference_elev=100,water_level_depth=5&WaterLevel_v1:sys_loc_code=MW-2,measurement_date=2024-03-15 11:00,historical_reference_elev=100,water_level_depth=4", "hydraulic_gradient", "1")>
+    <InlineData("WaterLevel_v1:sys_loc_code=MW-1,measurement_date=2024-03-15 10:00,dry_indicator_yn=Y&WaterLevel_v1:sys_loc_code=MW-2,measurement_date=2024-03-15 11:00,historical_reference_elev=100,water_level_depth=4.8", "hydraulic_gradient", "")>
     Public Sub WaterLevelChecked(rows As String, column As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf TypedRows, "h6-rules||" & rows & "|" & column))
+    End Sub
+
+    ' With water_level_elevation_clearing on, a depth cleared at a well of a containment group clears its elevation.
+    <Fact>
+    Public Sub ClearedDepthClearsTheElevation()
+        Assert.Equal("", EdgeDomain.Run(AddressOf TypedRows, "h6-clear|water_level_elevation_clearing=Y|WaterLevel_v1:sys_loc_code=MW-2,historical_reference_elev=100,water_level_depth=4.8&^:water_level_depth=|water_level_elev"))
     End Sub
 
     ' A purge row at a well: measured depth and diameter from the well's history, the water column

@@ -25,7 +25,7 @@ Public Class WellConstructionTests
     ' material needs an end depth (ERR28); a geo sample gets its code and percent recovery.
     <Fact>
     Public Sub LithologyAndGeoSampleChecks()
-        Assert.Equal("12.5 !66 !66 SB-1-S1 80.0", EdgeDomain.Run(AddressOf Lithology, Format("wellconstruction")))
+        Assert.Equal("12.5 !66 !66 SB-1-S1 80.0 SB-1-S2=", EdgeDomain.Run(AddressOf Lithology, Format("wellconstruction")))
     End Sub
 
     Private Shared Function Lithology(folder As String) As String
@@ -36,6 +36,8 @@ Public Class WellConstructionTests
         Dim nextOne As DataRow = Typed(geo, "sys_loc_code", "SB-1", "material", "SAND")
         Dim litho As DataRow = Typed(edd.Tables("Lithology_v1"), "sys_loc_code", "SB-1", "start_depth", 0, "material_type", "CLAY")
         Dim sample As DataRow = Typed(edd.Tables("GeoSample_v1"), "sys_loc_code", "SB-1", "sample_name", "S1", "sample_top", 2, "sample_bottom", 7, "recovery_length", 4)
-        Return String.Join(" ", nextOne("Depth"), Cell(nextOne, "End_Depth"), Cell(litho, "end_depth"), sample("geo_sample_code"), sample("percent_recovery"))
+        ' a sample whose top and bottom are the same depth has no percent recovery
+        Dim flat As DataRow = Typed(edd.Tables("GeoSample_v1"), "sys_loc_code", "SB-1", "sample_name", "S2", "sample_top", 3, "sample_bottom", 3, "recovery_length", 1)
+        Return String.Join(" ", nextOne("Depth"), Cell(nextOne, "End_Depth"), Cell(litho, "end_depth"), sample("geo_sample_code"), sample("percent_recovery"), flat("geo_sample_code") & "=" & Cell(flat, "percent_recovery"))
     End Function
 End Class

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports SyreRa.EDGE.Extra
-Imports System.Text.RegularExpressions 'EQE-307
+Imports System.Text.RegularExpressions
 Imports System.Globalization
 
 

@@ -16,7 +16,7 @@ Imports EDGE.ModularPipeline.ExecutionProcessing
 Imports EDGE.Analysis
 Imports EDGE.Analysis.SyreRa.EDGE.Analysis
 Imports SyreRa.Common.Security
-'05/27/2014, EQ-513, import Data Quality class
+'05/27/2014, import Data Quality class
 Imports EDGE.DataQuality
 Imports EDGE.StatusFlags
 Imports SyreRa.EDGEForms.Interfaces
@@ -98,7 +98,7 @@ Partial Public Class EDGE_Handler
                             dr("sys_sample_code") = syscode
 
                             'set parent code, not sure if this is in the right place
-                            '08/08/2014, EQ-513, bug fix, only process when row being modified is input or the parent.sample_type_code
+                            '08/08/2014, bug fix, only process when row being modified is input or the parent.sample_type_code
                             Dim loccode As String = dr("sys_loc_code").ToString
                             ' Quotes in the location are doubled for DataTable filter syntax. Only
                             ' normal rows (normalType) at the same location can become the parent.
@@ -157,7 +157,7 @@ Partial Public Class EDGE_Handler
                         dr("sys_sample_code") = syscode
 
                         'set parent code, not sure if this is in the right place
-                        '08/08/2014, EQ-513, bug fix, only process when row being modified is input or the parent.sample_type_code
+                        '08/08/2014, bug fix, only process when row being modified is input or the parent.sample_type_code
                         Dim loccode As String = dr("sys_loc_code").ToString
                         For Each row As DataRow In dr.Table.Select(String.Format("sample_type_code = '{0}' and sys_loc_code='{1}'", normalType, loccode.Replace("'", "''")))
                             'for normals when the sample code is found
@@ -272,7 +272,7 @@ Partial Public Class EDGE_Handler
                                     Exit While
                                 Else
                                     iloc += 1
-                                    '07/02/2015, EQ-513, bug fix, code was incrementing start_depth and not the code.
+                                    '07/02/2015, bug fix, code was incrementing start_depth and not the code.
                                     syscode = String.Format("{0}{1}{2}_{3}", dr("sys_loc_code").ToString, sep, dt.ToString(date_format), iloc.ToString("00"))
                                 End If
                             End While
@@ -293,7 +293,7 @@ Partial Public Class EDGE_Handler
                                 dr("sys_sample_code") = syscode
 
                                 'set parent code, not sure if this is in the right place
-                                '08/08/2014, EQ-513, bug fix, only process when row being modified is input or the parent.sample_type_code
+                                '08/08/2014, bug fix, only process when row being modified is input or the parent.sample_type_code
                                 Dim loccode As String = dr("sys_loc_code").ToString
                                 For Each row As DataRow In dr.Table.Select(String.Format("sample_type_code = '{0}' and sys_loc_code='{1}'", normalType, loccode.Replace("'", "''")))
                                     'for normals when the sample code is found
@@ -327,14 +327,14 @@ Partial Public Class EDGE_Handler
 
                             End If
                         Else
-                            '08/08/2013, EQ-513, proceess all samples
+                            '08/08/2013, proceess all samples
                             '08/11/2023, handle child rows sample_type_code that dont have code_rules
                             'fixes scenario where the top row in a new parent/child record is blank and needs to be copied to create children rows
                             'set sys_sample_code if unique
                             dr("sys_sample_code") = syscode
 
                             'set parent code, not sure if this is in the right place
-                            '08/08/2014, EQ-513, bug fix, only process when row being modified is input or the parent.sample_type_code
+                            '08/08/2014, bug fix, only process when row being modified is input or the parent.sample_type_code
                             Dim loccode As String = dr("sys_loc_code").ToString
                             For Each row As DataRow In dr.Table.Select(String.Format("sample_type_code = '{0}' and sys_loc_code='{1}'", normalType, loccode.Replace("'", "''")))
                                 'for normals when the sample code is found
@@ -454,7 +454,7 @@ Partial Public Class EDGE_Handler
                                 For Each row As DataRow In parsRow
                                     If Not row.Equals(e.Row) AndAlso row("sys_sample_code") IsNot System.DBNull.Value Then
 
-                                        '1/7/2014, EQ-249, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
+                                        '1/7/2014, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
                                         If samptype.ToUpper = "FD" Or samptype.ToUpper.Equals("FR") Then
                                             dr("parent_sample_code") = row("sys_sample_code")
                                         Else
@@ -498,7 +498,7 @@ Partial Public Class EDGE_Handler
                             For Each row As DataRow In parsRow
                                 If Not row.Equals(e.Row) AndAlso row("sys_sample_code") IsNot System.DBNull.Value Then
 
-                                    '1/7/2014, EQ-249, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
+                                    '1/7/2014, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
                                     If samptype.ToUpper = "FD" Or samptype.ToUpper.Equals("FR") Then
                                         dr("parent_sample_code") = row("sys_sample_code")
                                     Else
@@ -629,7 +629,7 @@ Partial Public Class EDGE_Handler
                                 For Each row As DataRow In parsRow
                                     If Not row.Equals(e.Row) AndAlso row("sys_sample_code") IsNot System.DBNull.Value Then
 
-                                        '1/7/2014, EQ-249, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
+                                        '1/7/2014, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
                                         If samptype.ToUpper = "FD" Or samptype.ToUpper.Equals("FR") Then
                                             dr("parent_sample_code") = row("sys_sample_code")
                                         Else
@@ -661,7 +661,7 @@ Partial Public Class EDGE_Handler
 
                             End If
                         Else
-                            '08/08/2013, EQ-513, proceess all samples
+                            '08/08/2013, proceess all samples
                             ''08/11/2023, handle child rows sample_type_code that dont have code_rules
                             ''fixes scenario where the top row in a new parent/child record is blank and needs to be copied to create children rows
                             ''set sys_sample_code if unique
@@ -687,7 +687,7 @@ Partial Public Class EDGE_Handler
                             For Each row As DataRow In parsRow
                                 If Not row.Equals(e.Row) AndAlso row("sys_sample_code") IsNot System.DBNull.Value Then
 
-                                    '1/7/2014, EQ-249, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
+                                    '1/7/2014, added new sample_type_code FR(field replicate) to the list of QC samples where parent_code is required.
                                     If samptype.ToUpper = "FD" Or samptype.ToUpper.Equals("FR") Then
                                         dr("parent_sample_code") = row("sys_sample_code")
                                     Else

@@ -281,7 +281,7 @@ Partial Public Class EDGE_Handler
             Exit Sub
         End If
 
-        'If there's a database connection then query the database for the Data provider - EQULS-212
+        'If there's a database connection then query the database for the Data provider
         Efd.package.Connection.Open()
         Dim val As Object
         Try
@@ -503,7 +503,7 @@ Partial Public Class EDGE_Handler
             Exit Sub
         End If
 
-        'EQULS-1319 - Handling exception in this method
+        'Handling exception in this method
         Try
 
             Dim row As DataRow = e.Row

@@ -211,13 +211,11 @@ Partial Public Class EDGE_Handler
             If (diameterUnit.Length > 0) Then
                 unitDiameter = diameterUnit
             Else
-                ' These filters use the literal codes SOLID_WELL_RISER and SCREEN, not the
-                ' segment_ fields, so they do not follow changes to those fields.
-                Dim drConstructs() As DataRow = WellConstruction_v1.Select(String.Format("segment_type like 'SOLID_WELL_RISER' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString().Replace("'", "''")))
+                Dim drConstructs() As DataRow = WellConstruction_v1.Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString().Replace("'", "''"), segment_SOLID_WELL_RISER))
                 If drConstructs.Length > 0 AndAlso drConstructs(0).Item("diameter_unit") IsNot DBNull.Value Then
                     diameterUnitSolidWell = drConstructs(0).Item("diameter_unit").ToString
                 End If
-                Dim drConstructScreen() As DataRow = WellConstruction_v1.Select(String.Format("segment_type like 'SCREEN' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString().Replace("'", "''")))
+                Dim drConstructScreen() As DataRow = WellConstruction_v1.Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString().Replace("'", "''"), segment_SCREEN))
                 If drConstructScreen.Length > 0 AndAlso drConstructScreen(0).Item("diameter_unit") IsNot DBNull.Value Then
                     diameterUnitScreen = drConstructScreen(0).Item("diameter_unit").ToString
                 End If

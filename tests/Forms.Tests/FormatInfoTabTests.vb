@@ -55,6 +55,7 @@ Public Class FormatInfoTabTests
         Add(main, "Task_v1", "contact", "no code")
         Add(main, "TaskSPM_v1", "scheduled_task_code", "T-3")
         Add(main, "TaskSPM_v1", "scheduled_task_code", "T-1")
+        Add(main, "TaskSPM_v1", "scheduled_task_code", DBNull.Value)
         Dim fi As FormatInfoEQEDD = main.Format.FormatInfo
         Return String.Join(",", fi.GetTasks(False)) & "|" & String.Join(",", fi.GetTasks(True))
     End Function
@@ -143,6 +144,7 @@ Public Class FormatInfoTabTests
     <InlineData("Tasks", "T-1", "S1|MW-1,MW-2|C-1,C-2|T-1|-|")>
     <InlineData("COCs", "C-2", "S2|MW-2|C-2|T-2|-|-")>
     <InlineData("Locations", "MW-1", "S1|MW-1|-||-|")>
+    <InlineData("COCs", "C-2|typed", "S2|mw-2|C-2|t-2|-|-")>
     Public Sub SignAndSubmitKeepsTheChosenData(choice As String, ticked As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Prepare, CopyFormat("sign") & "|" & choice & "|" & ticked))
     End Sub
@@ -150,18 +152,21 @@ Public Class FormatInfoTabTests
     Private Shared Function Prepare(arg As String) As String
         Dim a() As String = arg.Split("|"c)
         Dim main As Main = Opened(a(0))
+        ' "typed": an EDD typed in the program, without comment lines, MW-2 and T-2 typed in lower case
+        Dim typed As Boolean = a.Length > 3
+        Dim loc2 As String = If(typed, "mw-2", "MW-2"), task2 As String = If(typed, "t-2", "T-2")
         ' the first row of each table is the EDD's comment line
-        For Each t As String In {"FieldSample_v1", "Location_v1", "COC_v1", "SampleCOCSPM_v1", "Task_v1", "FieldResults_v1", "Files_v1", "ContractMagSPM_Bottles"}
+        For Each t As String In If(typed, New String() {}, {"FieldSample_v1", "Location_v1", "COC_v1", "SampleCOCSPM_v1", "Task_v1", "FieldResults_v1", "Files_v1", "ContractMagSPM_Bottles"})
             Dim c As DataRow = main.Edd.Tables(t).NewRow()
             c(0) = "#"
             main.Edd.Tables(t).Rows.Add(c)
         Next
         Add(main, "Task_v1", "task_code", "T-1")
-        Add(main, "Task_v1", "task_code", "T-2")
+        Add(main, "Task_v1", "task_code", task2)
         Add(main, "Location_v1", "sys_loc_code", "MW-1")
-        Add(main, "Location_v1", "sys_loc_code", "MW-2")
+        Add(main, "Location_v1", "sys_loc_code", loc2)
         Add(main, "FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1", "task_code", "T-1")
-        Add(main, "FieldSample_v1", "sys_sample_code", "S2", "sys_loc_code", "MW-2", "task_code", "T-2")
+        Add(main, "FieldSample_v1", "sys_sample_code", "S2", "sys_loc_code", loc2, "task_code", task2)
         Add(main, "COC_v1", "chain_of_custody", "C-1")
         Add(main, "COC_v1", "chain_of_custody", "C-2")
         Add(main, "SampleCOCSPM_v1", "chain_of_custody", "C-1", "sys_sample_code", "S1")
@@ -204,6 +209,7 @@ Public Class FormatInfoTabTests
     <Theory>
     <InlineData("Drill Parameter|DrillParameter|sys_loc_code|B-1|drill_event", "E1,E2")>
     <InlineData("Species Sample|SpeciesSample|sample_class|FISH|sample_matrix_code", "WF,FF")>
+    <InlineData("Species Sample|SpeciesSample|sample_class|FISH|sample_matrix_code|", "WF,FF|TI,WF,FF,WB")>
     Public Sub ConfiguratorCellListsTheChoicesOfItsRow(cell As String, expected As String)
         Assert.Equal(expected, EdgeDomain.Run(AddressOf Choices, CopyFormat("choices") & "|" & cell))
     End Sub
@@ -220,9 +226,19 @@ Public Class FormatInfoTabTests
         main.Tabs.SelectedTab = page
         Application.DoEvents()
         Dim grid As DataGridView = Controls(page).OfType(Of Infragistics.Win.UltraWinGrid.UltraGrid)().Single()
-        grid.CurrentCell = grid.Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.DataPropertyName.EndsWith("|" & a(5))).Index)
+        Dim cell As DataGridViewCell = grid.Rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.DataPropertyName.EndsWith("|" & a(5))).Index)
+        Dim listed As Func(Of String) = Function() String.Join(",", grid.Controls.OfType(Of ComboBox)().Single().Items.Cast(Of Infragistics.Win.ValueListItem)().Select(Function(i) i.DataValue))
+        grid.CurrentCell = cell
         grid.BeginEdit(False)
-        Return String.Join(",", grid.Controls.OfType(Of ComboBox)().Single().Items.Cast(Of Infragistics.Win.ValueListItem)().Select(Function(i) i.DataValue))
+        If a.Length = 6 Then Return listed()
+        ' the row's value then changed (a(6), "" = cleared): the cell lists the choices for the new value
+        Dim first As String = listed()
+        grid.EndEdit()
+        main.Edd.Tables(a(2)).Rows(0)(a(3)) = If(a(6) = "", CObj(DBNull.Value), a(6))
+        grid.CurrentCell = grid.Rows(0).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.Visible AndAlso c IsNot cell)
+        grid.CurrentCell = cell
+        grid.BeginEdit(False)
+        Return first & "|" & listed()
     End Function
 
 End Class

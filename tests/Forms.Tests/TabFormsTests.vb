@@ -148,7 +148,7 @@ Public Class TabFormsTests
 
     <Fact>
     Public Sub WellDiagramWritesARowPerSegment()
-        Assert.Equal("MW-1|PROTECTIVE_COVER:2-0/,SCREEN:10-20/0.02||10", EdgeDomain.Run(AddressOf Well, FormatInfoTabTests.CopyFormat("well")))
+        Assert.Equal("MW-1|PROTECTIVE_COVER:2-0/,SCREEN:10-20/0.02||10|The well data was copied.,Select a location.|PROTECTIVE_COVER:2-0/,SCREEN:10-20/0.02", EdgeDomain.Run(AddressOf Well, FormatInfoTabTests.CopyFormat("well")))
     End Sub
 
     Private Shared Function Well(folder As String) As String
@@ -169,7 +169,23 @@ Public Class TabFormsTests
         result &= "|" & diagram.txtTopOfScreen.Text
         main.LocationChooser.SelectedIndices.Clear()
         main.LocationChooser.SelectedIndex = 0
-        Return result & "|" & diagram.txtTopOfScreen.Text
+        result &= "|" & diagram.txtTopOfScreen.Text
+        ' the well copied, then Paste with no location chosen: a location is asked for, nothing is pasted
+        Dim asked As New List(Of String)
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick, Sub()
+                                    Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                    If box Is Nothing Then Return
+                                    asked.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                    box.Close()
+                                End Sub
+        answer.Start()
+        Dim tools As List(Of ToolStripItem) = All(form).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).ToList()
+        tools.First(Function(i) i.Text = "Copy").PerformClick()
+        main.LocationChooser.SelectedIndices.Clear()
+        tools.First(Function(i) i.Text = "Pastes").PerformClick()
+        answer.Stop()
+        Return result & "|" & String.Join(",", asked) & "|" & segments()
     End Function
 
     ' The default depth unit (of the format's length units) goes into the segment rows typed

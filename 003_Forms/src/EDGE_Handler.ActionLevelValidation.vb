@@ -175,7 +175,7 @@ Partial Public Class EDGE_Handler
                                 Dim drUnit() As DataRow = Efd.package.Tables("rt_unit_conversion_factor").Select(reported_unit)
                                 If drUnit.Length > 0 Then
                                     unit_factor = Double.Parse(drUnit(0)("conversion_factor").ToString)
-                                    dr = parsed_result * unit_factor
+                                    dr = dr * unit_factor
                                 Else
                                     RemoveError(e.Row, e.Row.Table.Columns(columnName), EddErrors.UnexpectedValue)
                                     Exit Sub

@@ -231,9 +231,6 @@ Partial Public Class EDGE_Handler
                     If completedRows.Contains(locationDate) Then
                         found = True
                     Else
-                        'reset found
-                        found = False
-
                         'search fieldSample_V1
                         Dim searchString As String = String.Format("sys_loc_code = '{0}'", row("sys_loc_code").ToString.Replace("'", "''"))
                         ' With no tolerance or a zero tolerance, depth must equal start_depth

@@ -378,17 +378,19 @@ Partial Public Class EDGE_Handler
                             Dim alert_purge_criteria As String = GetCachedActionLevel(purgeActionLevel, casrn_flow, Efd.package)
                             Dim vol_unit_Rows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'", (loc), sample))
                             Dim parse_unit As String = "mL"
+                            Dim volume_factor As Double = 1
                             If vol_unit_Rows.Length > 0 AndAlso Not vol_unit_Rows(0).IsNull("vol_unit") Then
                                 parse_unit = vol_unit_Rows(0)("vol_unit").ToString.Trim()
                                 Select Case parse_unit.ToLower()
                                     Case "gallon", "gal", "gal.", "g", "gallons"
-                                        ' Liters are reported as mL/min, and the "ml" branch below
-                                        ' multiplies by 1000. Gallons keep their own unit per
+                                        ' Liters are reported as mL/min, so the "ml" branch below
+                                        ' multiplies liters by 1000. Gallons keep their own unit per
                                         ' minute. Without a purge row, or with an unlisted unit,
                                         ' the unit stays "mL/min".
                                         total_eltime_unit = parse_unit + "/min"
                                     Case "liter", "lit", "lit.", "l"
                                         total_eltime_unit = "m" + parse_unit + "/min"
+                                        volume_factor = 1000
                                     Case "milliliter", "ml", "ml."
                                         total_eltime_unit = parse_unit + "/min"
                                 End Select
@@ -444,10 +446,10 @@ Partial Public Class EDGE_Handler
                             If ((resultvalue_purge >= 0) AndAlso (duration > 0)) Then
 
                                 If total_eltime_unit.ToLower().Contains("ml") Or total_eltime_unit.ToLower().Contains("mil") Then
-                                    ' Example: volume 3.0 after 1.5 over 300 s gives 1.5 * 1000 /
-                                    ' 300 * 60 = 300 in the mL/min unit, rounded to a whole
-                                    ' number.
-                                    Resultvalue_Flow = Math.Round((resultvalue_purge - resultvalue_pre_purge) * 1000 / duration * 60, 0)
+                                    ' Example: volume 3.0 L after 1.5 L over 300 s gives 1.5 * 1000
+                                    ' / 300 * 60 = 300 in the mL/min unit, rounded to a whole
+                                    ' number. Milliliters are not multiplied.
+                                    Resultvalue_Flow = Math.Round((resultvalue_purge - resultvalue_pre_purge) * volume_factor / duration * 60, 0)
                                 Else
                                     ' Example: 2.5 gal over 600 s gives 2.5 / 600 * 60 = 0.25
                                     ' gal/min, rounded to 3 decimals.
@@ -460,7 +462,7 @@ Partial Public Class EDGE_Handler
                                     ' still written to overall_flow_rate.
                                     If diff_purge_time > 0 Then
                                         If total_eltime_unit.ToLower().Contains("ml") Or total_eltime_unit.ToLower().Contains("mil") Then
-                                            resultvalue_alertpurge = Math.Round(flow_dist * 1000 / diff_purge_time * 60, 0)
+                                            resultvalue_alertpurge = Math.Round(flow_dist * volume_factor / diff_purge_time * 60, 0)
                                         Else
                                             resultvalue_alertpurge = Math.Round(flow_dist / diff_purge_time * 60, 3)
                                         End If

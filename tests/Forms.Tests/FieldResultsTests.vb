@@ -10,20 +10,24 @@ Public Class FieldResultsTests
     ' the reading before and the elapsed seconds as new results, the overall rate since the purge
     ' start on the purge row (checked against the well's purge action level), the latest result
     ' time on the sample; the location's purge total is summed when a reading's location is typed.
-    <Fact>
-    Public Sub PurgeReadingsGiveFlowRateElapsedTimeTotalAndResultTime()
-        Assert.Equal("FLOW_RATE 200 mL/min|ELAPSED_TIME 300 sec|FLOW_RATE 300 mL/min|ELAPSED_TIME 300 sec|250|3.5|10:10",
-                     EdgeDomain.Run(AddressOf PurgeReadings, "h5-purge"))
+    ' Liters give mL/min by 1000, milliliters as they are.
+    <Theory>
+    <InlineData("L|1.0|2.5", "3.5")>
+    <InlineData("mL|1000|2500", "3500")>
+    Public Sub PurgeReadingsGiveFlowRateElapsedTimeTotalAndResultTime(readings As String, total As String)
+        Assert.Equal("FLOW_RATE 200 mL/min|ELAPSED_TIME 300 sec|FLOW_RATE 300 mL/min|ELAPSED_TIME 300 sec|250|" & total & "|10:10",
+                     EdgeDomain.Run(AddressOf PurgeReadings, "h5-purge|" & readings))
     End Sub
 
-    Private Shared Function PurgeReadings(name As String) As String
-        Dim edd As EddFormatDefinition = Opened(Format(name, "CopyResultTime=Y")).Edd
+    Private Shared Function PurgeReadings(args As String) As String
+        Dim arg As String() = args.Split("|"c)
+        Dim edd As EddFormatDefinition = Opened(Format(arg(0), "CopyResultTime=Y")).Edd
         Typed(edd.Tables("Location_v1"), "sys_loc_code=MW-1", "alert_purge_criteria=P1")
         Dim sample As DataRow = Typed(edd.Tables("FieldSample_v1"), "sys_loc_code=MW-1", "sys_sample_code=S1")
-        Dim purge As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-1", "sys_sample_code=S1", "vol_unit=L", "start_reading_date=2024-03-15 10:00")
+        Dim purge As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-1", "sys_sample_code=S1", "vol_unit=" & arg(1), "start_reading_date=2024-03-15 10:00")
         Dim results As DataTable = edd.Tables("FieldResults_v1")
-        Typed(results, "sys_sample_code=S1", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL", "fraction=T", "result_date=2024-03-15 10:05", "result_value=1.0")
-        Typed(results, "sys_sample_code=S1", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL", "fraction=T", "result_date=2024-03-15 10:10", "result_value=2.5")("sys_loc_code") = "MW-1"
+        Typed(results, "sys_sample_code=S1", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL", "fraction=T", "result_date=2024-03-15 10:05", "result_value=" & arg(2))
+        Typed(results, "sys_sample_code=S1", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL", "fraction=T", "result_date=2024-03-15 10:10", "result_value=" & arg(3))("sys_loc_code") = "MW-1"
         Dim calculated = results.Rows.Cast(Of DataRow).Where(Function(r) r("cas_rn").ToString <> "PURGE_VOL").Select(Function(r) r("cas_rn").ToString & " " & r("result_value").ToString & " " & r("result_unit").ToString)
         Return String.Join("|", calculated) & "|" & Cell(purge, "overall_flow_rate") & "|" & Cell(purge, "purge_vol") & "|" & Cell(sample, "field_result_time")
     End Function

@@ -113,7 +113,7 @@ Partial Public Class EDGE_Handler
                 AddHandler Facility_Parameter.AfterDataLoad, AddressOf AfterDataLoad
             End If
             If Facility_ReadOnly IsNot Nothing Then
-                AddHandler Facility_Parameter.ColumnChanged, AddressOf AutoPopulateFacilityName
+                If Facility_Parameter IsNot Nothing Then AddHandler Facility_Parameter.ColumnChanged, AddressOf AutoPopulateFacilityName
                 AddHandler Facility_ReadOnly.ColumnChanged, AddressOf FillFacility
             End If
         End If
@@ -134,7 +134,7 @@ Partial Public Class EDGE_Handler
         End If
 
         AddHandler Equip_Calibration.BeforeDataLoad, AddressOf BeforeDataLoad
-        AddHandler Facility_ReadOnly.BeforeDataLoad, AddressOf BeforeDataLoad
+        If Facility_ReadOnly IsNot Nothing Then AddHandler Facility_ReadOnly.BeforeDataLoad, AddressOf BeforeDataLoad
         AddHandler EDGE_Historical.BeforeDataLoad, AddressOf BeforeDataLoad
         AddHandler contractMagSPM_Bottles.BeforeDataLoad, AddressOf BeforeDataLoad
         AddHandler FieldSample_v1.BeforeDataLoad, AddressOf BeforeDataLoad
@@ -162,7 +162,7 @@ Partial Public Class EDGE_Handler
         AddHandler Files_v1.AfterDataLoad, AddressOf AfterDataLoad
         AddHandler WellConstruction_v1.AfterDataLoad, AddressOf AfterDataLoad
         ' Facility_ReadOnly uses its own after-load handler instead of the shared AfterDataLoad.
-        AddHandler Facility_ReadOnly.AfterDataLoad, AddressOf AfterFacilityDataLoad
+        If Facility_ReadOnly IsNot Nothing Then AddHandler Facility_ReadOnly.AfterDataLoad, AddressOf AfterFacilityDataLoad
         AddHandler EDGE_Historical.AfterDataLoad, AddressOf AfterDataLoad
         AddHandler contractMagSPM_Bottles.AfterDataLoad, AddressOf AfterDataLoad
         AddHandler Task_v1.AfterDataLoad, AddressOf AfterDataLoad

@@ -95,11 +95,14 @@ public class FormJobTests
         }
     }
 
-    [Fact]
-    public void FieldSampleFormShowsTheLocationSampleMakesANewOneAndKeepsChosenColumns()
+    [Theory]
+    [InlineData(false)]
+    [InlineData(true)] // the format opened again while the host window is hidden
+    public void FieldSampleFormShowsTheLocationSampleMakesANewOneAndKeepsChosenColumns(bool openedHidden)
     {
         using (var host = new Host("FieldSampleForm|SAMPLE", "00:sample_name", "FieldSampleForm|CLIMATE_CONDITIONS", "00:air_temp", "FieldSampleForm2|SAMPLE", ""))
         {
+            if (openedHidden) { host.Main.Hide(); host.Main.OpenFormat(host.Main.FormatFolder); host.Main.Show(); }
             host.Add("Location_v1", "sys_loc_code", "MW-1");
             host.Add("FieldSample_v1", "sys_sample_code", "S1", "sys_loc_code", "MW-1", "sample_name", "first", "air_temp", 12m);
             var form = host.Show<FieldSampleForm>("FieldSampleForm", "MW-1");

@@ -1092,7 +1092,7 @@ namespace EDGE.CustomForms.Forms
             // A section with no chosen columns is hidden and disabled and gets no controls.
             groupBox.Visible = groupBox.Enabled = visibleColumns.Count > 0;
 
-            if (!groupBox.Visible)
+            if (visibleColumns.Count == 0)
             {
                 return;
             }

@@ -237,15 +237,20 @@ Partial Public Class EDGE_Handler
         GetCachedRemapInternal("cas_rn", "VOL_PURGE", "edge_alert_purge", Me.Efd.package)
         With e.Row
             Try
-                If Not .IsNull("sys_loc_code") AndAlso Not .IsNull("cas_rn") Then
-                    ' The cas_rn test ignores case. Only rows for the purge parameter affect the
-                    ' purge total.
-                    If .Item("cas_rn").ToString.ToUpper.Equals(Me.purgeSchemaField.ToUpper) Then
-                        ' Single quotes are doubled so that the filter expression stays valid for
-                        ' codes that contain an apostrophe.
-                        Dim select_string As String = "sys_loc_code = '" & .Item("sys_loc_code").ToString.Replace("'", "''") & "' and cas_rn = '" & Me.purgeSchemaField & "'"
-                        Dim rows As DataRow() = .Table.Select(select_string)
-                        If rows.Length > 0 Then
+                ' While the change is made, the table's Select still sees this row as it was. So the
+                ' row counts by its new values, and the location it had before the change is summed
+                ' again as well: a reading moved to another location or parameter leaves that total
+                ' (0 when no reading remains there).
+                For Each version As DataRowVersion In {DataRowVersion.Default, DataRowVersion.Current}
+                    If .HasVersion(version) AndAlso Not IsDBNull(.Item("sys_loc_code", version)) AndAlso Not IsDBNull(.Item("cas_rn", version)) Then
+                        ' The cas_rn test ignores case. Only rows for the purge parameter affect the
+                        ' purge total.
+                        If .Item("cas_rn", version).ToString.ToUpper.Equals(Me.purgeSchemaField.ToUpper) Then
+                            ' Single quotes are doubled so that the filter expression stays valid for
+                            ' codes that contain an apostrophe.
+                            Dim select_string As String = "sys_loc_code = '" & .Item("sys_loc_code", version).ToString.Replace("'", "''") & "' and cas_rn = '" & Me.purgeSchemaField & "'"
+                            Dim rows As List(Of DataRow) = .Table.Select(select_string).Where(Function(r) r IsNot e.Row).ToList
+                            If .Item("sys_loc_code").ToString.ToUpper.Equals(.Item("sys_loc_code", version).ToString.ToUpper) AndAlso .Item("cas_rn").ToString.ToUpper.Equals(Me.purgeSchemaField.ToUpper) Then rows.Add(e.Row)
                             Dim volume As Double = 0
                             Dim value As Double = 0
                             For Each dr As DataRow In rows
@@ -258,14 +263,14 @@ Partial Public Class EDGE_Handler
                             ' Every WaterLevel_Purge row at the location gets the same total. The
                             ' total covers all purge-volume rows for that location, not only the
                             ' row that changed.
-                            Dim rowsToUpate As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select("sys_loc_code = '" & .Item("sys_loc_code").ToString.Replace("'", "''") & "'")
+                            Dim rowsToUpate As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select("sys_loc_code = '" & .Item("sys_loc_code", version).ToString.Replace("'", "''") & "'")
                             For Each dr As DataRow In rowsToUpate
                                 dr("purge_vol") = volume
 
                             Next
                         End If
                     End If
-                End If
+                Next
             Catch ex As Exception
                 _Log.Error(ex.Message, ex)
             End Try

@@ -32,6 +32,29 @@ Public Class FieldResultsTests
         Return String.Join("|", calculated) & "|" & Cell(purge, "overall_flow_rate") & "|" & Cell(purge, "purge_vol") & "|" & Cell(sample, "field_result_time")
     End Function
 
+    ' The purge total of a well as readings move to another well or parameter: both readings, one
+    ' left, none left (0); then the other well's total.
+    <Theory>
+    <InlineData("sys_loc_code=MW-2", "3.5|1|0|3.5")>
+    <InlineData("cas_rn=PH", "3.5|1|0|")>
+    Public Sub MovedPurgeReadingsLeaveTheirWellsTotal(change As String, expected As String)
+        Assert.Equal(expected, EdgeDomain.Run(AddressOf MovedPurgeReadings, change))
+    End Sub
+
+    Private Shared Function MovedPurgeReadings(change As String) As String
+        Dim edd As EddFormatDefinition = Opened(Format("h3-move")).Edd
+        Dim purge As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-1")
+        Dim other As DataRow = Typed(edd.Tables("WaterLevel_Purge"), "sys_loc_code=MW-2")
+        Dim readings() As DataRow = {Typed(edd.Tables("FieldResults_v1"), "result_value=2.5", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL"),
+                                     Typed(edd.Tables("FieldResults_v1"), "result_value=1.0", "sys_loc_code=MW-1", "cas_rn=PURGE_VOL")}
+        Dim totals As New List(Of String) From {purge("purge_vol").ToString}
+        For Each reading As DataRow In readings
+            reading(change.Split("="c)(0)) = change.Split("="c)(1)
+            totals.Add(purge("purge_vol").ToString)
+        Next
+        Return String.Join("|", totals) & "|" & other("purge_vol").ToString
+    End Function
+
     ' The checks of a typed result value: text results only for parameters of a group member marked
     ' EDGE_TEXT (17), a value or a "<" limit with non-detect required (15), warning levels of the
     ' format's first action level after unit conversion (ERR13), the trend of the last three

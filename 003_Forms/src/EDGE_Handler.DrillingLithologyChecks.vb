@@ -194,7 +194,7 @@ End Sub
     End Function
 
     Public Function IsPopulatedInner(ByVal eddRow As System.Data.DataRow) As Boolean
-        Return eddRow.Item("inner_diameter") Is DBNull.Value
+        Return Not eddRow.Item("inner_diameter") Is DBNull.Value
     End Function
     ''' <summary>
     ''' Or does not short-circuit, so every helper runs. Each returns False for a column the table

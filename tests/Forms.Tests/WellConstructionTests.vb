@@ -5,20 +5,22 @@ Imports Xunit
 Public Class WellConstructionTests
 
     ' Segments of a well: the riser ends where the screen starts (ERR07), the cap sits on the riser
-    ' (ERR07, ERR08), the protective cover ends at 0 (ERR010).
+    ' (ERR07, ERR08), the protective cover ends at 0 (ERR010). The map's inner-diameter check holds
+    ' for the riser, which has one, and not for the cap.
     <Fact>
     Public Sub SegmentDepthsFollowTheirNeighbours()
-        Assert.Equal("SOLID_WELL_RISER:2-12ft/in TOP_OF_CAP:1-1.05ft/in PROTECTIVE_COVER:-0/", EdgeDomain.Run(AddressOf Segments, Format("wellconstruction")))
+        Assert.Equal("SOLID_WELL_RISER:2-12ft/in TOP_OF_CAP:1-1.05ft/in PROTECTIVE_COVER:-0/ True False", EdgeDomain.Run(AddressOf Segments, Format("wellconstruction")))
     End Sub
 
     Private Shared Function Segments(folder As String) As String
         Dim w As DataTable = Opened(folder).Edd.Tables("WellConstruction_v1")
-        Dim riser As DataRow = Typed(w, "sys_loc_code", "MW-1", "start_depth", "1", "depth_unit", "ft", "diameter_unit", "in", "segment_type", "SOLID_WELL_RISER")
+        Dim riser As DataRow = Typed(w, "sys_loc_code", "MW-1", "start_depth", "1", "depth_unit", "ft", "diameter_unit", "in", "segment_type", "SOLID_WELL_RISER", "inner_diameter", "2")
         Typed(w, "sys_loc_code", "MW-1", "start_depth", "12", "segment_type", "SCREEN")
         Dim cap As DataRow = Typed(w, "sys_loc_code", "MW-1", "segment_type", "TOP_OF_CAP")
         Dim cover As DataRow = Typed(w, "sys_loc_code", "MW-1", "end_depth", "3", "segment_type", "PROTECTIVE_COVER")
         riser("start_depth") = "2"
-        Return String.Join(" ", {riser, cap, cover}.Select(Function(r) r("segment_type") & ":" & r("start_depth") & "-" & r("end_depth") & r("depth_unit") & "/" & r("diameter_unit")))
+        Return String.Join(" ", {riser, cap, cover}.Select(Function(r) r("segment_type") & ":" & r("start_depth") & "-" & r("end_depth") & r("depth_unit") & "/" & r("diameter_unit"))) &
+            " " & CObj(w.DataSet).CustomHandler.IsPopulatedInner(riser) & " " & CObj(w.DataSet).CustomHandler.IsPopulatedInner(cap)
     End Function
 
     ' Lithology: an interval with no depths starts at the deepest end at its location (ERR12), a

@@ -24,6 +24,7 @@ Partial Public Class EDGE_Handler
             Dim rows = flowMeasureTable.Select(String.Format("sys_sample_code = '{0}'", sampleCode.Replace("'", "''")))
 
             Dim velocityAvg As Double = 0
+            Dim velocityCount As Integer = 0
             Dim flowSum As Double = 0
 
             ' The first row's method, velocity unit and flow unit are the reference values. Every
@@ -94,6 +95,7 @@ Partial Public Class EDGE_Handler
                             If row("velocity_unit").ToString = velocityUnit Then
                                 calcVelocity = True
                                 velocityAvg += velocityVal
+                                velocityCount += 1
                             Else
                                 ' Rows.Find needs the table's primary key to be (from unit, to
                                 ' unit) in this order. A missing pair fails the average rather
@@ -101,6 +103,7 @@ Partial Public Class EDGE_Handler
                                 Dim unitConversion = Efd.package.Tables("rt_unit_conversion_factor").Rows.Find(New Object() {row("velocity_unit").ToString, velocityUnit})
                                 If unitConversion IsNot Nothing Then
                                     velocityAvg += velocityVal * CDbl(unitConversion("conversion_factor"))
+                                    velocityCount += 1
                                     calcVelocity = True
                                 Else
                                     calcVelocityFailure = True
@@ -235,7 +238,7 @@ Partial Public Class EDGE_Handler
                             ' θ = 2·acos((r − depth)/r). For example, width 2 and depth 1 give r =
                             ' 1 and θ = π, so the area is π/2 ≈ 1.571. With a mean velocity of 0.5
                             ' that gives 0.785.
-                            Dim culvertInstantFlow As Double = Math.Round((((widthVal / 2) ^ 2) * (theta - Math.Sin(theta))) / 2 * (velocityAvg / rows.Length), 3)
+                            Dim culvertInstantFlow As Double = Math.Round((((widthVal / 2) ^ 2) * (theta - Math.Sin(theta))) / 2 * (velocityAvg / velocityCount), 3)
 
                             flowRow("instant_flow") = culvertInstantFlow
                             flowRow("instant_flow_unit") = flowRow("depth_unit").ToString & "3/s"
@@ -247,9 +250,9 @@ Partial Public Class EDGE_Handler
                             End If
                         End If
 
-                        ' The mean velocity is the converted sum divided by the number of measure
-                        ' rows. For example, 0.2 and 0.4 give 0.3.
-                        flowRow("velocity") = Math.Round(velocityAvg / rows.Length, 3)
+                        ' The mean velocity is the converted sum divided by the number of rows
+                        ' summed. For example, 0.2 and 0.4 give 0.3.
+                        flowRow("velocity") = Math.Round(velocityAvg / velocityCount, 3)
                         flowRow("velocity_unit") = velocityUnit
                         If flowRemark.Length > 0 Then
                             flowRemark &= "; EDP populated velocity"
@@ -284,7 +287,7 @@ Partial Public Class EDGE_Handler
                 End If
                 If calcVelocity Then
                     If Not calcVelocityFailure Then
-                        newRow("velocity") = Math.Round(velocityAvg / rows.Length, 3)
+                        newRow("velocity") = Math.Round(velocityAvg / velocityCount, 3)
                         newRow("velocity_unit") = velocityUnit
                         If newRow.IsNull("remark") Then
                             newRow("remark") = "EDP populated velocity"

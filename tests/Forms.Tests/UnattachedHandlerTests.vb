@@ -9,7 +9,7 @@ Public Class UnattachedHandlerTests
 
     <Fact>
     Public Sub LakeObservationMakesItsCodesAndFieldSample()
-        Assert.Equal("Mirror Lake LAKE1.2403151030.015S LAKE1.2403151030.015F LAKE1.2403151030.015S AB AIS-1", EdgeDomain.Run(AddressOf Lake, Format("unattachedhandler")))
+        Assert.Equal("Mirror Lake LAKE1.2403151030.015S LAKE1.2403151030.015F LAKE1.2403151030.015S AB AIS-1 LAKE2.2403151030.000F", EdgeDomain.Run(AddressOf Lake, Format("unattachedhandler")))
     End Sub
 
     Private Shared Function Lake(folder As String) As String
@@ -19,8 +19,10 @@ Public Class UnattachedHandlerTests
         obs("CollectedBy") = "AB"
         obs("SampleInterval") = "Field Data Only"
         obs("SampleInterval") = DBNull.Value ' a cleared interval
+        ' a row with no top depth gets the 000 depth in its field sample code too
+        Dim noDepth As DataRow = Typed(edd.Tables("LakeFieldObsrv"), "sys_loc_code", "LAKE2", "DateTaken", "2024-03-15", "TimeTaken", "10:30", "ActivityTypeCode", "Sample", "pH", "7.1")
         Dim sample As DataRow = edd.Tables("FieldSample_v1").Select("sys_loc_code = 'LAKE1'").Single()
-        Return String.Join(" ", obs("LakeName"), obs("sys_sample_code"), obs("sys_sample_code_field"), sample("sys_sample_code"), sample("sampler"), sample("ais_information"))
+        Return String.Join(" ", obs("LakeName"), obs("sys_sample_code"), obs("sys_sample_code_field"), sample("sys_sample_code"), sample("sampler"), sample("ais_information"), noDepth("sys_sample_code_field"))
     End Function
 
     <Fact>
